@@ -26,10 +26,14 @@ Imports System.Windows.Media.Effects
 Imports System.Windows.Threading
 Imports Microsoft.Win32
 Imports System.Security.Permissions
+Imports System.IO.Directory
+Imports System.IO.File
+Imports System.IO.Path
+Imports System.Xml.Serialization
+Imports System.Xml.XPath
 
 #End Region
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class w_Season
     Inherits System.Windows.Window
 
@@ -53,23 +57,10 @@ Partial Public Class w_Season
     ''' Nothing detaches those handlers. Until a field is assigned it is Nothing, and using it
     ''' throws a NullReferenceException.
     ''' </summary>
-    Friend WithEvents bdr_Main As System.Windows.Controls.Border
-    Friend WithEvents dp_main As System.Windows.Controls.DockPanel
-    Friend WithEvents dp_menu As System.Windows.Controls.DockPanel
-    Friend WithEvents stk_Menu As System.Windows.Controls.StackPanel
-    Friend WithEvents dp_Help As System.Windows.Controls.DockPanel
-    Friend WithEvents bdrhelp As System.Windows.Controls.Border
-    Friend WithEvents g_help_Header As System.Windows.Controls.Grid
-    Friend WithEvents lblhelpName As System.Windows.Controls.Label
-    Friend WithEvents bdrhelpButton As System.Windows.Controls.Border
-    Friend WithEvents imghelpmainLogo As System.Windows.Controls.Image
-    Friend WithEvents stk_help_menu As System.Windows.Controls.StackPanel
-    Friend WithEvents g_help As System.Windows.Controls.Grid
     ''' <summary>
     ''' sv_help and sv_help1 are two independent ScrollViewers. Scrolling or resetting one does not
     ''' affect the other.
     ''' </summary>
-    Friend WithEvents sv_help As System.Windows.Controls.ScrollViewer
     Friend WithEvents stk_help As System.Windows.Controls.StackPanel
     Friend WithEvents sv_help1 As System.Windows.Controls.ScrollViewer
     ''' <summary>
