@@ -9,12 +9,12 @@ Class Application
     Protected Overrides Sub OnStartup(ByVal e As StartupEventArgs)
         ' Fix "IsKeyboardFocused" bug: Selectively ignore Mouse Down events unless TextBoxes have keyboard focus.
         ' (see http://stackoverflow.com/q/1359896/946850)
-        Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.PreviewMouseLeftButtonDownEvent, New MouseButtonEventHandler(AddressOf SelectivelyIgnoreMouseButton))
+        System.Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.PreviewMouseLeftButtonDownEvent, New MouseButtonEventHandler(AddressOf SelectivelyIgnoreMouseButton))
 
         ' These class handlers are registered once and apply to every TextBox in the application.
-        Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.GotKeyboardFocusEvent, New RoutedEventHandler(AddressOf SelectAllText))
+        System.Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.GotKeyboardFocusEvent, New RoutedEventHandler(AddressOf SelectAllText))
 
-        Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.MouseDoubleClickEvent, New RoutedEventHandler(AddressOf SelectAllText))
+        System.Windows.EventManager.RegisterClassHandler(GetType(TextBox), Control.MouseDoubleClickEvent, New RoutedEventHandler(AddressOf SelectAllText))
     
         ' Replaces the default Style metadata for the Window type once, before the base startup
         ' runs.

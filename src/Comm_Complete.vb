@@ -4,7 +4,7 @@ Module Comm_Complete
     ''' safety. sFumb may be cleared below, so later checks see the shown fumble, while fbb keeps
     ''' the value passed in.
     ''' </summary>
-    Public Sub CommComplete(ByVal sFumb As Boolean)
+    Public Sub CommComplete(Optional ByVal sFumb As Boolean = False)
         Dim t As Integer
         Dim BigPass As Boolean
         Dim sx As Integer

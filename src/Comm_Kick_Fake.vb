@@ -5,7 +5,7 @@ Module Comm_Kick_Fake
     ''' above 20. Losses check for a safety first; gains check for a touchdown first, then the
     ''' sideline.
     ''' </summary>
-    Public Sub CommFakeFG(ByVal sFumb As Boolean)
+    Public Sub CommFakeFG(Optional ByVal sFumb As Boolean = False)
         'Print the Fake Ball Comm
 
         Dim iSpeedMeasure As Integer

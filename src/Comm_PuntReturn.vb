@@ -4,7 +4,7 @@ Module Comm_PuntReturn
     ''' returns, tackle and gain lines, a last flag chance, the cold-weather analyst line, then the
     ''' touchdown and defensive two-point calls.
     ''' </summary>
-    Public Sub CommPuntReturn(ByVal sMisc As String, ByVal sFumb As Boolean)
+    Public Sub CommPuntReturn(ByVal sMisc As String, Optional ByVal sFumb As Boolean = False)
         With glGame(glGlobal.RTSGame)
             Dim longgone As Integer
             Dim newYL As Integer

@@ -1,5 +1,5 @@
 Module Comm_Score
-    Public Sub Comm_Touchdown(ByVal sWhich As Integer, Optional ByVal sNoYds As Boolean = False)
+    Public Sub Comm_Touchdown(Optional ByVal sWhich As Integer = -1, Optional ByVal sNoYds As Boolean = False)
         'sNoYds e.g for PR/KR TD.
         Dim m_Game As c_Game = glGame(glGlobal.RTSGame)
         ' A touchdown sets film color -4. A good try does the same and also sets NewSpeech to 6.

@@ -248,7 +248,7 @@ Module Comm_Show
     ''' Returns the coach name for team side sT in form sW: 1 is "Coach " plus surname, 2 is first
     ''' name and surname, 3 is the short form. Any other sW leaves the name empty.
     ''' </summary>
-    Public Function fGetCoachN(ByVal sT As Integer, ByVal sW As Integer, ByVal sOff As Boolean) As String
+    Public Function fGetCoachN(ByVal sT As Integer, ByVal sW As Integer, Optional ByVal sOff As Boolean = True) As String
         Dim c As Integer, w As Integer, d As Integer, g As Integer, HcN As String
         With glGame(glGlobal.RTSGame)
             HcN = ""

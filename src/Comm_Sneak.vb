@@ -4,7 +4,7 @@ Module Comm_Sneak
     ''' fumble display. No branch covers a gain above 7 yards, so such a sneak gets no yardage line
     ''' here.
     ''' </summary>
-    Sub CommSneak(ByVal sFumb As Boolean)
+    Sub CommSneak(Optional ByVal sFumb As Boolean = False)
         Dim mExtra As Integer
         Dim g As c_Game = glGame(glGlobal.RTSGame)
         Dim gFumb = sFumb

@@ -469,7 +469,7 @@ Module Create_AutoPlayoff
         If fNameOK() = False Then Exit Sub
 
         If fDateOK(glSeasonCreation.Day, glSeasonCreation.Month, glSeasonCreation.Year) = False Then
-            TorvemexMessage("Season Creation", "Invalid Date", "Please enter valid date", 2, True)
+            RooMessage("Season Creation", "Invalid Date", "Please enter valid date", 2, True)
             Exit Sub
         End If
 

@@ -140,7 +140,7 @@ NextAD400:
                 For i = 1 To lTemp
                     sMessage += ControlChars.Cr & glUIDDB(iSearchUID(i)).cName & " " & glUIDDB(iSearchUID(i)).sName & ", " & glTeamDB(iSearchOffID(i)).AKA
                 Next
-                TorvemexMessage("Player Name Conflict", sMessage, "If it is the same player, click OK, but ensure you have entered IN and OUT ratings for all players.  If not then click cancel and edit the name.", 1, True)
+                RooMessage("Player Name Conflict", sMessage, "If it is the same player, click OK, but ensure you have entered IN and OUT ratings for all players.  If not then click cancel and edit the name.", 1, True)
                 ' Cancel returns False before any record is removed or any UID is created.
                 If glGlobal.MessageReturn = 2 Then Return False
                 If OffID > 0 Then glPlayersDB(OffID).UID = iSearchUID(1)
@@ -153,7 +153,7 @@ NextAD400:
                 Next
                 ' OK renames every record of the same draft year that holds the glGlobal name back
                 ' to the stored name, and updates the UID entry to match.
-                TorvemexMessage("Player Name Conflict", sMessage, "If you want to rename all the players, click OK.  If not then click cancel to create a new player.", 1, True)
+                RooMessage("Player Name Conflict", sMessage, "If you want to rename all the players, click OK.  If not then click cancel to create a new player.", 1, True)
                 Select Case glGlobal.MessageReturn
                     Case 1
                         'We are renaming all players

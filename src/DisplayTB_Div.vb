@@ -236,7 +236,7 @@ Private mNoTBs As Integer, mTB(20) As Integer, mOK As Boolean, mTags() As Intege
         Else
 
             ' On failure neither mTB nor glTBDiv has been changed.
-            TorvemexMessage("Error", "Non-Sequential Order", "Ensure you have ordered the tie breakers correctly", 2, True)
+            RooMessage("Error", "Non-Sequential Order", "Ensure you have ordered the tie breakers correctly", 2, True)
 
         End If
     End Sub

@@ -285,7 +285,7 @@ Module Display_EditStadium
         ' Only Name, City and Weather are required. Team, Years and Capacity may be left blank or
         ' 0.
         If mStadium.City = "" Or mStadium.Name = "" Or mStadium.Weather = 0 Then
-            TorvemexMessage("Stadium Error", "Ensure Name, City and Weather profile are entered", "", 2, True)
+            RooMessage("Stadium Error", "Ensure Name, City and Weather profile are entered", "", 2, True)
             Exit Sub
         End If
 

@@ -63,7 +63,7 @@ Module Display_Enc_Setup
         If glUserOpt.EncOpened = False Then
             glUserOpt.EncOpened = True
             SaveUserOptions()
-            ShowHelp(19, 7)
+            ShowHelp(19, 7, 1)
         End If
         Mouse.OverrideCursor = Nothing
     End Sub

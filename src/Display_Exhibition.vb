@@ -413,11 +413,11 @@ Module Display_Exhibition
     ''' </summary>
     Public Sub Ex_GO()
         If IsInvalidDir(mExName) Then
-            TorvemexMessage("Exhibition Creation", "Invalid Season Name (<>:" & Chr(34) & "/\|?*$@)", "Please enter new name")
+            RooMessage("Exhibition Creation", "Invalid Season Name (<>:" & Chr(34) & "/\|?*$@)", "Please enter new name")
             Return
         End If
         If IO.Directory.Exists(glUserPath & fGetSeasonDir() & "\" & mExName) Then
-            TorvemexMessage("Exhibition Creation", "Exhibition game already exists", "Overwrite?", 1)
+            RooMessage("Exhibition Creation", "Exhibition game already exists", "Overwrite?", 1)
             ' A MessageReturn of 2 aborts. Any other answer goes on, and the existing folder is
             ' deleted below.
             If glGlobal.MessageReturn = 2 Then

@@ -119,7 +119,7 @@ Module Display_MasterUpdate
     End Sub
     Public Sub ActualMasterUpdate()
         msg.Close()
-        TorvemexMessage("Master Season Update", "You are updating the selected seasons with the Master Season.", _
+        RooMessage("Master Season Update", "You are updating the selected seasons with the Master Season.", _
                     "This will reset the season any you will lose any games played.", 1, True)
         ' A return of 2 leaves every season untouched.
         If glGlobal.MessageReturn = 2 Then

@@ -682,12 +682,12 @@ Module Display_Options
         ElseIf iButton = 5 Then
             ResetUIDFull()
             DisplayUID()
-            TorvemexMessage("ID RESET", "All IDs have been reset", "", 1, True)
+            RooMessage("ID RESET", "All IDs have been reset", "", 1, True)
         ElseIf iButton = 6 Then
             Mouse.OverrideCursor = Cursors.Wait
             FuturePV(True)
             Mouse.OverrideCursor = Nothing
-            TorvemexMessage("Future PV", "Future PVs have been loaded", "", 1, True)
+            RooMessage("Future PV", "Future PVs have been loaded", "", 1, True)
             ' The FuturePV flag is set only after FuturePV(True) has returned and the message has
             ' been closed.
             glSeasonOpt.FuturePV = True

@@ -3,7 +3,7 @@ Module Draft_Setup
 	''' Order matters here. Removal must follow CombineINOUT, which marks absorbed records, and
 	''' cross-linking must follow removal because it stores list indices.
 	''' </summary>
-	Public Sub SetupDraft(ByVal sSeason As String, ByVal sPool As String, ByVal Supplemental As Boolean, ByVal FYPV As Boolean)
+	Public Sub SetupDraft(ByVal sSeason As String, ByVal sPool As String, Optional ByVal Supplemental As Boolean = False, Optional ByVal FYPV As Boolean = False)
 	' Top Level Draft Setup from Title Page
 
         Dim tDraftPool As New c_DraftPool

@@ -543,14 +543,14 @@ End Sub
                 ' ispec is 2 against a rush, so Dice(2) of 1 or 2 both qualify. A return call
                 ' never draws a kick penalty here, and the fRand(2) draw halves what remains.
                 If glUserOpt.Test_PenKick = True Or
-                    ((.Dice(2) = 1 Or .Dice(2) = ispec) And Not .Play.PuntReturn = 1 And .Dice(1) Mod 10 <= .PenCheck And fRand(2) = 1) Then
+                    ((.Dice(2) = 1 Or .Dice(2) = ispec) And Not .Play.PuntReturn = 1 And .Dice(1) Mod 10 <= .PenCheck And fRand(2, 1) = 1) Then
                     sPen = True
                 End If
 
                 ' Against a fake, a drawn penalty is dropped half the time.
                 If .Play.PuntReturn = 3 Then
                     IRN("WatchFake NoPen")
-                    If fRand(2) = 1 Then sPen = False
+                    If fRand(2, 1) = 1 Then sPen = False
                 End If
 
                 If sPen = True Then GetPenalty(4)
@@ -576,13 +576,13 @@ End Sub
             Else
                 IRN("Punt Pen")
                 If glUserOpt.Test_PenKick = True Or
-                    ((.Dice(2) = 1 Or .Dice(2) = ispec) And Not .Play.PuntReturn = 1 And .Dice(1) Mod 10 <= .PenCheck And fRand(2) = 1) Then
+                    ((.Dice(2) = 1 Or .Dice(2) = ispec) And Not .Play.PuntReturn = 1 And .Dice(1) Mod 10 <= .PenCheck And fRand(2, 1) = 1) Then
                     sPen = True
                 End If
 
                 If .Play.PuntReturn = 3 Then
                     IRN("WatchFake NoPen")
-                    If fRand(2) = 1 Then sPen = False
+                    If fRand(2, 1) = 1 Then sPen = False
                 End If
 
                 If sPen = True Then
@@ -645,7 +645,7 @@ End Sub
                         ' Punting away (POB) needs a returner with at least one PR TD, an ordinary
                         ' punt and head-to-head off. rou is the percent chance.
                         If bOneTD = True And rou > 0 And .UP = 0 AndAlso glSeasonOpt.HTH = False Then
-                            If fRand(100) <= rou Then .POB = True
+                            If fRand(100, 1) <= rou Then .POB = True
                         End If
                     End If
                 End If
@@ -803,14 +803,14 @@ End Sub
                                 If glTeamDB(.Teams(1 - .Poss).ID).PuntRedDef > 0 Then
                                     iPRLowRoll = glTeamDB(.Teams(1 - .Poss).ID).PuntRedDef
                                     'Rnd stats are 1% prob = .01
-                                    If fRand(100) <= iPRLowRoll Then
+                                    If fRand(100, 1) <= iPRLowRoll Then
                                     End If
                                 End If
                                 If glTeamDB(.Teams(.Poss).ID).PuntRed > 0 Then
                                     iPRLowRoll = glTeamDB(.Teams(.Poss).ID).PuntRed
                                     'Rnd stats are 1% prob = .01
                                     If glUserOpt.College = True And glTeamDB(.Teams(.Poss).ID).Year = 2017 Then iPRLowRoll = CInt(iPRLowRoll * 1.2)
-                                    If fRand(100) <= iPRLowRoll Then
+                                    If fRand(100, 1) <= iPRLowRoll Then
                                         bpob = True
                                     End If
                                 End If
@@ -947,7 +947,7 @@ End Sub
                             iPRLowRoll = glTeamDB(.Teams(1 - .Poss).ID).PuntRedLBR
                             'Rnd stats are 1% prob = .01
                             If glTeamDB(.Teams(1 - .Poss).ID).Name = "Appalachian St" Then .Poss = .Poss
-                            If fRand(100) <= iPRLowRoll Then
+                            If fRand(100, 1) <= iPRLowRoll Then
                                 .Play.PuntReturn = 4
                             End If
 
@@ -959,16 +959,16 @@ End Sub
 
                             ' On the 100 roll, 1-5 adds a small forward roll, 6-10 a small loss
                             ' and the rest a longer 5 + fRand(10) roll.
-                            Select Case fRand(100)
+                            Select Case fRand(100, 1)
                                 Case 1 To 5
                                     IRN("PRROLL1")
-                                    uD2 = fRand(5) - 1
+                                    uD2 = fRand(5, 1) - 1
                                 Case 6 To 10
                                     IRN("PRROLL2")
-                                    uD2 = 0 - fRand(5)
+                                    uD2 = 0 - fRand(5, 1)
                                 Case Else
                                     IRN("PRROLL3")
-                                    uD2 = 5 + fRand(10)
+                                    uD2 = 5 + fRand(10, 1)
                             End Select
                             .Play.ReturnYds += uD2
                             If glGlobal.DiceLines(4) <> "" Then glGlobal.DiceLines(4) &= ", "
@@ -1014,7 +1014,7 @@ End Sub
                                 ' then turns a negative return into a small gain.
                                 iMaxLine = 100 - (.Play.ReturnYds + .YardLine)
                                 IRN("Punt In Own")
-                                sTemp3 = fRand(100)
+                                sTemp3 = fRand(100, 1)
                                 If sTemp3 <= iMaxLine Then
                                     mSpecialReturn = True
                                     bpob = False
@@ -1250,7 +1250,7 @@ End Sub
                 ' needs a 1-in-25 draw, so bMuff 20 muffs about 0.8% of catches.
                 bMuff = fRoundMe0(.Teams(.Poss).Ratings.OffFumb + .Teams(1 - .Poss).Ratings.DefFumb + .Weather(eWTR.Fumbles, 0))
                 IRN("Muff")
-                If fRand(100) <= bMuff Then
+                If fRand(100, 1) <= bMuff Then
                     bMuffOK = True
                 End If
 
@@ -1266,14 +1266,14 @@ End Sub
                     iPRLowRoll = glTeamDB(.Teams(.Poss).ID).PuntRedDef
                     'Rnd stats are 1% prob = .01
                     If glTeamDB(.Teams(.Poss).ID).Name = "Appalachian St" Then .Poss = .Poss
-                    If fRand(100) <= iPRLowRoll Then fc = True
+                    If fRand(100, 1) <= iPRLowRoll Then fc = True
                 End If
             End If
 
             If ((.Dice(2) >= sTemp Or mFC = True) And lFC = False) Or fc = True Then
                     ShowComm("Punt\Punt", "Fair Catch")
                     IRN("Actual Muff")
-                    If fRand(25) = 1 And bMuffOK = True Then
+                    If fRand(25, 1) = 1 And bMuffOK = True Then
                         ShowComm("Punt\Punt", "Muff")
                         glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID
                         .Play.NoShowFumble = True
@@ -1293,7 +1293,7 @@ End Sub
                     IRN("Return Catch Muff")
                     ' A muffed run-back zeroes the return and sets bR1, so the fumble call below
                     ' always runs.
-                    If fRand(25) = 1 And bMuffOK = True Then
+                    If fRand(25, 1) = 1 And bMuffOK = True Then
                         ShowComm("Punt\Punt", "Return Catch Muff")
                         .Play.NoShowFumble = True
                         bR1 = True
@@ -1460,7 +1460,7 @@ End Sub
 
                     If mSpecialReturn = True And .Play.ReturnYds < 0 Then
                         IRN("PR-SpecialReturn")
-                        .Play.ReturnYds = fRand(2)
+                        .Play.ReturnYds = fRand(2, 1)
                     End If
                     If mPossOB = True Then
                         If .Teams(1 - .Poss).ID <= glSeasonOpt.FreeTeams Then
@@ -1473,7 +1473,7 @@ End Sub
                     If .YardLine + .Play.ReturnYds < 1 Then .Play.ReturnYds = 0 - .YardLine
                     If .Play.ReturnYds = 100 - .YardLine And bTD = False Then
                         IRN("PR-TDFalse")
-                        .Play.ReturnYds -= fRand(15)
+                        .Play.ReturnYds -= fRand(15, 1)
                     End If
 
                     ' Return penalties come only on Dice(2) of 1 with a positive return from the
@@ -1524,7 +1524,7 @@ End Sub
                     End If
                     'For comm
                     IRN("ReturnSide-PR")
-                    If fRand(2) = 1 Then .Play.ReturnSide = -1
+                    If fRand(2, 1) = 1 Then .Play.ReturnSide = -1
 
                     If .UP = -5 Then
                         CommPuntReturn(Trim(.Players(.Poss).Players(.Play.Player).sName))
@@ -1572,7 +1572,7 @@ End Sub
 
                                 'DummyFumbleNo
                                 IRN("PR-DummyFumble")
-                                If fRand(glOptions.DummyFumbleNo) = 1 Then
+                                If fRand(glOptions.DummyFumbleNo, 1) = 1 Then
                                     glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID
                                     DummyFumbleNo()
                                 Else

@@ -58,12 +58,12 @@ Module Engine_Run_EA
                 If sEARPlus = 1 Then
                     Call IRN("EARPlus")
                     ' A lower number is the better column, so PLUS moves the rating down by one.
-                    If fRand(2) = 1 Then sEARRat -= 1 : glGlobal.DiceLines(1) = glGlobal.DiceLines(1) & " PLUS" 'EARRat
+                    If fRand(2, 1) = 1 Then sEARRat -= 1 : glGlobal.DiceLines(1) = glGlobal.DiceLines(1) & " PLUS" 'EARRat
                 End If
 
                 If sEARPlus = -1 Then
                     Call IRN("EARPlus1")
-                    If fRand(2) = 1 Then
+                    If fRand(2, 1) = 1 Then
                         sEARRat += 1
                         ' Pushing past E makes the rating F: it stays 5 for lookup and bOrRat adds
                         ' two lines below.
@@ -239,17 +239,17 @@ Module Engine_Run_EA
                 If .WeatherR(.Poss) > 0 And .Play.ReturnYds > 0 Then
                     Call IRN("EARSlip")
 
-                    If fRand(1000) <= .WeatherR(.Poss) Then
+                    If fRand(1000, 1) <= .WeatherR(.Poss) Then
                         sQuick = Int(.Play.ReturnYds / 2)
 
                         Call IRN("EARSlip1")
 
-                        sQuick = fRand(sQuick + 5) - 5
+                        sQuick = fRand(sQuick + 5, 1) - 5
 
                         ' A slip never leaves exactly zero yards, and a result above 20 is
                         ' replaced with 17 plus a small random amount.
                         If sQuick = 0 Then sQuick = -1
-                        If sQuick > 20 Then Call IRN("EARSlip2") : sQuick = 17 + fRand(3)
+                        If sQuick > 20 Then Call IRN("EARSlip2") : sQuick = 17 + fRand(3, 1)
 
                         .Play.Weather_RushSlip = .Play.ReturnYds - sQuick
                         .Play.ReturnYds = sQuick
@@ -316,7 +316,7 @@ Module Engine_Run_EA
                     If Not .Play.TD And Not .Play.SAF And Not .Play.NeedXP And Not .Play.OB And bDelayPen Then
                         Call IRN("EAR-Dummy Fumble")
 
-                        If fRand(glOptions.DummyFumbleNo) = 1 Then
+                        If fRand(glOptions.DummyFumbleNo, 1) = 1 Then
                             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID
 
                             DummyFumbleNo()
@@ -340,10 +340,10 @@ Module Engine_Run_EA
                                 If glGA(glGlobal.RTSGame).GAPBP(.PBPNo).InjuryType = 0 Then
                                     Call IRN("Run Inj?")
 
-                                    If fRand(glOptions.NotInjured) = 1 Then
+                                    If fRand(glOptions.NotInjured, 1) = 1 Then
                                         Call IRN("Run Inj2?")
 
-                                        If fTOInj() And fRand(glOptions.TONotInj) <> 1 Then
+                                        If fTOInj() And fRand(glOptions.TONotInj, 1) <> 1 Then
                                             WRInjury()
                                         Else
                                             Comm_Show.ShowComm("UP\Injury", "NotInjWR")

@@ -267,7 +267,7 @@ Module Engine_Run_QBStuff
                 If Not .Play.TD And Not .Play.SAF And Not .Play.NeedXP And Not .Play.OB And bScreen Then
                     Call IRN("Sneak-Dummy Fumble")
 
-                    If fRand(glOptions.DummyFumbleNo) = 1 Then
+                    If fRand(glOptions.DummyFumbleNo, 1) = 1 Then
                         glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.QB(.Poss)).UID
 
                         DummyFumbleNo()

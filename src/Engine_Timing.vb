@@ -1062,4 +1062,23 @@ Module Engine_Timing
         End With
     End Sub
 
+    ''' <summary>
+    ''' Brings the clock and timeouts up to date after a timeout, spike or kickoff penalty: the
+    ''' snapshot the internet update page prints, as UpdateSnapshot_Snap sets it at the snap, and the
+    ''' scoreboard of a game on screen (DisplayScoreboard draws nothing in autoplay).
+    ''' </summary>
+    Sub UpdateTime()
+        With glGame(glGlobal.RTSGame)
+            glLUD.Timeout(0) = .TimeOuts(0)
+            glLUD.Timeout(1) = .TimeOuts(1)
+            glLUD.TimeString = fGetTime() & " - "
+            If glGA(glGlobal.RTSGame).Quarter = 5 Then
+                glLUD.TimeString &= "OT"
+            Else
+                glLUD.TimeString &= fGetTH(glGA(glGlobal.RTSGame).Quarter)
+            End If
+            If .AutoPlay = False Or .Viewing = True Then Game_ToGame.DisplayScoreboard(True)
+        End With
+    End Sub
+
 End Module

@@ -238,4 +238,39 @@ Module Engine_Weather
 
     End Function
 
+    ''' <summary>
+    ''' Marks the ground a play crossed in the rain: a mud patch where it started and one where it
+    ''' ended, sYL and sYL + sYds in the yards of side sT. Patches are kept in the game's Mud list as
+    ''' fractions of the field, across from the left end and down from the top, so they stay put
+    ''' when the teams change ends or the window is resized; the whole list is then drawn on
+    ''' cnv_mud for a game on screen, each patch taking one of the three mud pictures in turn.
+    ''' </summary>
+    Sub SetMud(ByVal sYL As Integer, ByVal sYds As Integer, ByVal sT As Integer)
+        With glGame(glGlobal.RTSGame)
+            For Each iYL As Integer In New Integer() {sYL, sYL + sYds}
+                If iYL < 0 Then iYL = 0
+                If iYL > 100 Then iYL = 100
+                ' The same mapping as the formation markers: the 10 yards of end zone are 1/12 of
+                ' the canvas, and a side not playing left runs the other way.
+                Dim x As Double = 0.08333 + iYL / 120
+                If .Left(sT) = False Then x = 1 - x
+                .Mud.Add(New Point(x, (30 + fRand(40)) / 100))
+            Next
+
+            If .AutoPlay = True And .Viewing = False Then Exit Sub
+            Dim w As Double = glSeasonW.cnv_field.ActualWidth / 24
+            glSeasonW.cnv_mud.Children.Clear()
+            For i As Integer = 0 To .Mud.Count - 1
+                Dim img As New Image
+                img.Source = glGlobal.Mud(i Mod 3)
+                img.Width = w
+                img.Stretch = Stretch.Uniform
+                img.IsHitTestVisible = False
+                Canvas.SetLeft(img, .Mud(i).X * glSeasonW.cnv_field.ActualWidth - w / 2)
+                Canvas.SetTop(img, .Mud(i).Y * glSeasonW.cnv_field.ActualHeight - w / 2)
+                glSeasonW.cnv_mud.Children.Add(img)
+            Next
+        End With
+    End Sub
+
 End Module

@@ -93,7 +93,7 @@ Module File_Load_Save
     ''' same files to the same paths. The file list before the first bLoad split is shared by both
     ''' directions, so a new season file added there is loaded and saved symmetrically.
     ''' </summary>
-    Public Sub LoadSaveSeason(ByVal bLoad As Boolean, Optional bDraft As Boolean = False)
+    Public Sub LoadSaveSeason(Optional ByVal bLoad As Boolean = False, Optional bDraft As Boolean = False)
         Dim sDir As String = glUserPath & fSeasonDir() & "\" & glGlobal.Year
         Dim sMsg As String = ""
 

@@ -1,7 +1,7 @@
 Imports System.Windows.Controls
 Imports WPF = System.Windows
 Module Game_ToGame
-    Public Sub ClearPCGrid(ByVal bOther As Boolean)
+    Public Sub ClearPCGrid(Optional ByVal bOther As Boolean = False)
         If bOther Then
             With glSeasonW.g_OtherStuff
                 ' Rows and columns are cleared along with the children, so the next layout starts

@@ -622,7 +622,7 @@ Friend Module Legacy_Load
                     TeamName = Teamcount
                     t = TeamName
                     If t >= 1 AndAlso t <= glTeamDB.Count - 1 Then
-                        TorvemexMessage("Stadium Issue", "Problem importing " & glTeamDB(Teamcount).AKA & " Stadium", _
+                        RooMessage("Stadium Issue", "Problem importing " & glTeamDB(Teamcount).AKA & " Stadium", _
                                     "You need to ensure this team has a stadium in V9 and then re-convert", 2, False)
                     Else
                         If t >= glTeamDB.Count AndAlso t <= glTeamDB.Count - 1 + glScheduleDB.Count - 1 Then
@@ -1307,7 +1307,7 @@ Friend Module Legacy_Load
     ''' Finds the glPlayersDB entry for defender DefID, sets its CrossDef to DefID and returns its
     ''' index, or 0 if none matches. Only the first match is linked.
     ''' </summary>
-    Public Function CrossSkill(ByVal DefID As Integer, ByVal bDraft As Boolean)
+    Public Function CrossSkill(ByVal DefID As Integer, Optional ByVal bDraft As Boolean = False)
         Dim p As Int16
 
         p = 0
@@ -1518,7 +1518,7 @@ Friend Module Legacy_Load
                 Catch
                     ' Any read error, such as a truncated file, shows this message and moves on to
                     ' the next team. Values read before the error stay.
-                    TorvemexMessage("REAL STATS ERROR", "Error Importing " & glTeamDB(tm).AKA, "", 2, False)
+                    RooMessage("REAL STATS ERROR", "Error Importing " & glTeamDB(tm).AKA, "", 2, False)
                 End Try
                 DB.Close()
                 fs.Close()

@@ -23,9 +23,9 @@ Module Library_AllProjects
 
     End Sub
 
-    Public Function fRand(uiR As UInt32, iInternet As Integer) As UInt32
+    Public Function fRand(uiR As UInt32, Optional iInternet As Integer = 0) As UInt32
         'returns a random number between 1 and uiR
-        'iInternet = 0 means do not consider internet and games (for generating random names for example)
+        'iInternet = 0 (the default) means do not consider internet and games (for generating random names for example)
         'iInternet = 1 means check games and internet
         'if not connected over internet or game option is set to not use randoms then treat as above 
         'if connecected then use the server's random list
@@ -244,7 +244,7 @@ Module Library_AllProjects
         End If 'file exists
 
     End Sub
-    Public Sub LSBinary(ByRef Obj As Object, sFile As String, bLoad As Boolean)
+    Public Sub LSBinary(ByRef Obj As Object, sFile As String, Optional bLoad As Boolean = False)
         'calls sub to load or save and binary structure
         If bLoad Then
             DeSerializeBinary(Obj, sFile)
@@ -254,7 +254,7 @@ Module Library_AllProjects
         End If
 
     End Sub
-    Public Sub RoundMe(ByRef sVal As Single, sDP As Integer)
+    Public Sub RoundMe(ByRef sVal As Single, Optional sDP As Integer = 0)
         If sVal > 0 Then
             sVal = CSng(Math.Round(sVal, sDP))
         Else
@@ -527,7 +527,7 @@ Module Library_AllProjects
 
     End Sub
 
-    Public Function GetFontSize(iSize As Integer, Optional bPBP As Boolean = False)
+    Public Function GetFontSize(Optional iSize As Integer = 16, Optional bPBP As Boolean = False)
         'returns the font size to set the global text to depending on the setup of the screen
         Dim iTText As Integer = iSize
         With glSeasonW
@@ -592,7 +592,7 @@ Module Library_AllProjects
         Return CByte(Int(Value / 256 / 256) Mod 256)
 
     End Function
-    Public Sub AddGridImage(g As System.Windows.Controls.Grid, Pic As String, iRow As Integer, iCol As Integer, iRowspan As Integer, iColSpan As Integer, Optional iMaxHeight As Integer = 0, Optional iHeight As Integer = 0)
+    Public Sub AddGridImage(g As System.Windows.Controls.Grid, Pic As String, Optional iRow As Integer = 0, Optional iCol As Integer = 0, Optional iRowspan As Integer = 1, Optional iColSpan As Integer = 1, Optional iMaxHeight As Integer = 0, Optional iHeight As Integer = 0)
         'the image to be used
         Dim bi As New System.Windows.Controls.Image
         Try

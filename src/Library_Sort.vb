@@ -185,7 +185,7 @@ Module Library_Sort
         glCoachSortNo(UBound(glCoachSortNo)) = sNo
         glCoachSortCrit(UBound(glCoachSortCrit)) = sCrit
     End Sub
-    Public Sub AddSort(ByVal sNo As Integer, ByVal sCrit As Single, ByVal bQual As Boolean)
+    Public Sub AddSort(ByVal sNo As Integer, ByVal sCrit As Single, Optional ByVal bQual As Boolean = False)
         ReDim Preserve glSortNo(UBound(glSortNo) + 1)
         ReDim Preserve glSortCrit(UBound(glSortCrit) + 1)
         ReDim Preserve glSortQual(UBound(glSortQual) + 1)
@@ -201,7 +201,7 @@ Module Library_Sort
         glEncHighSortNo(UBound(glEncHighSortNo)) = sNo
         glEncHighSortCrit(UBound(glEncHighSortCrit)) = sCrit
     End Sub
-    Public Sub AddEncSort(ByVal sNo As Integer, ByVal sCrit As Double, ByVal bQual As Boolean)
+    Public Sub AddEncSort(ByVal sNo As Integer, ByVal sCrit As Double, Optional ByVal bQual As Boolean = False)
         ReDim Preserve glEncStatSortNo(UBound(glEncStatSortNo) + 1)
         ReDim Preserve glEncStatSortCrit(UBound(glEncStatSortCrit) + 1)
         ReDim Preserve glEncStatSortQual(UBound(glEncStatSortQual) + 1)
@@ -299,7 +299,7 @@ Module Library_Sort
         ReDim glSortTeamCrit(0)
         ReDim glSortTeamQual(0)
     End Sub
-    Public Sub AddTeamSort(ByVal sNo As Integer, ByVal sCrit As Single, ByVal bQual As Boolean)
+    Public Sub AddTeamSort(ByVal sNo As Integer, ByVal sCrit As Single, Optional ByVal bQual As Boolean = False)
         ReDim Preserve glSortTeamNo(UBound(glSortTeamNo) + 1)
         ReDim Preserve glSortTeamCrit(UBound(glSortTeamCrit) + 1)
         ReDim Preserve glSortTeamQual(UBound(glSortTeamQual) + 1)

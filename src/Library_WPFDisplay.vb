@@ -89,7 +89,7 @@ Module Library_WPFDisplay
 
     End Function
 
-    Public Sub AddGridRow(ByVal g As Controls.Grid, ByVal iHeight As Integer)
+    Public Sub AddGridRow(ByVal g As Controls.Grid, Optional ByVal iHeight As Integer = 0)
 
         ' A new RowDefinition defaults to 1* height, so with iHeight 0 the row shares the leftover
         ' space instead of sizing to its content.
@@ -99,7 +99,7 @@ Module Library_WPFDisplay
         End If
     End Sub
 
-    Public Sub AddBorderTB(ByVal b As Controls.Border, ByVal Text As String, ByVal brush As Media.Brush, ByVal note As String, Optional ByVal size As Integer = 16, Optional ByVal Tag As String = "", Optional ByVal Tip As String = "", Optional ByVal Link As Integer = 0, Optional ByVal RowH As Single = 0, Optional ByVal iMinW As Integer = 0)
+    Public Sub AddBorderTB(ByVal b As Controls.Border, ByVal Text As String, ByVal brush As Media.Brush, Optional ByVal note As String = "", Optional ByVal size As Integer = 16, Optional ByVal Tag As String = "", Optional ByVal Tip As String = "", Optional ByVal Link As Integer = 0, Optional ByVal RowH As Single = 0, Optional ByVal iMinW As Integer = 0)
         Dim tb As New Controls.TextBlock
         If iMinW > 0 Then
             tb.MinWidth = iMinW
@@ -175,7 +175,7 @@ Module Library_WPFDisplay
 
     End Sub
 
-    Public Sub AddGridTB(ByVal g As Controls.Grid, ByVal Text As String, ByVal brush As Media.Brush, ByVal row As Integer, ByVal col As Integer, ByVal note As String, Optional ByVal size As Integer = 16, Optional ByVal RowSpan As Integer = 1, Optional ByVal ColSpan As Integer = 1, Optional ByVal Tag As String = "", Optional ByVal Tip As String = "", Optional ByVal Link As Integer = 0, Optional ByVal RowH As Single = 0, Optional ByVal Width As Single = 0)
+    Public Sub AddGridTB(ByVal g As Controls.Grid, ByVal Text As String, ByVal brush As Media.Brush, ByVal row As Integer, Optional ByVal col As Integer = 0, Optional ByVal note As String = "", Optional ByVal size As Integer = 16, Optional ByVal RowSpan As Integer = 1, Optional ByVal ColSpan As Integer = 1, Optional ByVal Tag As String = "", Optional ByVal Tip As String = "", Optional ByVal Link As Integer = 0, Optional ByVal RowH As Single = 0, Optional ByVal Width As Single = 0)
 
         Dim iSymbol(4) As Integer
 
@@ -571,7 +571,7 @@ Module Library_WPFDisplay
         If bTop Then l.VerticalAlignment = VerticalAlignment.Top
     End Sub
 
-    Public Sub SetGrid(ByVal g As Controls.Grid, ByVal iRow As Integer, ByVal iCol As Integer, ByVal Height As Single, ByVal sWidth As String)
+    Public Sub SetGrid(ByVal g As Controls.Grid, ByVal iRow As Integer, ByVal iCol As Integer, Optional ByVal Height As Single = 0, Optional ByVal sWidth As String = "")
         Dim I As Integer
         Dim nRow As Controls.RowDefinition
         Dim nCol As Controls.ColumnDefinition
@@ -593,7 +593,8 @@ Module Library_WPFDisplay
             nCol = New Controls.ColumnDefinition
             ' Each column takes one character of sWidth as its star weight, so "2113" gives 2*,
             ' 1*, 1*, 3*. Only single digits work. A missing or non-digit character gives Val 0,
-            ' which means a zero-width column.
+            ' which means a zero-width column. Leaving sWidth out gives every column 1*.
+            If sWidth = "" Then sWidth = StrDup(iCol, "1")
             nCol.Width = New Windows.GridLength(Val(Mid(sWidth, I, 1)), Windows.GridUnitType.Star)
             g.ColumnDefinitions.Add(nCol)
         Next

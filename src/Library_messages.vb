@@ -9,6 +9,16 @@ Imports System.Windows.Media
 Module Library_messages
     Dim msg As New w_message
 
+    ''' <summary>
+    ''' Names for RooMessage: dialogue* are its Type values, result* the MessageReturn a button
+    ''' leaves.
+    ''' </summary>
+    Public Enum message
+        dialogueOK = 2
+        dialogueyesno = 4
+        resultno = 2
+    End Enum
+
     Public Sub DimScreen()
         'Dim the screen'
         glSeasonW.Opacity = 0.2
@@ -22,7 +32,7 @@ Module Library_messages
     ''' Msg_Click stores in MessageReturn: 1 OK/Cancel (1,2), 2 OK (1), 3 Rename/Continue/Cancel
     ''' (3,1,2), 4 Yes/No (1,2), 5 Road/Home (1,2). Any other Type adds no buttons.
     ''' </summary>
-    Public Sub RooMessage(ByVal Title As String, ByVal m1 As String, ByVal m2 As String, ByVal Type As Integer, ByVal bDim As Boolean)
+    Public Sub RooMessage(ByVal Title As String, ByVal m1 As String, Optional ByVal m2 As String = "", Optional ByVal Type As Integer = 2, Optional ByVal bDim As Boolean = True)
         msg = New w_message
         With msg
             Dim gr As New Grid

@@ -32,7 +32,7 @@ Module Play_Next
     ''' Returns 1 when the roster check fails, otherwise 0, including when the scheduled game is a
     ''' bye.
     ''' </summary>
-    Public Function fPlayNext(ByVal bSave As Boolean, ByVal bAuto As Boolean) As Integer
+    Public Function fPlayNext(Optional ByVal bSave As Boolean = False, Optional ByVal bAuto As Boolean = False) As Integer
         fPlayNext = 0
         ' A team id of 0 on either side marks a bye, so nothing is played.
         If glScheduleDB(glSeasonOpt.NextGame).t(0) = 0 Or glScheduleDB(glSeasonOpt.NextGame).t(1) = 0 Then

@@ -10,6 +10,14 @@ Imports Un4seen.Bass
 Module Sound_Sound
 
     ''' <summary>
+    ''' glGame.Instance(i) and the like reach item i, as glGame(i) does everywhere else.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Function Instance(Of T)(ByVal col As System.Collections.ObjectModel.Collection(Of T), ByVal i As Integer) As T
+        Return col(i)
+    End Function
+
+    ''' <summary>
     ''' Plays one effect chosen by code. Nothing plays unless sound is initialized and both the
     ''' general and scrimmage options are on. For crowd codes, team 0/1 possession and the
     ''' neutral-site flag decide between cheer and boo.
@@ -576,11 +584,17 @@ Module Sound_Sound
             End If
             glGlobal.CommercialChannel = False
         End If
+        glGlobal.CommercialPlaying = False
 
     End Sub
 
+    ''' <summary>
+    ''' At the snap after a commercial the crowd loop that it stopped starts again, if the user has
+    ''' it on, and a commercial that has played to its end is over.
+    ''' </summary>
     Public Sub ResumeBackGround()
-
+        If glUserOpt.SATGame_Loop Then StartGameLoop()
+        If Bass.BASS_ChannelIsActive(glGlobal.CommercialChannel) = BASSActive.BASS_ACTIVE_STOPPED Then StopCommercial()
     End Sub
 
     ''' <summary>

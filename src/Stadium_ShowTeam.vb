@@ -1010,7 +1010,7 @@ Module Stadium_ShowTeam
                                             ElseIf iMorePct > glOptions.Rest_Pct - 5 Then
                                                 bp = New SolidColorBrush(glSkin.Yellow)
                                                 bBack = True
-                                                If iT2 > .RestBase Then
+                                                If iT2 > glGame(glGlobal.RTSGame).RestBase Then
                                                     bp = New SolidColorBrush(glSkin.Red)
                                                 ElseIf iMorePct > glOptions.Rest_Pct Then
                                                     bp = New SolidColorBrush(glSkin.Orange)
@@ -1636,7 +1636,7 @@ Module Stadium_ShowTeam
                                         If iMorePct > glOptions.Rest_Pct - 5 Then
                                             bp = New SolidColorBrush(glSkin.Yellow)
                                             bBack = True
-                                            If iT2 > .RestBase Then
+                                            If iT2 > glGame(glGlobal.RTSGame).RestBase Then
                                                 bp = New SolidColorBrush(glSkin.Red)
                                             Else
                                                 If iMorePct > glOptions.Rest_Pct Then
@@ -1832,7 +1832,7 @@ Module Stadium_ShowTeam
                                         ' Some ranges are never drawn. The long one is hidden when
                                         ' fatigued or inside the 25 (YardLine above 75), and
                                         ' medium-long is hidden inside the 10 (above 89).
-                                        If Not (bFatigue = True And i4 = 5) And Not (i4 = 5 And .YardLine > 75) And Not (i4 = 4 And .YardLine > 89) Then
+                                        If Not (bFatigue = True And i4 = 5) And Not (i4 = 5 And glGame(glGlobal.RTSGame).YardLine > 75) And Not (i4 = 4 And glGame(glGlobal.RTSGame).YardLine > 89) Then
                                             ' Range i4 is drawn only if Yds(0) or Yds(1) exceeds
                                             ' i4 - 1. For example, Yds 3 shows i4 1 to 3, which
                                             ' are the S, MS and M columns, and leaves ML and L

@@ -176,7 +176,7 @@ Module Test_CombineSeasons
                 Next j
 
                 ' The message does not stop the load; the game stays in the list.
-                If .t(0) = 0 Or .t(1) = 0 Then TorvemexMessage("Schedule Issue", "Problem with Schedule #" & Format(glScheduleDB.Count - 1, ""), "", 2, False)
+                If .t(0) = 0 Or .t(1) = 0 Then RooMessage("Schedule Issue", "Problem with Schedule #" & Format(glScheduleDB.Count - 1, ""), "", 2, False)
                 ' A zero Stadium takes the stadium of the team in column 5.
                 If .Stadium = 0 Then .Stadium = glTeamDB(.t(1)).Stadium
 

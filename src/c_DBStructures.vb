@@ -496,6 +496,7 @@ Public Class c_Globals
     Public PuntStk As StackPanel = New StackPanel
     Public HelpScreen As Integer = 0
     Public Trading As Boolean = False
+    Public GoodGame As Boolean = True 'False once fPlayNext finds a roster too short to play
     Public TeamHTML As Boolean
     Public ConfFilter As Integer
     Public PCNameS As String

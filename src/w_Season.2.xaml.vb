@@ -250,32 +250,10 @@ Partial Public Class w_Season
     End Sub
 
 
-    Private Sub mainscreenmenu_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-
-    End Sub
-
-    Private Sub bdrteamsummary_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
 
-    End Sub
 
-    Private Sub bdrPlayerStats_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
-    End Sub
-
-    Private Sub bdrweb_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-
-    End Sub
-
-    Private Sub bdroptions_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-        ' Marking the event handled stops the click from bubbling to parent elements.
-        e.Handled = True
-        Dim varType As Integer
-        ' The clicked element's Tag carries the number of the options screen to open.
-        varType = Val(CType(e.Source, FrameworkElement).Tag)
-        ShowOptionsScreen(varType, False)
-
-    End Sub
 
     Private Sub cmbTTeam_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
         ' Tag holds the team numbers for every entry, three characters each, so entry k is read
@@ -305,39 +283,27 @@ Partial Public Class w_Season
         DisplayEncCoachScreen(glGlobal.CoachMenu)
     End Sub
 
+    ''' <summary>
+    ''' Column-header clicks of the report grids (the ColumnHeader styles in w_Season.xaml). The
+    ''' sorting stands in Application.xaml.vb, which also covers team, real-stats and draft cases.
+    ''' </summary>
     Public Sub dg_Stats_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        ' The column's display position selects the sort code from the current report's
-        ' definition, and the report is rebuilt in that order.
-        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
-        glReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
-        GetReport()
-        ShowMainReport()
+        CType(Application.Current, Application).dg_Stats_HeaderClicked(sender, e)
     End Sub
 
     Public Sub dg_EncStandings_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
-        glReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
-        Mouse.OverrideCursor = Cursors.Wait
-        DisplayEncStandings()
-        Mouse.OverrideCursor = Nothing
+        CType(Application.Current, Application).dg_EncStandings_HeaderClicked(sender, e)
     End Sub
+
     Public Sub dg_EncCoaches_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
-        glReport.Sort = glRepCoach(glReportCoach.ID).ColSort(column.DisplayIndex)
-        Mouse.OverrideCursor = Cursors.Wait
-        DisplayEncCoaches()
-        Mouse.OverrideCursor = Nothing
+        CType(Application.Current, Application).dg_EncCoach_HeaderClicked(sender, e)
     End Sub
 
     Public Sub dg_EncStats_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
-        glEncReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
-        GetEncReport()
-        ShowMainEncReport()
+        CType(Application.Current, Application).dg_EncStats_HeaderClicked(sender, e)
     End Sub
 
     Private Sub EncStatsGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-        e.Handled = True
         Dim parent As System.Windows.DependencyObject
         ' Right clicks never open a detail view.
         If e.RightButton = MouseButtonState.Pressed Then Exit Sub
@@ -348,6 +314,8 @@ Partial Public Class w_Season
             parent = VisualTreeHelper.GetParent(parent)
         End While
         If parent Is Nothing Or Not TypeOf parent Is DataGridCell Then Exit Sub
+        ' Marked handled only once a cell is hit, so header clicks and the scroll bar still work.
+        e.Handled = True
 
         Dim cell As DataGridCell = New DataGridCell()
         cell = parent
@@ -388,7 +356,6 @@ Partial Public Class w_Season
 
     Private Sub StatsGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
-        e.Handled = True
         Dim parent As System.Windows.DependencyObject
         If e.RightButton = MouseButtonState.Pressed Then Exit Sub
         parent = e.OriginalSource
@@ -396,6 +363,8 @@ Partial Public Class w_Season
             parent = VisualTreeHelper.GetParent(parent)
         End While
         If parent Is Nothing Or Not TypeOf parent Is DataGridCell Then Exit Sub
+        ' Marked handled only once a cell is hit, so header clicks and the scroll bar still work.
+        e.Handled = True
 
         Dim cell As DataGridCell = New DataGridCell()
         cell = parent
@@ -422,8 +391,6 @@ Partial Public Class w_Season
 
     End Sub
 
-    Private Sub bdroptionsexit_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
-    End Sub
 
     Private Sub w_Season_ContentRendered(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ContentRendered
 
@@ -456,18 +423,33 @@ Partial Public Class w_Season
         mResized = True
     End Sub
 
+    ''' <summary>
+    ''' Restores the window size and place saved in the user options, or records them when none
+    ''' were saved yet (see ChangeSize).
+    ''' </summary>
+    Private Sub Window_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+        ChangeSize(Me, False)
+    End Sub
+
+    ''' <summary>
+    ''' Commentary, scores and AI panels grow at the bottom. When new lines arrive while the newest
+    ''' line was in view, the viewer follows them down; a viewer scrolled back by the user stays put.
+    ''' </summary>
+    Private Sub sv_comm_ScrollChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.ScrollChangedEventArgs)
+        If e.ExtentHeightChange <= 0 Then Exit Sub
+        If e.VerticalOffset + e.ViewportHeight >= e.ExtentHeight - e.ExtentHeightChange - 1 Then
+            CType(sender, ScrollViewer).ScrollToBottom()
+        End If
+    End Sub
+
     Private Sub Window_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
         Call ActualKeyDown(sender, e)
     End Sub
 
 
-    Public Sub dg_Draft_HeaderClicked(ByVal sender As Object, ByVal e As RoutedEventArgs)
-        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
-    End Sub
 
     Private Sub EncStandGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
-        e.Handled = True
         Dim parent As System.Windows.DependencyObject
         If e.RightButton = MouseButtonState.Pressed Then Exit Sub
         parent = e.OriginalSource
@@ -475,6 +457,8 @@ Partial Public Class w_Season
             parent = VisualTreeHelper.GetParent(parent)
         End While
         If parent Is Nothing Or Not TypeOf parent Is DataGridCell Then Exit Sub
+        ' Marked handled only once a cell is hit, so header clicks and the scroll bar still work.
+        e.Handled = True
 
         Dim cell As DataGridCell = New DataGridCell()
         cell = parent
@@ -500,7 +484,6 @@ Partial Public Class w_Season
 
     Private Sub EncCoachesGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
-        e.Handled = True
         Dim parent As System.Windows.DependencyObject
         If e.RightButton = MouseButtonState.Pressed Then Exit Sub
         parent = e.OriginalSource
@@ -508,6 +491,8 @@ Partial Public Class w_Season
             parent = VisualTreeHelper.GetParent(parent)
         End While
         If parent Is Nothing Or Not TypeOf parent Is DataGridCell Then Exit Sub
+        ' Marked handled only once a cell is hit, so header clicks and the scroll bar still work.
+        e.Handled = True
 
         Dim cell As DataGridCell = New DataGridCell()
         cell = parent
@@ -533,7 +518,6 @@ Partial Public Class w_Season
 
     Private Sub DraftGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
-        e.Handled = True
         ' Clicks are ignored while an AI team is on the clock. Only a human team's pick is taken
         ' from the grid.
         If glDraft.Teams(glDraft.Order(glDraft.Pick)).AI = True Then Exit Sub
@@ -545,6 +529,8 @@ Partial Public Class w_Season
             parent = VisualTreeHelper.GetParent(parent)
         End While
         If parent Is Nothing Or Not TypeOf parent Is DataGridCell Then Exit Sub
+        ' Marked handled only once a cell is hit, so header clicks and the scroll bar still work.
+        e.Handled = True
 
         Dim cell As DataGridCell = New DataGridCell()
         cell = parent
