@@ -54,4 +54,11 @@ Module Animation_Setup
             Next
         Next
     End Sub
+
+    ''' <summary>
+    ''' Takes the markers SetUpAnimation added (tagged "Anim") off the field.
+    ''' </summary>
+    Public Sub ClearFieldAnimation()
+        ClearCanvasTag(glSeasonW.cnv_field, "Anim")
+    End Sub
 End Module

@@ -1440,6 +1440,45 @@ Partial Module Display_BoxScore
 	''' <summary>
 	''' Player i goes on row iRow + i; two spacer rows are added after the list.
 	''' </summary>
+	''' <summary>
+	''' One stat block for team iT on the last row of g: the header, then every player of the team
+	''' whose qualifying value is above 0, highest first. iQual is a GAStats column, or -9 for
+	''' kicking (points and attempts) and -11 for tackles, assists and sacks together. iSort is the
+	''' column to rank on, 0 meaning the qualifying value.
+	''' </summary>
+	Sub ShowIndStats(g As Grid, iT As Int32, Header As String, iQual As Int32, Stats As String, iSort As Int32)
+		Dim iNOP(1) As Int32
+		Dim n As Int32 = glGA(glGlobal.RTSGame).GAStats.Count
+		Dim iP(n, 1) As Int32, iStat(n, 1) As Int32
+		' Rows 0 and 1 of GAStats are the team totals, so players start at 2.
+		For counter As Int32 = 2 To n - 1
+			With glGA(glGlobal.RTSGame).GAStats(counter)
+				Dim t As Int32 = CInt(.Data(1))
+				If t = 0 Or t = 1 Then
+					Dim q As Single
+					Select Case iQual
+						Case -9 : q = GetKPts(counter) + .Data(36) + .Data(48)
+						Case -11 : q = .Data(28) + .Data(32) + .Data(24)
+						Case Else : q = .Data(iQual)
+					End Select
+					If q > 0 Then
+						iNOP(t) += 1
+						iP(iNOP(t), t) = counter
+						If iSort > 0 Then iStat(iNOP(t), t) = CInt(.Data(iSort)) Else iStat(iNOP(t), t) = CInt(q)
+					End If
+				End If
+			End With
+		Next
+		SortStats(iP, iStat, iNOP)
+		' The header takes the grid's last row; ShowIndBoxStats leaves a spacer and a fresh last row
+		' for the next block.
+		SetBoxStatHeader(g, Header)
+		Dim iRow As Int32 = g.RowDefinitions.Count - 1
+		For counter As Int32 = 1 To iNOP(iT)
+			AddGridRow(g, glSeasonW.ActualHeight / 40)
+		Next
+		ShowIndBoxStats(g, iT, iP, iNOP, Stats, iRow)
+	End Sub
 	Sub ShowIndBoxStats(g As Grid, iT As Int32, iP(,) As Int32, iNOP() As Int32, Stats As String, iRow As Int32)
 		'display all guys who had stats for this team, from QB on down
 		Dim f As Media.Brush = New SolidColorBrush(glSkin.Fore)

@@ -83,7 +83,7 @@ Module Display_Enc_CoachScreen
             If sImagefname <> "" Then
                 AddGridImage(.g_EncCoachScreen_Header, sImagefname, 0, 9, 2, 2)
                 ' Relies on AddGridImage appending the image as the header's last child.
-                .g_EncCoachScreen_Header.Children(.g_EncCoachScreen_Header.Children.Count - 1).Margin = New Windows.Thickness(0)
+                CType(.g_EncCoachScreen_Header.Children(.g_EncCoachScreen_Header.Children.Count - 1), FrameworkElement).Margin = New Windows.Thickness(0)
             End If
 
 

@@ -284,8 +284,8 @@ Module Display_Enc_Summary
         bdr.Background.Opacity = 0.6
         Dim grdMain As New Grid
         bdr.Child = grdMain
-        bdr.Margin = GetThickness(3)
-        bdr.Padding = GetThickness(5)
+        bdr.Margin = New Thickness(GetThickness(3))
+        bdr.Padding = New Thickness(GetThickness(5))
 
         ' The arrays are reset on every call and slot 0 stays unused. Titles are stored at 1 to
         ' iTotalConf.
@@ -439,8 +439,8 @@ Module Display_Enc_Summary
         bdr.Background.Opacity = 0.6
         Dim grdMain As New Grid
         bdr.Child = grdMain
-        bdr.Margin = GetThickness(3)
-        bdr.Padding = GetThickness(5)
+        bdr.Margin = New Thickness(GetThickness(3))
+        bdr.Padding = New Thickness(GetThickness(5))
 
         Dim sX() As String
         sX = Split(FindEncPlayerSummaryStats(iW, bYear), ":")
@@ -492,8 +492,8 @@ Module Display_Enc_Summary
         bdr.Background.Opacity = 0.6
         Dim grdMain As New Grid
         bdr.Child = grdMain
-        bdr.Margin = GetThickness(3)
-        bdr.Padding = GetThickness(5)
+        bdr.Margin = New Thickness(GetThickness(3))
+        bdr.Padding = New Thickness(GetThickness(5))
 
         Dim sX() As String
         sX = Split(FindCoachSummaryWins(bYear), ":")
@@ -543,7 +543,7 @@ Module Display_Enc_Summary
         Dim [sTop] As String = ""
         For ecPJ = 1 To glEncCoachStats.Count - 1
             With glEncCoachStats.Item(ecPJ)
-                If (.Year > 0 And .TID > 0 And .Opp = 0 And bYear = True) Or (.FID = 0 And .Year = 0 And .Opp = 0 And .TID = 0 And bYear = False) Then
+                If (.Year > 0 And .FID = 0 And .TID = 0 And .Opp = 0 And bYear = True) Or (.FID = 0 And .Year = 0 And .Opp = 0 And .TID = 0 And bYear = False) Then
                     ' Only 0 ranks by regular-season wins. Both 1 and 2 rank by playoff wins.
                     If glGlobal.EncSummaryShowing = 0 Then
                         If .Data(0) > iTop Then

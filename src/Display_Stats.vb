@@ -535,6 +535,60 @@ Module Display_Stats
         If Stats(45) > 0 Then Stats(56) = Stats(44) / Stats(45)
 
     End Sub
+    ''' <summary>
+    ''' Player report glReport.ID: glSortNo gets the glPStats rows of glReport.Filter (0 the season
+    ''' totals, a team number, or 200 + conference) sorted on glReport.Sort, through the same
+    ''' qualifying rules as the season summary.
+    ''' </summary>
+    Public Sub GetReport()
+        If glReport.Real Then
+            GetSSReport(glRepReal)
+        Else
+            GetSSReport(glRep)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Team offense report: glSortNo gets the teams of glReport.Filter, most first on
+    ''' glReport.Sort, or fewest first when bLow is set.
+    ''' </summary>
+    Public Sub GetReportTeamOff(ByVal bLow As Boolean)
+        GetReportTeam(True, bLow)
+    End Sub
+
+    ''' <summary>
+    ''' Team defense report: the stats are the opponents', so the fewest come first, or the most
+    ''' when bHigh is set.
+    ''' </summary>
+    Public Sub GetReportTeamDef(ByVal bHigh As Boolean)
+        GetReportTeam(False, Not bHigh)
+    End Sub
+
+    ''' <summary>
+    ''' A negative sort reads the team's real StatsO or StatsD, as the report columns do. The
+    ''' filter and the FreeTeams limit match GetRealTeamStats.
+    ''' </summary>
+    Private Sub GetReportTeam(ByVal bOff As Boolean, ByVal bLow As Boolean)
+        ClearSort()
+        For i As Integer = 1 To glTeamDB.Count - 1
+            If i <= glSeasonOpt.FreeTeams Or glSeasonOpt.FreeTeams = 0 Then
+                Dim bOK As Boolean = True
+                If glReport.Filter > 200 Then bOK = glTeamDB(i).Conf = glReport.Filter - 200
+                If glReport.Filter > 0 And glReport.Filter < 200 Then bOK = i = glReport.Filter
+                If bOK Then
+                    Dim v As Single
+                    If glReport.Sort < 0 Then
+                        If bOff Then v = glTeamDB(i).StatsO(-glReport.Sort) Else v = glTeamDB(i).StatsD(-glReport.Sort)
+                    Else
+                        If bOff Then v = glTStatsO(glReport.Sort, i) Else v = glTStatsD(glReport.Sort, i)
+                    End If
+                    If bLow Then v = -v
+                    AddSort(i, v)
+                End If
+            End If
+        Next
+        SortIt()
+    End Sub
     Public Sub ShowMainReport()
         'Finds what player to start and how many stats can fit on the screen.
         'Gets the sort level

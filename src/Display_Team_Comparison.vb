@@ -30,7 +30,7 @@ Module Display_Team_Comparison
         SetGrid(grid1, 2, (RowSplit - 19), glSeasonW.ActualHeight / RowSplit, "411111111111111111111111")
         grid1.Background = GetSkinBrushTBD()
         grid1.Background.Opacity = 0.6
-        grid1.Margin = GetThickness(4)
+        grid1.Margin = New Thickness(GetThickness(4))
         glSeasonW.dp_TeamStuff.Children.Add(grid1)
 
         Dim zLabel() As String = Split("********OFF*OFF*DEF*DEF***********", "*")

@@ -104,7 +104,7 @@ Module Draft_Finish
                 If defs > 0 Then glTeamDB(1).SAGSOS = CSng(Math.Round(SOS / defs, 2))
             End If
 
-            ExportTeam(1)
+            glGlobal.Team = 1 : Team_Export()
             'Delete Directory - otherwise, as a team game, it will add the latest position to teh database
             If IO.Directory.Exists(glUserPath & fGetSeasonDir() & "\" & glGlobal.Year) Then DeleteDirectory(glUserPath & fGetSeasonDir() & "\" & glGlobal.Year)
         Else

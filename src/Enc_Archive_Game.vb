@@ -414,4 +414,186 @@ Module Enc_Archive_Game
 
     End Sub
 
+    ''' <summary>
+    ''' Archives each player's line of the loaded box score: a game log entry, the 45 individual
+    ''' game records of his franchise and of the league (franchise 0), and the individual game
+    ''' highlights. Nothing is done when the box score in glGA(0) is not this game's.
+    ''' </summary>
+    Public Sub ArchiveEncGameInd(ByVal iSched As Integer, ByVal F1 As Integer, ByVal F2 As Integer, ByVal T1 As Integer, ByVal T2 As Integer, ByVal mYear As Integer, ByVal bPlayoff As Boolean, ByVal bChamp As Boolean)
+        If glGA.Count = 0 Then Exit Sub
+        If glGA(0).id <> iSched Or glGA(0).GAStats.Count < 3 Then Exit Sub
+        If Trim(glTeamDB(glGA(0).TeamID(0)).Name) <> Trim(glEncTeams(T1).Name) Then Exit Sub
+
+        For Each f As Integer In {0, F1, F2}
+            SizeEncIndRecords(glEncFranchises(f))
+        Next
+        Dim lHigh = glEncIndHigh
+        If bPlayoff Then lHigh = glEncIndHighPO
+        If bChamp Then lHigh = glEncIndHighChamp
+
+        For i As Integer = 2 To glGA(0).GAStats.Count - 1
+            Dim iUID As Integer = CInt(glGA(0).GAStats(i).Data(0))
+            Dim iSide As Integer = CInt(glGA(0).GAStats(i).Data(1))
+            If iUID < 1 Or iUID > glUIDDB.Count - 1 Or iSide < 0 Or iSide > 1 Then Continue For
+            Dim P As Integer = fGetEncPlayerByUID(iUID)
+            Dim T As Integer = If(iSide = 0, T1, T2), TOpp As Integer = If(iSide = 0, T2, T1)
+            Dim F As Integer = If(iSide = 0, F1, F2), FOpp As Integer = If(iSide = 0, F2, F1)
+
+            ' The game line with its rates worked out the way season totals are.
+            Dim d As New c_Stats1_COL(150)
+            For k As Integer = 0 To Math.Min(90, UBound(glGA(0).GAStats(i).Data))
+                d.Data(k) = glGA(0).GAStats(i).Data(k)
+            Next
+            AddStats(d, d, True)
+            Dim D1() As Single = d.Data
+
+            Dim gl As New c_EncGameLog
+            gl.gID = iSched
+            gl.Year = mYear
+            gl.Team = T
+            gl.StatS = fEncGameLogStats(D1)
+            If bPlayoff Or bChamp Then glEncPlayers(P).GameLogPO.Add(gl) Else glEncPlayers(P).GameLog.Add(gl)
+            If bChamp Then glEncPlayers(P).GameLogChamp.Add(gl)
+
+            ' Records 1 to 45 in the order the record screens list them. Rates need a few
+            ' attempts behind them.
+            Dim v(45) As Single
+            Dim sR() As String = Split("091*002*003*092*006*004*095*096*007*008*010*011*099*013*012*078*079*102*081*080*111*112*036*037*050*020*024*033*030*090*068*069*108*107*071*059*060*109*061*062*063*064*110*065*066", "*")
+            For w As Integer = 1 To 45
+                v(w) = D1(Val(sR(w - 1)))
+            Next
+            If D1(2) < 10 Then v(1) = 0 : v(4) = 0 : v(7) = 0
+            If D1(3) < 5 Then v(8) = 0
+            If D1(10) < 10 Then v(13) = 0
+            If D1(78) < 3 Then v(18) = 0
+            If D1(68) < 3 Then v(33) = 0 : v(34) = 0
+            If D1(59) < 3 Then v(38) = 0
+            If D1(63) < 3 Then v(43) = 0
+            For Each iFr As Integer In {0, F}
+                With glEncFranchises(iFr)
+                    Dim lRec = .GameRecInd
+                    If bPlayoff Then lRec = .GameRecIndPO
+                    If bChamp Then lRec = .GameRecIndChamp
+                    For w As Integer = 1 To 45
+                        With lRec(w)
+                            ' Same rule as the team books: a tie moves the record to the latest
+                            ' game and counts the earlier ones in Tie.
+                            If v(w) > 0 And v(w) >= .RecordH Then
+                                If v(w) > .RecordH Then .Tie = 0 Else .Tie += 1
+                                .RecordH = v(w)
+                                .PID = P
+                                .YearH = mYear
+                                .GameH = iSched
+                                .FIDH = F
+                                .TIDH = T
+                                .OppH = FOpp
+                            End If
+                        End With
+                    Next
+                End With
+            Next
+
+            AddEncIndHighlights(lHigh, D1, P, T, TOpp, mYear, iSched)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The game log text: sections "PA", "RU", "RE", "KI", "PU", "KR", "PR", "DF" and "SC", each
+    ''' followed by the values the player screens show, all joined with "*". Passing, when there
+    ''' is any, comes first.
+    ''' </summary>
+    Private Function fEncGameLogStats(ByVal D() As Single) As String
+        Dim s As New List(Of String)
+        Dim sSec() As String = Split("PA:2:2,3,-92,4,=95,6,7,=91|RU:10:10,11,=99,13|RE:78:78,79,=102,81|KI:36,48:37,36,49,48|PU:68:68,69,=107,71|KR:59:59,60,=109,61|PR:63:63,64,=110,65|DF:20,24:20,24|SC:111,112:13,81,61,65,22,0,111,26,49,37,112", "|")
+        For Each sS As String In sSec
+            Dim a() As String = Split(sS, ":")
+            Dim fGate As Single = 0
+            For Each sG As String In Split(a(1), ",")
+                fGate += D(Val(sG))
+            Next
+            If fGate <= 0 Then Continue For
+            s.Add(a(0))
+            For Each sV As String In Split(a(2), ",")
+                Select Case Left(sV, 1)
+                    Case "=" : s.Add(Format(D(Val(Mid(sV, 2))), "0.0"))
+                    Case "-" : s.Add(Format(D(Val(Mid(sV, 2))) * 100, "0.0"))
+                    Case Else
+                        ' 0 is the other touchdowns: all touchdowns less the five kinds before it.
+                        If Val(sV) = 0 Then
+                            s.Add(Format(D(111) - D(13) - D(81) - D(61) - D(65) - D(22)))
+                        Else
+                            s.Add(Format(D(Val(sV))))
+                        End If
+                End Select
+            Next
+        Next
+        Return Join(s.ToArray, "*")
+    End Function
+
+    ''' <summary>
+    ''' Individual highlights 1 to 48 (titles in glEncIndTitleMain): 1-10 passing, 11-14 rushing,
+    ''' 15-18 receiving, 19-26 kicking, 27-31 punting, 32-35 kickoff returns, 36-39 punt returns,
+    ''' 40-43 all returns, 44-46 defense, 47-48 scoring. SortNo is the Stats column ranked, and a
+    ''' line is kept when that column passes the loosest of the highlight's three minimums.
+    ''' </summary>
+    Private Sub AddEncIndHighlights(ByVal lHigh As IList(Of c_EncGameRec), ByVal D() As Single, ByVal P As Integer, ByVal T As Integer, ByVal TOpp As Integer, ByVal mYear As Integer, ByVal iSched As Integer)
+        Dim sIndex As String = "213457829612341234213246561234512341234123412384"
+        For id As Integer = 1 To 48
+            Dim st(10) As Single
+            Select Case id
+                Case 1 To 10
+                    st(1) = D(3) : st(2) = D(2) : st(3) = D(92) * 100 : st(4) = D(4) : st(5) = D(95)
+                    st(6) = D(91) : st(7) = D(6) : st(8) = D(7) : st(9) = D(8)
+                Case 11 To 14
+                    st(1) = D(10) : st(2) = D(11) : st(3) = D(99) : st(4) = D(13) : st(5) = D(12)
+                Case 15 To 18
+                    st(1) = D(78) : st(2) = D(79) : st(3) = D(102) : st(4) = D(81) : st(5) = D(80)
+                Case 19 To 26
+                    st(1) = D(37) : st(2) = D(36) : st(3) = D(50) : st(4) = D(47) : st(5) = D(49) : st(6) = D(48)
+                Case 27 To 31
+                    st(1) = D(68) : st(2) = D(69) : st(3) = D(107) : st(4) = D(108) : st(5) = D(75)
+                Case 32 To 35
+                    st(1) = D(59) : st(2) = D(60) : st(3) = D(109) : st(4) = D(61) : st(5) = D(62)
+                Case 36 To 39
+                    st(1) = D(63) : st(2) = D(64) : st(3) = D(110) : st(4) = D(65) : st(5) = D(66)
+                Case 40 To 43
+                    st(1) = D(59) + D(63) : st(2) = D(60) + D(64) : st(4) = D(61) + D(65) : st(5) = Math.Max(D(62), D(66))
+                    If st(1) > 0 Then st(3) = st(2) / st(1)
+                Case 44 To 46
+                    st(1) = D(24) : st(2) = D(20) : st(3) = D(22)
+                Case 47 To 48
+                    st(1) = D(13) : st(2) = D(81) : st(3) = D(111) - D(13) - D(81) : st(4) = D(111)
+                    st(5) = D(49) : st(6) = D(37) : st(7) = D(26) : st(8) = D(112)
+            End Select
+            Dim iSort As Integer = CInt(Val(Mid(sIndex, id, 1)))
+            Dim v As Single = st(iSort)
+            ' Rates need attempts behind them; 8 is attempts without an interception, 22 and 26
+            ' perfect kicking.
+            Select Case id
+                Case 3, 5, 10 : If st(2) < 15 Then v = 0
+                Case 8 : If st(8) > 0 Then v = 0
+                Case 13, 17, 34, 38, 42 : If st(1) < 3 Or (id = 13 And st(1) < 10) Then v = 0
+                Case 22 : If st(1) < st(2) Then v = 0
+                Case 26 : If st(5) < st(6) Then v = 0
+                Case 29, 30 : If st(1) < 3 Then v = 0
+            End Select
+            Dim fMin As Single = Math.Min(glEncIndMin(id, 0), Math.Min(glEncIndMin(id, 1), glEncIndMin(id, 2)))
+            If v > 0 And v >= fMin Then
+                Dim rec As New c_EncGameRec
+                rec.Year = mYear
+                rec.Game = iSched
+                rec.Player = P
+                rec.Team = T
+                rec.ForT = T
+                rec.AgainstT = TOpp
+                rec.id = id
+                rec.SortNo = iSort
+                For k As Integer = 1 To 10
+                    rec.Stats(k) = st(k)
+                Next
+                lHigh.Add(rec)
+            End If
+        Next
+    End Sub
+
 End Module

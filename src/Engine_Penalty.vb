@@ -2499,4 +2499,54 @@ SkipOut:
         End With
     End Sub
 
+    ''' <summary>
+    ''' While a penalty waits for its decision, a yellow line on the field marks the spot it is
+    ''' measured from: the spot named by the RetSpot line on a return, the end of the play, or the
+    ''' line of scrimmage. The next snap takes it away (ClearPenaltySpot).
+    ''' </summary>
+    Public Sub ShowPenaltyReturn()
+        With glGame(glGlobal.RTSGame)
+            ShowPenaltySpot(.YardLine + .Play.SOF, .Poss)
+        End With
+    End Sub
+
+    Public Sub ShowPenaltyEOP()
+        With glGame(glGlobal.RTSGame)
+            ShowPenaltySpot(.YardLine, .Poss)
+        End With
+    End Sub
+
+    Public Sub ShowPenaltyLOS()
+        With glGame(glGlobal.RTSGame)
+            ShowPenaltySpot(.Play.OriginalYardLine, .OldPoss)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' iYL is in the yards of side iT, placed with the same mapping as the formation markers.
+    ''' </summary>
+    Private Sub ShowPenaltySpot(ByVal iYL As Integer, ByVal iT As Integer)
+        ClearPenaltySpot()
+        If iYL < 0 Then iYL = 0
+        If iYL > 100 Then iYL = 100
+        Dim x As Double = 0.08333 + iYL / 120
+        If glGame(glGlobal.RTSGame).Left(iT) = False Then x = 1 - x
+        x *= glSeasonW.cnv_field.ActualWidth
+        Dim ln As New Line
+        ln.X1 = x : ln.X2 = x
+        ln.Y1 = 0 : ln.Y2 = glSeasonW.cnv_field.ActualHeight
+        ln.Stroke = Brushes.Yellow
+        ln.StrokeThickness = GetThickness(4)
+        ln.IsHitTestVisible = False
+        ln.Tag = "PenaltySpot"
+        glSeasonW.cnv_overlay.Children.Add(ln)
+    End Sub
+
+    Public Sub ClearPenaltySpot()
+        For i As Integer = glSeasonW.cnv_overlay.Children.Count - 1 To 0 Step -1
+            Dim fe As FrameworkElement = TryCast(glSeasonW.cnv_overlay.Children(i), FrameworkElement)
+            If fe IsNot Nothing AndAlso "PenaltySpot".Equals(fe.Tag) Then glSeasonW.cnv_overlay.Children.RemoveAt(i)
+        Next
+    End Sub
+
 End Module

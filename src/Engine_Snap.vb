@@ -301,6 +301,7 @@ Public Sub ClearBeforeSnap()
         .QBAlreadyInjured = False
         .Play.SafToDef = False
         .NewSpeech = 0
+        If .AutoPlay = False Or .Viewing = True Then ClearPenaltySpot()
         .PlayDice.Clear()
         .ForcedTO = False
         ' The previous play's pass length is kept in OldLength before this play sets a new one.
@@ -1002,6 +1003,7 @@ Public Sub AddDef()
 End Sub
 Public Sub SetForNextPlay()
     Dim bSetPBP As Boolean = False
+    CheckEndOfPeriod()
     ' The next play's entry must exist before FallThrough lets the next play be called.
     SetPBP_Snap()
     With glGame(glGlobal.RTSGame)

@@ -1081,4 +1081,60 @@ Module Engine_Timing
         End With
     End Sub
 
+    ''' <summary>
+    ''' Runs after every play, before the next one is set up. With time left, or a try still to
+    ''' come, nothing changes. Otherwise the quarter ends: after the 1st and 3rd the teams change
+    ''' ends and play on; after the 2nd the second half starts with a kickoff (NewQTR, which
+    ''' FallThrough hands to ClearQuarter). After the 4th a game that is not level is over, and a
+    ''' level one goes to an overtime period with its own toss and kickoff. A level overtime period
+    ''' ends a regular-season game as a tie; a playoff game plays further periods, changing ends or
+    ''' kicking off again as after the 1st and 2nd quarters. In overtime the first score ends the
+    ''' game. ActualQuarters counts every period played, Quarter stops at 5.
+    ''' </summary>
+    Sub CheckEndOfPeriod()
+        With glGame(glGlobal.RTSGame)
+            If .AllOver Or .Play.NeedXP Then Exit Sub
+            Dim bLevel As Boolean = glGA(glGlobal.RTSGame).Pts(0, 0) = glGA(glGlobal.RTSGame).Pts(0, 1)
+            If glGA(glGlobal.RTSGame).Quarter = 5 And Not bLevel Then
+                GameOver()
+                Exit Sub
+            End If
+            If .Seconds > 0 Then Exit Sub
+
+            If glGA(glGlobal.RTSGame).Quarter >= 4 And (Not bLevel Or (glGA(glGlobal.RTSGame).Quarter = 5 And Not glSeasonOpt.Playoff)) Then
+                GameOver()
+                Exit Sub
+            End If
+
+            .ActualQuarters += 1
+            If glGA(glGlobal.RTSGame).Quarter < 5 Then glGA(glGlobal.RTSGame).Quarter += 1
+            .Seconds = GetQuarterLength(glGA(glGlobal.RTSGame).Quarter)
+            .ClockStopped = True
+            If glGA(glGlobal.RTSGame).Quarter = 5 And Not glUserOpt.College Then glGA(glGlobal.RTSGame).OT = True
+            ' A new half (ActualQuarters 3, 5, 7 ...) starts with a kickoff, any other quarter with
+            ' a change of ends.
+            If .ActualQuarters Mod 2 = 1 Then
+                .NewQTR = True
+            Else
+                .Left(0) = Not .Left(0)
+                .Left(1) = Not .Left(1)
+            End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Ends the game. A game played through AIGame (autoplay and previews) is finished by its
+    ''' caller; any other, on screen or in a simulcast, is archived here by FinishGame, and the
+    ''' summary shown when it is the game on screen.
+    ''' </summary>
+    Sub GameOver()
+        With glGame(glGlobal.RTSGame)
+            .AllOver = True
+            .ClockStopped = True
+            If Game_Run.InAIGame Then Exit Sub
+            Engine_FinishGame.FinishGame()
+            If .AutoPlay = False Then ShowStadiumSummary()
+        End With
+    End Sub
+
 End Module

@@ -244,4 +244,421 @@ Module enums
         SoundRTS = 555
         SoundDefense = 50
     End Enum
+
+    ''' <summary>
+    ''' Quarter numbers as glGA().Quarter holds them; overtime is quarter 5.
+    ''' </summary>
+    Public Const Q1 As Integer = 1
+    Public Const Q2 As Integer = 2
+    Public Const Q3 As Integer = 3
+    Public Const Q4 As Integer = 4
+    Public Const OT1 As Integer = 5
+
+    ''' <summary>
+    ''' Indexes of glGame().Dice: d1 is the 1-100 roll, d2 and d3 the 0-9 dice.
+    ''' </summary>
+    Public Enum eDice
+        d1 = 1
+        d2
+        d3
+        d4
+    End Enum
+    ''' <summary>
+    ''' Sides as index of the two-team arrays: TeamID(0) is the visitor, TeamID(1) the home team.
+    ''' </summary>
+    Public Enum Team
+        vis = 0
+        Home = 1
+    End Enum
+    ''' <summary>
+    ''' Kickoff codes stored in GAPBP().Play, the same numbers as PBP.
+    ''' </summary>
+    Public Enum Play
+        KickoffDeep = PBP.PBP_Kickoff
+        KickoffSquib = PBP.PBP_KickoffSquib
+        KickoffOnside = PBP.PBP_KickoffOS
+        KickoffFreeKick = PBP.PBP_FreeKick
+    End Enum
+    ''' <summary>
+    ''' Rows of glGame().Weather(row, part) and columns of the team Weather(): 6 fumbles, 7
+    ''' kickoffs, 8 punts, 9 field goals.
+    ''' </summary>
+    Public Enum eStat
+        KOKick = 7
+        FGKick = 9
+    End Enum
+    Public Enum eKickAdj
+        Punt = 8
+    End Enum
+    Public Enum eWTR
+        Fumbles = 6
+    End Enum
+    ''' <summary>
+    ''' AdjLGSOS takes 1 for runs, 2 for passes and 4 for kick returns; punt returns take 3.
+    ''' </summary>
+    Public Enum eLGSOS
+        PR = 3
+    End Enum
+    ''' <summary>
+    ''' Slots of c_Stats1_COL.Data as Engine_Stats fills them.
+    ''' </summary>
+    Public Enum eGAS
+        PR = 63
+    End Enum
+    Public Enum Stat
+        Player = 0
+        passA = 2
+        passC = 3
+        passYD = 4
+        RushYD = 11
+        Int = 20
+        Sack = 24
+        rcv = 78
+    End Enum
+    ''' <summary>
+    ''' Values of RB.Pos and Rec.Pos: 0 none, 5 tight end, 6 wide receiver.
+    ''' </summary>
+    Public Enum eFB
+        tNone = 0
+        tTE = 5
+    End Enum
+    Public Enum Types
+        TE = 5
+        WR = 6
+    End Enum
+    ''' <summary>
+    ''' Index of Defense.DC(): two covered receivers.
+    ''' </summary>
+    Public Enum DefP
+        DC = 1
+        DC2 = 2
+    End Enum
+
+    ''' <summary>
+    ''' Values of Play.ThisPlay, the same numbers as Plays.
+    ''' </summary>
+    Public Enum NormalPlay
+        Run = Plays.Play_Run
+        Dive_Play = Plays.Play_QBRun
+        PassPlay = Plays.Play_WRPass
+        PassPlay_PA = Plays.Play_RBPass
+        Punt = Plays.Play_Punt
+        FG = Plays.Play_FieldGoal
+        XP = Plays.Play_XP
+        End_Around = Plays.Play_EndAround
+        QB_Sneak = Plays.Play_QBSneak
+        PassPlay_SY = Plays.Play_ShortYards
+        QB_Kneel = Plays.Play_Kneel
+        Blocked_Kick = Plays.Play_FakePunt
+        Fake_FG = Plays.Play_FakeFG
+        Spike_Ball = Plays.Play_OptionP
+    End Enum
+    Public Enum WhatPlay
+        FP = Plays.Play_KickOff
+    End Enum
+    ''' <summary>
+    ''' Values of Play.PlayType: 0 kickoff or no snap, 1 run, 3 pass, 9 end around, 10 QB run,
+    ''' 11 punt, 17 fake punt run.
+    ''' </summary>
+    Public Enum PlayTypes
+        KickOff = 0
+        PuntReturn = 11
+    End Enum
+    Public Enum PlayTypeEnum
+        pArtificial = 0
+        pRun = 1
+        pPass = 3
+        pTrick = 9
+        pQB = 10
+        pDraw = 17
+    End Enum
+    ''' <summary>
+    ''' The p members are play codes, the d members Defense.DDefense numbers, as the play-calling
+    ''' tallies read them. pFG, pKR, pPR, pPunt and pXP2 are compared with ThisPlay (Plays), the
+    ''' other p members with GAPBP().Play (PBP); where pPunt and pKR meet GAPBP().Play, earlier
+    ''' cases with their numbers come first. dPass, dPassRB and dBrokenRun are the blitzes whose
+    ''' PCDefEnum key is the defense less 3.
+    ''' </summary>
+    Public Enum PlaysEnum
+        pQB = PBP.PBP_Run
+        pRun = PBP.PBP_Complete
+        pDraw = PBP.PBP_Incomplete
+        pTrick = PBP.PBP_Intercepted
+        pPR = Plays.Play_Punt
+        pOnSide = PBP.PBP_Scramble
+        pKR = Plays.Play_KickOff
+        pFG = Plays.Play_FieldGoal
+        pXP2 = Plays.Play_XP
+        pPassRB = PBP.PBP_EAR
+        pPunt = Plays.Play_ShortYards
+        pHail = PBP.PBP_Sneak
+        pCatchUp = PBP.PBP_QBRun
+        pTrickPass = PBP.PBP_OptionP
+        dRun = 2
+        dRunRB = 2
+        dAllPass = 3
+        dKickCounter = 4
+        dShovel = 5
+        dSpikeDef = 6
+        dCatchUp = 7
+        dPass = 8
+        dPassRB = 9
+        dBrokenRun = 10
+        dBallHawk = 10
+        dBomb = 11
+        dBlitz = 12
+        dTFL = 13
+        dTFLRB = 14
+        dOnSide = 15
+        dPeek = 16
+    End Enum
+    ''' <summary>
+    ''' Situation rows of the play-calling tallies in the order the screens label them, "1:1-9"
+    ''' as 1 to "3:In20" as 17. Row 0 is the total.
+    ''' </summary>
+    Public Enum DownTypeEnum
+        d11024 = 1
+        d1024
+        d10_2024
+        zdFar
+        d825
+        d1Goal
+        d21024
+        d7_1024
+        d11_2024
+        d24825
+        d2024
+        d31024
+        d2_35_10
+        d4_7510
+        d810_2024
+        d3Far
+        d1720
+    End Enum
+    ''' <summary>
+    ''' Offensive tally columns 1 to 16, headed SYD RUN DRW QBR SCR SN EAR SC S MS M ML L SCK PA
+    ''' OTH. UpdateFinalPC works out 10 to 13 itself.
+    ''' </summary>
+    Public Enum PCOffEnum
+        pcOffSpike = 1
+        pcOffQB = 2
+        pcOffKneel = 3
+        pcOffCatchUp = 4
+        pcOffOnSide = 5
+        pcOffHail = 6
+        pcOffPassRB = 7
+        pcOffHBSmash = 8
+        pcOffHBDive = 9
+        pcOffPass = 14
+        pcOffPA = 15
+        pcOffMisc = 16
+    End Enum
+    ''' <summary>
+    ''' Defensive tally columns 0 to 18, headed SY RUN RNB AP APT BLB BFS BAL B&amp;R STM SFM STZ
+    ''' SFZ PRV RK PK DC 2DC xDB. SY is the default 0, and BLB to BAL come from the defense less 3.
+    ''' </summary>
+    Public Enum PCDefEnum
+        pcDefGF = 1
+        pcDefBlitz = 2
+        pcDefAllPass = 3
+        pcDefShovel = 4
+        pcDefBallHawk = 7
+        pcDefKickCounter = 8
+        pcDefOnSide = 9
+        pcDefPunt12 = 10
+        pcDefPeek = 11
+        pcDefCatchUp = 12
+        pcDefBomb = 13
+        pcDefRK = 14
+        pcDefPK = 15
+        pcDefDC = 16
+        pcDef2DC = 17
+        pcDefD2DB = 18
+    End Enum
+    ''' <summary>
+    ''' Rows of glGA().GATeam as the box scores read them. 159 and 160 add up to 164, the red zone
+    ''' scores over the 161 trips.
+    ''' </summary>
+    Public Enum EnumGA_Team
+        gaGoodRun = 12
+        gaGoodPass = 13
+        gaTurnover = 14
+        gaThirdDown = 15
+        gaThirdDownConv = 16
+        gaFourthDown = 17
+        gaFourthDownMade = 18
+        gaFirstDowns = 22
+        gaSAF = 25
+        gaSuccess2pt = 26
+        gaTD1St = 159
+        gaFGDr1st = 160
+    End Enum
+    Public Enum EnumGA_MVP
+        mvpFGL = 25
+    End Enum
+    ''' <summary>
+    ''' GADrive().Result, read from the drive result list at Result + 1: -1 TurnoverTD, 1
+    ''' Touchdown, 2 Field Goal, 3 Missed FG, 9 Safety, 10 Downs, 17 Return-TD.
+    ''' </summary>
+    Public Enum DriveEnum
+        dDefTD = -1
+        dOffTD = 1
+        dFG = 2
+        dMissedFG = 3
+        dSafety = 9
+        dPuntReturn = 10
+        dReturnTD = 17
+    End Enum
+
+    ''' <summary>
+    ''' Play.SpeechNo, the referee recording PlaySoundPen plays.
+    ''' </summary>
+    Public Enum SpeechNos
+        Encroachment = 1
+        Offsides = 2
+        EncroachmentB = 2
+        Holding = 3
+        HoldingB = 4
+        PI = 5
+        PIOff = 6
+        TwelveMen = 7
+        IllegalRec = 8
+        RoughPasser = 9
+        Sack = 10
+        Facemask = 11
+        FacemaskFlag = 12
+        RunningK = 13
+        RoughingK = 14
+        PersonalF = 15
+        UpBack = 16
+        Clipping = 17
+        IllegalMan = 18
+        IllegalPass = 20
+        Delay = 21
+        OSK = 22
+        DoublePF = 23
+        RoughingP = 24
+        KOOB = 25
+        Excessive = 27
+        EncroachmentC = 28
+        OffsidesA = 29
+        OffsidesB = 30
+        OffsidesC = 31
+        OffsidesD = 32
+        OffsettingOffNewA = 35
+        OffsettingOffNewB = 37
+        OffsettingOffNewC = 39
+        OffsettingOffNewD = 41
+        IllegalContact = 43
+    End Enum
+    ''' <summary>
+    ''' Play.SpeechPen, the side PlaySoundPenT names.
+    ''' </summary>
+    Public Enum SpeechPens
+        Off = 1
+        Def = 2
+        Kick = 3
+        penalized = 4
+        Offsetting = 6
+    End Enum
+    Public Enum NoYes
+        No = 0
+    End Enum
+    ''' <summary>
+    ''' Codes SetFilmColor stores with a commentary line. TDCheer is the -4 of scores; the penalty
+    ''' codes sit below -6 (-3 timeout, -5 no good, -6 safety), so CommLine paints them plain.
+    ''' </summary>
+    Public Enum FilmSpots
+        TDCheer = -4
+        Stupid = -7
+        TurnoverNormal = -8
+        Holding = -9
+        HoldingB = -10
+        HoldingC = -11
+        HoldingD = -12
+        HoldSaf = -13
+        Illegal = -14
+        TwelveMen = -15
+        IG = -16
+        RoughPasser = -17
+        Facemask = -18
+        RoughKick = -19
+        Clipping = -20
+        IllegalMan = -21
+        IllegalPass = -22
+        DelaySubs = -23
+        OSK = -24
+        LOD = -25
+    End Enum
+
+    ''' <summary>
+    ''' Screen numbers HideShow handles, the same as Screens.
+    ''' </summary>
+    Public Enum HSS
+        MainScreen = Screens.Main
+        DraftPlayerScreen = Screens.Draft
+        Trading = Screens.Trades
+    End Enum
+    Public Enum ScreenEnum
+        Season_Main_Boxscore = Screens.BoxScore
+        Season_Main_RTS = Screens.RTS
+    End Enum
+    ''' <summary>
+    ''' AddButton types that Display_WPF wires to the season tools handlers.
+    ''' </summary>
+    Public Enum title
+        SATClose = 21
+        SingleBackup = 22
+        RestoreSingle = 23
+        CopySeason = 24
+        RenameSeason = 25
+        DeleteSeason = 26
+        ConfirmDelete = 27
+        CancelDelete = 28
+        EditStadium = 43
+        NewStadium = 44
+        CreateSeason = 62
+        EditSeason = 66
+        ImportSingleSeason = 100
+        ImportAllSeasons = 102
+        ConvertTeams = 108
+        UpdateMaster = 112
+        RestoreMaster = 114
+        ImportV9 = 122
+    End Enum
+    ''' <summary>
+    ''' RooMessage Type: 2 shows a single OK button.
+    ''' </summary>
+    Public Enum buttonStyle
+        OK_Only = 2
+    End Enum
+    ''' <summary>
+    ''' Season kinds: creation types 2 single team, 3 tournament and 12 head to head (the one with a
+    ''' game count), and glSeasons().Type 8, the first type the season pickers leave out.
+    ''' </summary>
+    Public Enum SType
+        Single_Schedule = 2
+        Tournament = 3
+        Pro_World_Cup = 8
+        Exhibition = 12
+    End Enum
+    ''' <summary>
+    ''' Index of a schedule game's t(): t(0) visitor, t(1) home.
+    ''' </summary>
+    Public Enum countType
+        vt = 0
+        ht = 1
+    End Enum
+    ''' <summary>
+    ''' Encyclopedia player view: 0 regular season, 1 playoffs.
+    ''' </summary>
+    Public Enum EncSumID
+        Player = 0
+    End Enum
+    ''' <summary>
+    ''' ShowHelp menu group; 1 is Introduction.
+    ''' </summary>
+    Public Enum eHelpType
+        Help = 1
+    End Enum
 End Module

@@ -329,7 +329,11 @@ Module Game_Run
         cGame = Nothing
     End Sub
 
+    'True while AIGame plays a game through, whose caller then finishes it (see GameOver)
+    Public InAIGame As Boolean
+
     Sub AIGame()
+        InAIGame = True
         OriginalSetup()
         LoadTime(glSeasonRules.SlowTime)
         glGame(glGlobal.RTSGame).Toss = fRand(2, 0) - 1
@@ -367,7 +371,7 @@ Module Game_Run
         Do
             Snap()
         Loop Until glGame(glGlobal.RTSGame).AllOver
-
+        InAIGame = False
     End Sub
 
 End Module

@@ -350,7 +350,13 @@ Module HTML_SS
         glGlobal.TeamHTML = False
     End Sub
     '------------------------------------------SUBROUTINES--------------------------------------------
-    Public Sub GetSSReport()
+    ''' <summary>
+    ''' Fills glSortNo with the glPStats rows whose team column equals glReport.Filter, sorted on
+    ''' glReport.Sort, qualified players first. The layouts come from cRep (glRepSSP by default);
+    ''' a negative sort reads the player's real stats.
+    ''' </summary>
+    Public Sub GetSSReport(Optional ByVal cRep As System.Collections.ObjectModel.ObservableCollection(Of c_Rep) = Nothing)
+        If cRep Is Nothing Then cRep = glRepSSP
 
         Dim sPoints As Integer
         Dim sW As Integer
@@ -363,7 +369,7 @@ Module HTML_SS
         For sNo = 1 To glPStats.Count - 1
             'LEAGUE SUMMARY, or must be on the same team as user
             If glPStats(sNo).Data(1) = glReport.Filter And glPStats(sNo).Data(0) <> 0 Then
-                sW = glRepSSP(glReport.ID).Qualify
+                sW = cRep(glReport.ID).Qualify
 
                 sPoints = 0
                 'Qualify on a certain stat
@@ -371,7 +377,7 @@ Module HTML_SS
                     ' A positive Qualify is itself a Data column. Negative values select the
                     ' summed groups below, and 0 matches no case, leaving sPoints at 0 so nobody
                     ' is added.
-                    sPoints = glPStats(sNo).Data(glRepSSP(glReport.ID).Qualify)
+                    sPoints = glPStats(sNo).Data(cRep(glReport.ID).Qualify)
 
                 Else
                     Select Case sW
@@ -425,7 +431,7 @@ Module HTML_SS
                     ' is still added to the sort; bAdd only marks whether he qualifies. A sort not
                     ' listed under its Qualify case also leaves bAdd False.
                     If sQual > 0 Then
-                        Select Case glRepSSP(glReport.ID).Qualify
+                        Select Case cRep(glReport.ID).Qualify
                             Case -2
                                 Select Case glReport.Sort
                                     Case -55, 105
@@ -491,7 +497,13 @@ Module HTML_SS
                         End Select
 
                     End If
-                    sData = glPStats(sNo).Data(glReport.Sort)
+                    If glReport.Sort < 0 Then
+                        Dim rStats() As Single = Nothing
+                        GetRealPlayerStats(Id, rStats)
+                        sData = rStats(-glReport.Sort)
+                    Else
+                        sData = glPStats(sNo).Data(glReport.Sort)
+                    End If
                     ' In college mode only rows for teams numbered up to FreeTeams, or for
                     ' conference aggregates above 200, enter the sort. Pro mode keeps every
                     ' matching row.

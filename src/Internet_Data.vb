@@ -309,4 +309,92 @@ Module Internet_Data
         Return iShow
     End Function
 
+    ''' <summary>
+    ''' Guest: loads the game the host sent in Internet.zip (see SendInternetGame). The season must
+    ''' be here and registered; an exhibition comes inside the file. The host's global options stand
+    ''' in for the guest's own until it disconnects. The host is then told the guest is at the
+    ''' stadium, and the game starts once the host is there too.
+    ''' </summary>
+    Public Sub ReceiveInternetGame()
+        Dim sZip As String = glUserPath & "internet.zip"
+        Dim sDir As String = glUserPath & "InternetReceive\"
+        If IO.Directory.Exists(sDir) Then IO.Directory.Delete(sDir, True)
+        Using zip As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(sZip)
+            zip.ExtractAll(sDir, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
+        End Using
+        ' Gone before the next game, whose file is waited for under the same name.
+        KillFile(sZip)
+
+        Dim hdr As New c_InternetHeader
+        DeSerializexml(hdr, sDir & "header.xml")
+        glUserOpt.College = hdr.College
+        glGlobal.Year = hdr.Year
+        Dim sSeason As String = glUserPath & fSeasonDir() & "\" & hdr.Year
+        If hdr.Exhibition Then My.Computer.FileSystem.CopyDirectory(sDir & "season", sSeason, True)
+        If Not IO.Directory.Exists(sSeason) Then Internet_NoSeason() : Exit Sub
+        LoadSaveSeason(True, False)
+        If Not fRegisteredSeasonNew() Then Internet_Unregistered() : Exit Sub
+        LSBinary(glGlobalOpt, sDir & "GlobalOptions.dat", True)
+        LoadTime(glSeasonRules.SlowTime)
+
+        glSeasonOpt.NextGame = hdr.GameID
+        glGlobal.RTSGame = 0
+        NewGame(True)
+        LSBinary(glGame(0), sDir & "game.sav", True)
+        LSBinary(glGA(0), sDir & "ga.sav", True)
+        glScheduleDB(hdr.GameID).Weather = hdr.Weather
+
+        glInternet.ClientTeam = hdr.ClientTeam
+        glInternet.ServerTeam = 1 - hdr.ClientTeam
+        glInternet.bSave = hdr.bSave
+        ' The coaches' names, as the host sets them when the guest reaches the stadium.
+        With glGame(0).Internet
+            .cName(glInternet.ServerTeam) = glInternet.ServercName
+            .sName(glInternet.ServerTeam) = glInternet.ServersName
+            .cName(glInternet.ClientTeam) = glInternet.ClientcName
+            .sName(glInternet.ClientTeam) = glInternet.ClientsName
+            .Internet = True
+        End With
+
+        CloseDisplayMessage()
+        StopSATIntroSound()
+        glInternet.ClientHuddle = True
+        SendMessage("SCREEN:STADIUM", False)
+        If glInternet.ServerHuddle Then InternetToGame()
+    End Sub
+
+    ''' <summary>
+    ''' Guest, Plan A: the host put the game file sName on the league web site (season option
+    ''' WebSite). It is fetched to internet.zip and loaded; if it can't be fetched, the guest asks
+    ''' for it over the link instead, as Plan B does.
+    ''' </summary>
+    Public Sub DownloadFile(ByVal sName As String)
+        Dim sZip As String = glUserPath & "internet.zip"
+        Try
+            Using wc As New Net.WebClient
+                wc.DownloadFile(fWebSiteURL() & sName, sZip & ".part")
+            End Using
+            KillFile(sZip)
+            IO.File.Move(sZip & ".part", sZip)
+        Catch
+            SendMessage("FILE:GIVETOME", False)
+            Do
+                DoEvents()
+            Loop Until IO.File.Exists(sZip)
+        End Try
+        ReceiveInternetGame()
+    End Sub
+
+    ''' <summary>
+    ''' The other coach's coin call (TOSS1: 1 heads, 2 tails) and the toss winner's choice (TOSS2:
+    ''' 1 kick, 2 receive) are played here as the toss buttons play them, without sending them back.
+    ''' </summary>
+    Public Sub InternetToss1(ByVal iCall As Integer)
+        TossCall(iCall)
+    End Sub
+
+    Public Sub InternetToss2(ByVal iChoice As Integer)
+        TossChoose(iChoice)
+    End Sub
+
 End Module

@@ -50,6 +50,40 @@ Module Internet_RN
 
     End Sub
 
+    ''' <summary>
+    ''' Sends this side's check file to the league web site (season option WebSite). Nothing is sent
+    ''' when no site is set.
+    ''' </summary>
+    Public Sub Upload_Error(ByVal sFileName As String)
+        If IO.File.Exists(glUserPath & "\" & sFileName) Then fWebUpload(glUserPath & "\" & sFileName, sFileName)
+    End Sub
+
+    ''' <summary> The league web site as a folder URL ending in "/", or "" when none is set. </summary>
+    Public Function fWebSiteURL() As String
+        Dim sURL As String = Trim(glSeasonOpt.WebSite & "")
+        If sURL = "" Then Return ""
+        If InStr(sURL, "://") = 0 Then sURL = "http://" & sURL
+        If Not sURL.EndsWith("/") Then sURL &= "/"
+        Return sURL
+    End Function
+
+    ''' <summary>
+    ''' Puts sFile on the league web site under sName: FTP STOR for an ftp:// site, else HTTP PUT.
+    ''' False when no site is set or the upload fails.
+    ''' </summary>
+    Public Function fWebUpload(ByVal sFile As String, ByVal sName As String) As Boolean
+        Dim sURL As String = fWebSiteURL()
+        If sURL = "" Then Return False
+        Try
+            Using wc As New Net.WebClient
+                wc.UploadData(sURL & sName, If(sURL.StartsWith("ftp", StringComparison.OrdinalIgnoreCase), Net.WebRequestMethods.Ftp.UploadFile, "PUT"), IO.File.ReadAllBytes(sFile))
+            End Using
+            Return True
+        Catch
+            Return False
+        End Try
+    End Function
+
     Public Sub IRN(ByVal sT As String)
         glGame(glGlobal.RTSGame).IRN = sT
     End Sub

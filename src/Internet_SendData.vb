@@ -5,6 +5,103 @@ Module Internet_SendData
     End Sub
 
     ''' <summary>
+    ''' Host: packs the game about to be played into Internet.zip (a c_InternetHeader, the game and
+    ''' its GA, the host's global options and, for an exhibition, the season itself). The guest is
+    ''' told the host is at the stadium (SCREEN:STADIUM) and offered the file: by its length (the
+    ''' guest asks for it with FILE:GIVETOME and it comes over the link), or, with Plan A and a
+    ''' league web site set, put on the site (FILE:SENT).
+    ''' </summary>
+    Public Sub SendInternetGame(ByVal bSave As Boolean)
+        Dim g As Integer = glGlobal.RTSGame
+        ' The host coaches the home side unless only the visitors are a coached team; a resumed game
+        ' keeps the sides it was saved with.
+        glInternet.ServerTeam = 1
+        If glTeamDB(glGA(g).TeamID(0)).ControlNew And Not glTeamDB(glGA(g).TeamID(1)).ControlNew Then glInternet.ServerTeam = 0
+        With glGame(g).Internet
+            For t As Integer = 0 To 1
+                If .Internet And .cName(t) = glInternet.ServercName And .sName(t) = glInternet.ServersName Then glInternet.ServerTeam = t
+            Next
+        End With
+        glInternet.ClientTeam = 1 - glInternet.ServerTeam
+        glInternet.bSave = bSave
+
+        Dim sDir As String = glUserPath & "InternetSend\"
+        If IO.Directory.Exists(sDir) Then IO.Directory.Delete(sDir, True)
+        IO.Directory.CreateDirectory(sDir)
+        Dim hdr As New c_InternetHeader
+        With hdr
+            .ClientTeam = glInternet.ClientTeam
+            .bSave = bSave
+            .Year = glGlobal.Year
+            .GameID = glGA(g).id
+            .Exhibition = glSeasonOpt.Exhibition
+            .College = glUserOpt.College
+            .Weather = glScheduleDB(glGA(g).id).Weather
+        End With
+        Serializexml(hdr, sDir & "header.xml")
+        LSBinary(glGame(g), sDir & "game.sav", False)
+        LSBinary(glGA(g), sDir & "ga.sav", False)
+        LSBinary(glGlobalOpt, sDir & "GlobalOptions.dat", False)
+
+        Dim sZip As String = glUserPath & "Internet.zip"
+        KillFile(sZip)
+        Using zip As New Ionic.Zip.ZipFile
+            zip.AddDirectory(sDir, "")
+            If glSeasonOpt.Exhibition Then zip.AddDirectory(glUserPath & fSeasonDir() & "\" & glGlobal.Year, "season")
+            zip.Save(sZip)
+        End Using
+
+        ' Closed by InternetToGame once the guest is at the stadium.
+        ShowDisplayMessage("FILE TRANSFER", "Sending game file to Coach " & glInternet.ClientsName, "The game starts when it has arrived")
+        DimScreen()
+        ' Sent ahead of the file, so a guest that can't load it clears this with the rest.
+        SendMessage("SCREEN:STADIUM", False)
+        Dim bSent As Boolean = False
+        If Not glGlobal.PlanB And fWebSiteURL() <> "" Then
+            SendMessage("FILE:SENDINGFTP", False)
+            Dim sName As String = "Internet_" & Format(glGA(g).id) & ".zip"
+            If fWebUpload(sZip, sName) Then SendMessage("FILE:SENT" & sName, False) : bSent = True
+        End If
+        If Not bSent Then SendMessage("FILE:LENGTH" & Format(FileLen(sZip)), False)
+    End Sub
+
+    ''' <summary>
+    ''' Mails the box score on screen, as the HTML page, to the league's address (season option
+    ''' EMail) through the SMTP server in the program's .config mail settings
+    ''' (system.net/mailSettings/smtp). Nothing is sent when either is missing.
+    ''' </summary>
+    Public Sub SendEMail()
+        Dim sTo As String = Trim(glSeasonOpt.EMail & "")
+        Using smtp As New Net.Mail.SmtpClient
+            If sTo = "" Or smtp.Host & "" = "" Then
+                RooMessage("E-MAIL", "No league e-mail address or mail server is set.", "Nothing was sent.", 2, True)
+                Exit Sub
+            End If
+            OpenHTMLGameFile("")
+            Dim sFile As String = glGlobal.htmlFS.Name
+            HTMLMatchScoringSummaryDB(False)
+            HTMLMatchDriveChartsDB()
+            HTMLMatchTeamStatsDB()
+            HTMLIndOffense()
+            CloseHTMlGameFile()
+            Try
+                Using mail As New Net.Mail.MailMessage
+                    ' The sender is the .config "from" address, or the league's own when none is given.
+                    If mail.From Is Nothing Then mail.From = New Net.Mail.MailAddress(sTo)
+                    mail.To.Add(sTo)
+                    mail.Subject = fGetGameHeader()
+                    mail.IsBodyHtml = True
+                    mail.Body = IO.File.ReadAllText(sFile)
+                    smtp.Send(mail)
+                End Using
+                RooMessage("E-MAIL", "Box score sent to " & sTo, "", 2, True)
+            Catch ex As Exception
+                RooMessage("E-MAIL", "The box score could not be sent.", ex.Message, 2, True)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Sends the pending random numbers as "PF:" (or "CF:" when forced), then the count, then the
     ''' values joined by "*". For example, count 2 with values 5 and 9 gives "PF:2*5*9". A pending
     ''' penalty adds the prefix "PEN:n:".

@@ -37,8 +37,10 @@ Module Internet_Test
     ''' </summary>
     Public Sub CheckPort()
 
-        Dim Port As Integer = 32158
-        Dim APublicIPAddress As String = "203.0.113.10"
+        ' The host's own port and the address it gives its guest (GetIP), so the test reaches this
+        ' machine.
+        Dim Port As Integer = glInternet.Port
+        Dim APublicIPAddress As String = glInternet.IPAddress
         Dim Open As Boolean = IsPortOpen(APublicIPAddress, Port)
         MessageBox.Show(CStr(Open))
     End Sub

@@ -12,6 +12,8 @@ Module Internet_Timer
                 ProcessMessage()
             End If
         End If
+        ' A link that dropped without an OVER is reported once what arrived before it is handled.
+        If fLinkLost() Then ConnLost(False)
     End Sub
 
     Public Sub ProcessMessage()

@@ -4,6 +4,31 @@ Imports System.Windows.Media.Imaging
 Imports System.IO
 
 Module Stadium_Cheer
+    ''' <summary>
+    ''' The side (0 or 1) whose cheerleaders fGetCheer looks for.
+    ''' </summary>
+    Dim mCheerTeam As Integer
+
+    ''' <summary>
+    ''' Cheerleaders for team iT after a touchdown, when the Cheerleaders option is on. Commentary
+    ''' pauses while the picture shows and Signal_Tick resumes it.
+    ''' </summary>
+    Public Sub ShowCheer(ByVal iT As Integer)
+        If Not glUserOpt.Cheer Then Exit Sub
+        mCheerTeam = iT
+        glGlobal.PauseCommentary = True
+        If Not fGetCheer() Then glGlobal.PauseCommentary = False
+    End Sub
+
+    ''' <summary>
+    ''' Ends the picture SetCheer put up once gltmr_Signal has run its interval.
+    ''' </summary>
+    Public Sub Signal_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        gltmr_Signal.Stop()
+        glSeasonW.bdr_Referee.Visibility = Visibility.Hidden
+        glGlobal.PauseCommentary = False
+    End Sub
+
     Function fGetCheer() As Boolean
         Dim bRet As Boolean = False
         Dim sName, sTest As String

@@ -115,6 +115,7 @@ Module Stadium_PopUps
         End If
         ' Waits out the display delay, then hides the popup again.
         AnimateTimer()
+        If Header = "TOUCHDOWN" Then ShowCheer(tID)
     End Sub
 
     ''' <summary>
@@ -221,6 +222,7 @@ Module Stadium_PopUps
 
         End With
         AnimateTimer()
+        ShowCheer(glGame(glGlobal.RTSGame).AnimateT)
     End Sub
 
     ''' <summary>

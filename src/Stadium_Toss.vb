@@ -89,7 +89,8 @@ Module Stadium_Toss
                 s = fGetTossTeam(0) & " calls " & fGetCoin(mCall) & ". It's " & fGetCoin(fGetCoinFace()) & ". " & fGetTossTeam(mWinner)
                 If mChoice = 2 Then s &= " elects to receive. " Else s &= " elects to kick. "
                 s &= fGetTossTeam(.KickOff) & " will kick off"
-                stk.Children.Add(AddButton("Start", "0", 30, 0, 0, True, True, False, False, 1, 0, w))
+                ' Online only the winner's copy starts, so TOSS is sent once.
+                If AmIInternetTeam(mWinner) Then stk.Children.Add(AddButton("Start", "0", 30, 0, 0, True, True, False, False, 1, 0, w))
             End If
             If Not mEditWeather Then AddGridTB(g, s, New SolidColorBrush(glSkin.High), 3, 0, "CWM", 18)
 

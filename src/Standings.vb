@@ -159,6 +159,146 @@ Module Standings
     Private mTeams() As Integer
 
     ''' <summary>
+    ''' Rebuilds the league standings: glLS packed division by division (conference order) and
+    ''' sorted inside each division with the tie-break text in glLSM, then the division winners of
+    ''' each conference in glChampP and the other teams, ranked for the wild cards, in glWCP.
+    ''' </summary>
+    Public Sub SetStandingsMaster()
+        Dim sC, sD, sT, sR As Integer
+        Dim nConf As Integer = glConfDB.Count - 1
+        If nConf < 1 Then nConf = 1
+
+        ReDim glLS(glTeamDB.Count - 1)
+        ReDim glLSM(1, 0)
+        mNoTeams = 0
+        mTextNo = 0
+        mDiv = 0
+        For sT = 0 To glTeamDB.Count - 1
+            glLS(sT) = New c_TB
+        Next sT
+
+        For sC = 1 To glConfDB.Count - 1
+            For sD = 1 To glDivDB.Count - 1
+                If glDivDB(sD).Conf = sC Then
+                    mDiv += 1
+                    mStart = mNoTeams
+                    For sT = 1 To glStandingsDB.Count - 1
+                        Dim stand As c_StandingsDB = glStandingsDB(sT)
+                        If stand.Div = sD And sT <= glTeamDB.Count - 1 Then
+                            mNoTeams += 1
+                            With glLS(mNoTeams)
+                                .id = stand.id
+                                .Pct = stand.Pct
+                                .W = stand.W : .L = stand.L : .t = stand.t
+                                .Conf = sC : .Div = sD
+                                If stand.dw + stand.DL + stand.DT > 0 Then .DivPct = fStandPct(stand.dw, stand.DL, stand.DT)
+                                If stand.CW(1) + stand.cl(1) + stand.CT(1) > 0 Then .ConfPct = fStandPct(stand.CW(1), stand.cl(1), stand.CT(1))
+                                .NPDiv = stand.PFD - stand.PAD
+                                .NPTot = CInt(stand.PF - stand.PA)
+                                .NTDs = CInt(glTStatsO(115, stand.id) - glTStatsD(115, stand.id))
+                                ' Points scored and allowed are ranked league-wide (PS, PA) and in
+                                ' the conference (PSC, PAC), 1 being the best.
+                                .PS = 1 : .PA = 1 : .PSC = 1 : .PAC = 1
+                                For sR = 1 To glStandingsDB.Count - 1
+                                    If sR <> sT And sR <= glTeamDB.Count - 1 Then
+                                        Dim o As c_StandingsDB = glStandingsDB(sR)
+                                        If o.PF > stand.PF Then .PS += 1
+                                        If o.PA < stand.PA Then .PA += 1
+                                        If o.Conf = stand.Conf Then
+                                            If o.PF > stand.PF Then .PSC += 1
+                                            If o.PA < stand.PA Then .PAC += 1
+                                        End If
+                                    End If
+                                Next sR
+                                If glSeasonOpt.HTH = False Then
+                                    ' Net conference points, strength of schedule and of victory
+                                    ' come from the archived games.
+                                    For sR = 1 To glScheduleDB.Count - 1
+                                        With glScheduleDB(sR)
+                                            If .Archived Then
+                                                For k As Integer = 0 To 1
+                                                    If .t(k) = stand.id And .t(1 - k) > 0 And .t(1 - k) < glStandingsDB.Count Then
+                                                        Dim o As c_StandingsDB = glStandingsDB(.t(1 - k))
+                                                        If o.Conf = sC Then glLS(mNoTeams).NPConf += .SBQ(0, k) - .SBQ(0, 1 - k)
+                                                        glLS(mNoTeams).SOSW += o.W : glLS(mNoTeams).SOSL += o.L : glLS(mNoTeams).SOST += o.t
+                                                        If .SBQ(0, k) > .SBQ(0, 1 - k) Then
+                                                            glLS(mNoTeams).SOVW += o.W : glLS(mNoTeams).SOVL += o.L : glLS(mNoTeams).SOVT += o.t
+                                                        End If
+                                                    End If
+                                                Next k
+                                            End If
+                                        End With
+                                    Next sR
+                                    If .SOSW + .SOSL + .SOST > 0 Then .SOSPct = fStandPct(.SOSW, .SOSL, .SOST)
+                                    If .SOVW + .SOVL + .SOVT > 0 Then .SOVPct = fStandPct(.SOVW, .SOVL, .SOVT)
+                                End If
+                                .Sorted = False
+                            End With
+                        End If
+                    Next sT
+                    SortLeagueMaster()
+                    ' pos is the place inside the division, 1 for the winner.
+                    For sT = mStart + 1 To mNoTeams
+                        glLS(sT).pos = sT - mStart
+                    Next sT
+                End If
+            Next sD
+        Next sC
+
+        'Division winners and wild cards, per conference
+        ReDim glChamp(8)
+        ReDim glChampP(8, nConf)
+        ReDim glWC(20)
+        ReDim glWCP(20, nConf)
+        ReDim glWCM(1, 0)
+        Standings_WC.mTextNO = 0
+        For sR = 0 To 20
+            glWC(sR) = New c_TB
+            If sR <= 8 Then glChamp(sR) = New c_TB
+            For sC = 0 To nConf
+                glWCP(sR, sC) = New c_TB
+                If sR <= 8 Then glChampP(sR, sC) = New c_TB
+            Next sC
+        Next sR
+
+        For sC = 1 To glConfDB.Count - 1
+            Dim nChamp As Integer = 0, nWC As Integer = 0
+            For sT = 1 To mNoTeams
+                If glLS(sT).Conf = sC Then
+                    If glLS(sT).pos = 1 And nChamp < 8 Then
+                        nChamp += 1
+                        CopyTB(glLS(sT), glChampP(nChamp, sC))
+                        glChampP(nChamp, sC).Sorted = False
+                    ElseIf nWC < 20 Then
+                        nWC += 1
+                        CopyTB(glLS(sT), glWC(nWC))
+                        glWC(nWC).Sorted = False
+                    End If
+                End If
+            Next sT
+            SortWC(nWC, sC)
+            For sT = 1 To 20
+                glWCP(sT, sC) = glWC(sT)
+                glWC(sT) = New c_TB
+            Next sT
+        Next sC
+        SortChampMaster()
+    End Sub
+
+    ''' <summary>
+    ''' Winning percentage with a tie counted as half a win; up to 1971 ties are left out, as in
+    ''' the conference standings.
+    ''' </summary>
+    Private Function fStandPct(ByVal W As Single, ByVal L As Single, ByVal T As Single) As Single
+        If Val(Left(glGlobal.Year, 4)) > 0 And Val(Left(glGlobal.Year, 4)) <= 1971 Then
+            If W + L = 0 Then Return 0
+            Return CSng(W / (W + L))
+        End If
+        If W + L + T = 0 Then Return 0
+        Return CSng((W + T / 2) / (W + L + T))
+    End Function
+
+    ''' <summary>
     ''' Starts a new standings text entry. ReDim Preserve can only grow the last dimension, so
     ''' entries are indexed by that dimension. Row 0 gets a four-character key: conference, then
     ''' division, each cut or zero-padded to two characters by Right. The writers below all work on

@@ -26,6 +26,52 @@ Module Standings_WC
     ''' sNOT, and a code of 0 skips an entry. Stages may shrink sNOT by eliminating teams. The first
     ''' stage that advances a team ends the pass.
     ''' </summary>
+    Public Sub SortWC(ByVal nTeams As Integer, ByVal sConf As Integer)
+        Dim i As Integer, mNOT As Integer, tPct As Single, bDone As Boolean
+
+        ' Orders glWC(1..nTeams) by Pct, then by place in the division, as SortChamp does for
+        ' the winners.
+        Do
+            bDone = True
+            For i = 1 To nTeams - 1
+                If glWC(i).Pct < glWC(i + 1).Pct Or (glWC(i).Pct = glWC(i + 1).Pct And glWC(i).pos > glWC(i + 1).pos) Then
+                    SortTB(glWC(i), glWC(i + 1))
+                    bDone = False
+                End If
+            Next i
+        Loop Until bDone
+        If nTeams < 2 Then Exit Sub
+
+        ' Each pass takes the unsorted teams sharing the best remaining Pct and breaks their tie.
+        Do
+            mNOT = 0
+            tPct = -1
+            For i = 1 To nTeams
+                mToSort(i) = 0
+                If Not glWC(i).Sorted Then
+                    If tPct = -1 Then tPct = glWC(i).Pct
+                    If glWC(i).Pct = tPct And mNOT < 20 Then
+                        mNOT += 1
+                        mToSort(mNOT) = i
+                    End If
+                End If
+            Next i
+            If mNOT = 1 Then
+                glWC(mToSort(1)).Sorted = True
+            ElseIf mNOT > 1 Then
+                SortWCTeams(mNOT, sConf)
+            End If
+
+            bDone = True
+            For i = 1 To nTeams - 1
+                If Not glWC(i).Sorted Then
+                    bDone = False
+                    Exit For
+                End If
+            Next i
+        Loop Until bDone
+    End Sub
+
     Public Sub SortWCTeams(ByVal sNOT As Integer, ByVal sConf As Integer)
 
         Dim sNOTo As Integer, x As Integer
