@@ -163,7 +163,7 @@ Module Display_EncPlayers
           If .Year = 0 And .Team > 0 Then
             If .Data(84) > iTotal Then
               iTotal = .Data(84)
-              bFind = .Franchise
+              bFind = .Team
             End If
           End If
         End With
@@ -176,7 +176,7 @@ Module Display_EncPlayers
           If .Year = 0 And .Team > 0 Then
             If .Data(84) > iTotal Then
               iTotal = .Data(84)
-              bFind = .Franchise
+              bFind = .Team
             End If
           End If
         End With

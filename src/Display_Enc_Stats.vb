@@ -393,7 +393,7 @@ Module Display_Enc_Stats
         e.Handled = True
         ' One handler serves both Checked and Unchecked, so it toggles the stored flag.
         glEnc.ShowRealStats = Not glEnc.ShowRealStats
-        LSBinary(glEnc, glUserPath & "Encyclopedia\" & glGlobal.Enc & "\Enc.s10")
+        LSBinary(glEnc, glUserPath & "Encyclopedia\" & glGlobal.Enc & "\Enc.e10")
         glReport.Real = glEnc.ShowRealStats
         GetEncReport()
         ShowMainEncReport()

@@ -94,7 +94,7 @@ Module Enc_Create
     End Sub
 
     ''' <summary>
-    ''' A franchise with its 45 individual game records (slots 1 to 45) ready.
+    ''' A franchise with its team game records (slots 1 to 50) and individual ones (1 to 45) ready.
     ''' </summary>
     Private Function NewEncFranchise() As c_EncFranchise
         Dim ef As New c_EncFranchise
@@ -103,6 +103,16 @@ Module Enc_Create
     End Function
 
     Public Sub SizeEncIndRecords(ByVal ef As c_EncFranchise)
+        ' The six team books are filled together, as ArchiveEncGame expects, so the record
+        ' screens find slots 1 to 50 even before a box score has been archived.
+        Do While ef.GameRecOff.Count < 51
+            ef.GameRecOff.Add(New c_EncTR)
+            ef.GameRecOffPO.Add(New c_EncTR)
+            ef.GameRecDef.Add(New c_EncTR)
+            ef.GameRecDefPO.Add(New c_EncTR)
+            ef.GameRecDefChamp.Add(New c_EncTR)
+            ef.GameRecOffChamp.Add(New c_EncTR)
+        Loop
         Do While ef.GameRecInd.Count < 46
             ef.GameRecInd.Add(New c_EncTRP)
             ef.GameRecIndPO.Add(New c_EncTRP)
@@ -748,6 +758,8 @@ Module Enc_Create
                     glEncFranchises(F(s)).GameLogPO.Add(g)
                     SetEncTopGames(glEncFranchises(F(s)).TopGamesPO, g, eg.Score(s), eg.Score(1 - s))
                 End If
+                ' Franchise 0 keeps the league's top games.
+                SetEncTopGames(glEncFranchises(0).TopGamesPO, g, eg.Score(s), eg.Score(1 - s))
             Next
             AddEncTeamHighlights(If(bChamp, glEncTeamHighChamp, glEncTeamHighPO), eg, i)
             Return g
@@ -765,6 +777,7 @@ Module Enc_Create
                 glEncFranchises(F(s)).GameLog.Add(g)
                 SetEncTopGames(glEncFranchises(F(s)).TopGames, g, iFor, iAgainst)
             End If
+            SetEncTopGames(glEncFranchises(0).TopGames, g, iFor, iAgainst)
             If F(1) <> F(0) Then AddEncGameData(glEncStandings(fGetEncStandRow(F(s), 0, 0, F(1 - s))).Data, iFor, iAgainst, iHome)
             If C(s) > 0 Then
                 glEncCoaches(C(s)).GameLog.Add(g)

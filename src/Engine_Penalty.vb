@@ -2523,15 +2523,13 @@ SkipOut:
     End Sub
 
     ''' <summary>
-    ''' iYL is in the yards of side iT, placed with the same mapping as the formation markers.
+    ''' iYL is in the yards of side iT, placed as Stadium_Field places the field marks.
     ''' </summary>
     Private Sub ShowPenaltySpot(ByVal iYL As Integer, ByVal iT As Integer)
         ClearPenaltySpot()
         If iYL < 0 Then iYL = 0
         If iYL > 100 Then iYL = 100
-        Dim x As Double = 0.08333 + iYL / 120
-        If glGame(glGlobal.RTSGame).Left(iT) = False Then x = 1 - x
-        x *= glSeasonW.cnv_field.ActualWidth
+        Dim x As Double = Stadium_Field.fFieldX(iYL, iT)
         Dim ln As New Line
         ln.X1 = x : ln.X2 = x
         ln.Y1 = 0 : ln.Y2 = glSeasonW.cnv_field.ActualHeight
@@ -2543,10 +2541,7 @@ SkipOut:
     End Sub
 
     Public Sub ClearPenaltySpot()
-        For i As Integer = glSeasonW.cnv_overlay.Children.Count - 1 To 0 Step -1
-            Dim fe As FrameworkElement = TryCast(glSeasonW.cnv_overlay.Children(i), FrameworkElement)
-            If fe IsNot Nothing AndAlso "PenaltySpot".Equals(fe.Tag) Then glSeasonW.cnv_overlay.Children.RemoveAt(i)
-        Next
+        Stadium_Field.ClearCanvasTag(glSeasonW.cnv_overlay, "PenaltySpot")
     End Sub
 
 End Module
