@@ -594,7 +594,7 @@ Module Library_WPFDisplay
             ' Each column takes one character of sWidth as its star weight, so "2113" gives 2*,
             ' 1*, 1*, 3*. Only single digits work. A missing or non-digit character gives Val 0,
             ' which means a zero-width column. Leaving sWidth out gives every column 1*.
-            If sWidth = "" Then sWidth = StrDup(iCol, "1")
+            If sWidth = "" And iCol > 0 Then sWidth = StrDup(iCol, "1")
             nCol.Width = New Windows.GridLength(Val(Mid(sWidth, I, 1)), Windows.GridUnitType.Star)
             g.ColumnDefinitions.Add(nCol)
         Next
