@@ -16,14 +16,12 @@ Module Database_Rate_Players
     Private mGLTD As Single         'passing TD % of attempts
     Private mGLSack As Single       'sacks % of dropbacks
     Private mGLRecAvg As Single     'yards per catch
-    Private mGLKR As Single         'kickoff return average
-    Private mGLPR As Single         'punt return average
 
     ''' <summary>
     ''' Gathers the league figures of glGlobal.Team's season: the passing and receiving rates are
     ''' summed over every loaded player of a team of that year, or over all loaded players when that
-    ''' season holds too few passes; the sack and return averages come from the team's Avg_Stats
-    ''' when it has them.
+    ''' season holds too few passes; the sack rate comes from the team's Avg_Stats when it has
+    ''' one.
     ''' </summary>
     Public Sub SetRealGLs()
         Dim iYear As Integer = 0
@@ -33,7 +31,7 @@ Module Database_Rate_Players
         SumRealStats(s, iYear)
         If s(2) < 500 Then SumRealStats(s, -1)
 
-        mGLComp = 0 : mGLYPC = 0 : mGLTD = 0 : mGLSack = 0 : mGLRecAvg = 0 : mGLKR = 0 : mGLPR = 0
+        mGLComp = 0 : mGLYPC = 0 : mGLTD = 0 : mGLSack = 0 : mGLRecAvg = 0
         If s(2) > 0 Then
             mGLComp = s(3) / s(2) * 100
             mGLTD = s(7) / s(2) * 100
@@ -41,13 +39,9 @@ Module Database_Rate_Players
         End If
         If s(3) > 0 Then mGLYPC = s(5) / s(3)
         If s(17) > 0 Then mGLRecAvg = s(18) / s(17)
-        If s(28) > 0 Then mGLKR = s(29) / s(28)
-        If s(22) > 0 Then mGLPR = s(23) / s(22)
         If bTeam Then
             With glTeamDB(glGlobal.Team)
                 If .Avg_Stats(4) > 0 Then mGLSack = .Avg_Stats(4)
-                If .Avg_Stats(10) > 0 Then mGLKR = .Avg_Stats(10)
-                If .Avg_Stats(11) > 0 Then mGLPR = .Avg_Stats(11)
             End With
         End If
     End Sub
@@ -338,7 +332,7 @@ Module Database_Rate_Players
 
     ''' <summary>
     ''' Kickoff returner: average = (780 + Rat * 100 + long-gain table) / 100, as Draft_DV reads
-    ''' it, less the league's lead over its own average.
+    ''' it.
     ''' </summary>
     Public Sub RatePlayersKR(ByVal i As Integer)
         Dim s() As Single = glPlayersDB(i).RealStatsT

@@ -885,14 +885,17 @@ Module Display_Team_PlayerEdit
 
     Public Sub CalcQB()
         ' Rating runs only for a quarterback, but the grid is rebuilt either way.
+        SetRealGLs()
         If glPlayersDB(mOffID).QB.IsQB = True Then RatePlayerQB(mOffID)
         ReshowPlayerEdit()
     End Sub
     Public Sub CalcRB()
+        SetRealGLs()
         If glPlayersDB(mOffID).RB.Pos > 0 Then RatePlayerRB(mOffID)
         ReshowPlayerEdit()
     End Sub
     Public Sub CalcRec()
+        SetRealGLs()
         If glPlayersDB(mOffID).Rec.Pos > 0 Then RatePlayerRec(mOffID)
         ReshowPlayerEdit()
     End Sub
