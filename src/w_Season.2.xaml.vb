@@ -255,6 +255,40 @@ Partial Public Class w_Season
 
 
 
+    Private Sub mainscreenmenu_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+
+    End Sub
+
+    Private Sub bdrteamsummary_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+
+
+    End Sub
+
+    Private Sub bdrPlayerStats_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+
+    End Sub
+
+    Private Sub bdrweb_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+
+    End Sub
+
+    Private Sub bdroptions_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+        ' Marking the event handled stops the click from bubbling to parent elements.
+        e.Handled = True
+        Dim varType As Integer
+        ' The clicked element's Tag carries the number of the options screen to open.
+        varType = Val(CType(e.Source, FrameworkElement).Tag)
+        ShowOptionsScreen(varType, False)
+
+    End Sub
+
+    Private Sub bdroptionsexit_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
+    End Sub
+
+    Public Sub dg_Draft_HeaderClicked(ByVal sender As Object, ByVal e As RoutedEventArgs)
+        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
+    End Sub
+
     Private Sub cmbTTeam_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
         ' Tag holds the team numbers for every entry, three characters each, so entry k is read
         ' from characters 3k+1 to 3k+3. For example, Tag "001014027" with index 1 gives Mid(str,
@@ -283,24 +317,36 @@ Partial Public Class w_Season
         DisplayEncCoachScreen(glGlobal.CoachMenu)
     End Sub
 
-    ''' <summary>
-    ''' Column-header clicks of the report grids (the ColumnHeader styles in w_Season.xaml). The
-    ''' sorting stands in Application.xaml.vb, which also covers team, real-stats and draft cases.
-    ''' </summary>
     Public Sub dg_Stats_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        CType(Application.Current, Application).dg_Stats_HeaderClicked(sender, e)
+        ' The column's display position selects the sort code from the current report's
+        ' definition, and the report is rebuilt in that order.
+        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
+        glReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
+        GetReport()
+        ShowMainReport()
     End Sub
 
     Public Sub dg_EncStandings_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        CType(Application.Current, Application).dg_EncStandings_HeaderClicked(sender, e)
+        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
+        glReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
+        Mouse.OverrideCursor = Cursors.Wait
+        DisplayEncStandings()
+        Mouse.OverrideCursor = Nothing
     End Sub
 
     Public Sub dg_EncCoaches_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        CType(Application.Current, Application).dg_EncCoach_HeaderClicked(sender, e)
+        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
+        glReport.Sort = glRepCoach(glReportCoach.ID).ColSort(column.DisplayIndex)
+        Mouse.OverrideCursor = Cursors.Wait
+        DisplayEncCoaches()
+        Mouse.OverrideCursor = Nothing
     End Sub
 
     Public Sub dg_EncStats_HeaderClicked(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
-        CType(Application.Current, Application).dg_EncStats_HeaderClicked(sender, e)
+        Dim column As System.Windows.Controls.Primitives.DataGridColumnHeader = sender
+        glEncReport.Sort = glRep(glReport.ID).ColSort(column.DisplayIndex)
+        GetEncReport()
+        ShowMainEncReport()
     End Sub
 
     Private Sub EncStatsGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
