@@ -255,13 +255,15 @@ Module enums
     Public Const OT1 As Integer = 5
 
     ''' <summary>
-    ''' Indexes of glGame().Dice: d1 is the 1-100 roll, d2 and d3 the 0-9 dice.
+    ''' Indexes of glGame().Dice as the kickoff code reads them: d1 and d2 are both the 1-100 roll
+    ''' Dice(1) (d2 where its digits are tested), d3 and d4 the 0-9 dice Dice(2) and Dice(3), the
+    ''' same checks Engine_Kick makes on Dice(1) to Dice(3).
     ''' </summary>
     Public Enum eDice
         d1 = 1
-        d2
-        d3
-        d4
+        d2 = 1
+        d3 = 2
+        d4 = 3
     End Enum
     ''' <summary>
     ''' Sides as index of the two-team arrays: TeamID(0) is the visitor, TeamID(1) the home team.
