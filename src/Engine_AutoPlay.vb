@@ -159,6 +159,9 @@ Module Engine_AutoPlay
             If glRTS.InProgress Then SnapRTS()
             If .AllOver Then
                 UpdateStadium()
+                ' GameOver finished the game while AutoPlay was on, so the summary is shown here
+                ' (SnapRTS has shown it already in a simulcast).
+                If Not glRTS.InProgress Then ShowStadiumSummary()
             Else
                 ' ThisPlay is kept when an extra point is pending or it is 6. Otherwise it is
                 ' cleared for the next play call.

@@ -1125,7 +1125,8 @@ Module Engine_Timing
     ''' <summary>
     ''' Ends the game. A game played through AIGame (autoplay and previews) is finished by its
     ''' caller; any other, on screen or in a simulcast, is archived here by FinishGame, and the
-    ''' summary shown when it is the game on screen.
+    ''' summary shown when it is the game on screen (after autoplay from the stadium, by APG_Click
+    ''' once its loop ends).
     ''' </summary>
     Sub GameOver()
         With glGame(glGlobal.RTSGame)
