@@ -12,7 +12,7 @@ Public Class RulesTests
     ''' a later verb and text with no listed verb stay as they are.
     ''' </summary>
     <Fact> Public Sub CommentaryVerbAfterATeamTurnsPlural()
-        Assert.Equal("x *OPP* are ahead and is", fParseString("x *OPP* is ahead and is", 3, 5))
+        Assert.Equal("x *OPP* are ahead, it is said", fParseString("x *OPP* is ahead, it is said", 3, 5))
         Assert.Equal("*OFFN* have the ball", fParseString("*OFFN* has the ball", 1, 6))
         Assert.Equal("*OPP* punts", fParseString("*OPP* punts", 1, 5))
     End Sub

@@ -15,8 +15,9 @@ Public Class SeasonFilesTests
     End Function
 
     ''' <summary>
-    ''' One object of every table LoadSaveSeason writes goes out through LSBinary and comes back
-    ''' equal, and the rules go through the XML pair as LoadSaveSeason and the main screen use it.
+    ''' One object of every table LoadSaveSeason writes, and the global options, go out through
+    ''' LSBinary and come back equal; rules.xml and global.xml go through the XML pair as
+    ''' LoadSaveSeason, the main screen and the options loader use it.
     ''' </summary>
     <Fact> Public Sub SeasonTablesSaveAndLoadBack()
         Dim sDir As String = NewDir()
@@ -38,7 +39,8 @@ Public Class SeasonFilesTests
             New c_BestPlays(1, 1) {{New c_BestPlays, Nothing}, {Nothing, Nothing}},
             New Collection(Of c_StandingsDB) From {New c_StandingsDB},
             New c_SeasonOptionsDB With {.Exhibition = True},
-            New c_RTSDB}
+            New c_RTSDB,
+            New c_GlobalOptionsDB}
 
         For i As Integer = 0 To tables.Length - 1
             Dim sFile As String = IO.Path.Combine(sDir, i & ".s10")
@@ -61,6 +63,11 @@ Public Class SeasonFilesTests
         LSxml(rulesIn, IO.Path.Combine(sDir, "rules.xml"), True)
         Assert.Equal(37, rulesIn.FGYL)
         Assert.True(rulesIn.GPBack)
+        Dim opts As Object = New c_GlobalOptionsDB With {.SATLineGames = 7}
+        LSxml(opts, IO.Path.Combine(sDir, "global.xml"), False)
+        Dim optsIn As Object = New c_GlobalOptionsDB
+        DeSerializexml(optsIn, IO.Path.Combine(sDir, "global.xml"))
+        Assert.Equal(7, optsIn.SATLineGames)
         IO.Directory.Delete(sDir, True)
     End Sub
 
