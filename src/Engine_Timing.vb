@@ -1131,6 +1131,7 @@ Module Engine_Timing
     Sub GameOver()
         With glGame(glGlobal.RTSGame)
             .AllOver = True
+            .Finished = True
             .ClockStopped = True
             If Game_Run.InAIGame Then Exit Sub
             Engine_FinishGame.FinishGame()

@@ -614,8 +614,8 @@ Module enums
         RestoreSingle = 23
         CopySeason = 24
         RenameSeason = 25
-        DeleteSeason = 26
-        ConfirmDelete = 27
+        DeleteSeason = 27
+        ConfirmDelete = 26
         CancelDelete = 28
         EditStadium = 43
         NewStadium = 44
