@@ -164,6 +164,8 @@ Public Sub Snap()
                 RunTheBall(True)
             End If
             AddOFFNew()
+            ' The film header added at the top of this snap gets the play's table result.
+            If glSeasonOpt.GameFilm = True And glGlobal.Preview = False Then SetGFTable()
             If glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Play = 0 Then glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Play = 0
             ' Possession changed during the play, so the inside/outside defensive reads belong to
             ' the old defense and are cleared.
