@@ -78,7 +78,7 @@ Module Standings_C
                             glLSC(mNoTeams).t = teamStandings.t
                             glLSC(mNoTeams).Conf = sC
                             glLSC(mNoTeams).Div = sD
-                            glLSC(mNoTeams).NTDs = glTStatsO(115, teamStandings.id) - glTStatsO(115, teamStandings.id)
+                            glLSC(mNoTeams).NTDs = glTStatsO(115, teamStandings.id) - glTStatsD(115, teamStandings.id)
                             ' Only archived games count, and only when the HTH option is off. With
                             ' it on, NPConf and the SOS/SOV totals stay at their starting values.
                             For sR = 1 To glScheduleDB.Count - 1
