@@ -22,9 +22,10 @@ Module Stadium_Toss
             mChoice = 0
             mEditWeather = False
             mWinner = .Toss
-            ' Overtime gets its own toss; the opening one was drawn with the game.
+            ' Overtime gets its own toss; the opening one was drawn with the game. It is drawn as a
+            ' game roll, so over the internet both copies take the host's number.
             If glGA(glGlobal.RTSGame).Quarter > 4 Then
-                mWinner = CInt(fRand(2, 0)) - 1
+                IRN("OTToss") : mWinner = CInt(fRand(2, 1)) - 1
                 glGA(glGlobal.RTSGame).OTToss = mWinner
             End If
         End With
