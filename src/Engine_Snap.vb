@@ -811,12 +811,14 @@ Public Sub ClearQuarter()
 End Sub
 ''' <summary>
 ''' Applies the post-toss setup: the kickoff spot, or for college overtime the same placement rules
-''' as ClearQuarter.
+''' as ClearQuarter. The first college overtime series is counted here, once the toss has given
+''' the ball; SetOTPoss counts the later ones.
 ''' </summary>
 Public Sub FinaliseToss()
     With glGame(glGlobal.RTSGame)
         .YardLine = 45 - glSeasonRules.KOYL * 5
         If glGA(glGlobal.RTSGame).OT = True And glUserOpt.College = True Then
+            If .OTPoss(0) + .OTPoss(1) = 0 Then .OTPoss(.Poss) = 1
             If .Poss = glGA(glGlobal.RTSGame).GAPBP(glGA(glGlobal.RTSGame).GAPBP.Count - 1).Team Then
                 .YardLine = 75 + .KickMod
             Else

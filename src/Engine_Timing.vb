@@ -1086,19 +1086,38 @@ Module Engine_Timing
     ''' come, nothing changes. Otherwise the quarter ends: after the 1st and 3rd the teams change
     ''' ends and play on; after the 2nd the second half starts with a kickoff (NewQTR, which
     ''' FallThrough hands to ClearQuarter). After the 4th a game that is not level is over, and a
-    ''' level one goes to an overtime period with its own toss and kickoff. A level overtime period
-    ''' ends a regular-season game as a tie; a playoff game plays further periods, changing ends or
-    ''' kicking off again as after the 1st and 2nd quarters. In overtime the first score ends the
-    ''' game. ActualQuarters counts every period played, Quarter stops at 5.
+    ''' level one goes to overtime (OT) with its own toss. Pro overtime is a period that starts with
+    ''' a kickoff; a team that gains the ball there has one more OTPoss. Any lead ends it at once
+    ''' (before a try), unless the 2010 or 2022 rules still owe the first kicking team (OT1st) its
+    ''' possession (fGet2010OTOverNew, fGet2022OTOver). A level pro overtime period ends a
+    ''' regular-season game as a tie; a playoff game plays further periods, changing ends or
+    ''' kicking off again as after the 1st and 2nd quarters. College overtime has no clock: it is
+    ''' a series of possessions from the 75, each ending with a score (after the try) or when the
+    ''' ball changes hands, and it ends when, after equal possessions, the scores differ; until
+    ''' then SetOTPoss sets up the next one. ActualQuarters counts every period played, Quarter
+    ''' stops at 5.
     ''' </summary>
     Sub CheckEndOfPeriod()
         With glGame(glGlobal.RTSGame)
-            If .AllOver Or .Play.NeedXP Then Exit Sub
+            If .AllOver Then Exit Sub
             Dim bLevel As Boolean = glGA(glGlobal.RTSGame).Pts(0, 0) = glGA(glGlobal.RTSGame).Pts(0, 1)
-            If glGA(glGlobal.RTSGame).Quarter = 5 And Not bLevel Then
-                GameOver()
+            If glGA(glGlobal.RTSGame).OT And Not glUserOpt.College Then
+                If .Poss <> .OldPoss Then .OTPoss(.Poss) += 1
+                If Not bLevel And fGet2010OTOverNew() And fGet2022OTOver() Then
+                    GameOver()
+                    Exit Sub
+                End If
+            End If
+            If glGA(glGlobal.RTSGame).OT And glUserOpt.College Then
+                ' FinaliseToss counts the first series; a watched autoplay game skips the toss, so
+                ' there it is counted after its first snap.
+                If .OTPoss(0) + .OTPoss(1) = 0 Then .OTPoss(.OldPoss) = 1
+                ' A score leaves the kickoff (6) to come, which college overtime never plays.
+                If .Play.ThisPlay <> 6 And (.Play.NeedXP Or .Poss = .OldPoss) Then Exit Sub
+                If .OTPoss(0) = .OTPoss(1) And Not bLevel Then GameOver() Else SetOTPoss()
                 Exit Sub
             End If
+            If .Play.NeedXP Then Exit Sub
             If .Seconds > 0 Then Exit Sub
 
             If glGA(glGlobal.RTSGame).Quarter >= 4 And (Not bLevel Or (glGA(glGlobal.RTSGame).Quarter = 5 And Not glSeasonOpt.Playoff)) Then
@@ -1110,7 +1129,7 @@ Module Engine_Timing
             If glGA(glGlobal.RTSGame).Quarter < 5 Then glGA(glGlobal.RTSGame).Quarter += 1
             .Seconds = GetQuarterLength(glGA(glGlobal.RTSGame).Quarter)
             .ClockStopped = True
-            If glGA(glGlobal.RTSGame).Quarter = 5 And Not glUserOpt.College Then glGA(glGlobal.RTSGame).OT = True
+            If glGA(glGlobal.RTSGame).Quarter = 5 Then glGA(glGlobal.RTSGame).OT = True
             ' A new half (ActualQuarters 3, 5, 7 ...) starts with a kickoff, any other quarter with
             ' a change of ends.
             If .ActualQuarters Mod 2 = 1 Then
@@ -1119,6 +1138,29 @@ Module Engine_Timing
                 .Left(0) = Not .Left(0)
                 .Left(1) = Not .Left(1)
             End If
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Sets up the next college overtime series (the count of each team's is in OTPoss). The team
+    ''' that has had fewer series takes the ball; after a full round the team that had the last one
+    ''' starts the next, so the order alternates. The try flag left by a score is dropped, NewQTR
+    ''' has ClearQuarter place the ball, and the series' first play is marked for the box score.
+    ''' FinaliseToss (or CheckEndOfPeriod, with no toss shown) counts the first series.
+    ''' </summary>
+    Sub SetOTPoss()
+        With glGame(glGlobal.RTSGame)
+            If .OTPoss(0) = .OTPoss(1) Then
+                .Poss = .OldPoss
+            ElseIf .OTPoss(0) < .OTPoss(1) Then
+                .Poss = 0
+            Else
+                .Poss = 1
+            End If
+            .OTPoss(.Poss) += 1
+            .Play.NeedXP = False
+            .NewQTR = True
+            .OT1stPlay = True
         End With
     End Sub
 

@@ -149,6 +149,8 @@ Module Stadium_Toss
             End If
             If iChoice = 2 Then .KickOff = 1 - mWinner Else .KickOff = mWinner
             .Poss = .KickOff
+            ' College overtime has no kickoff: the receiving side has the first series.
+            If glUserOpt.College And glGA(glGlobal.RTSGame).OT Then .Poss = 1 - .KickOff
             Dim bLeft0 As Boolean
             Select Case fGetGameWeather(0).WindD
                 Case 1 To 4 : bLeft0 = (mWinner = 1)
