@@ -49,7 +49,7 @@ Module Enc_Create
             RooMessage("Encyclopedia Creation", "You need to select at least one season", "")
             Return False
         End If
-        If sName = "" Or sName = "Enter Encyclopedia Name" Then
+        If sName = "" Then
             RooMessage("Encyclopedia Creation", "Ensure encyclopedia name has been entered", "Please enter new name")
             Return False
         End If
@@ -89,8 +89,9 @@ Module Enc_Create
         glEncStandings.Clear() : glEncStandings.Add(New c_EncStandings)
         glEncGames.Clear() : glEncGames.Add(New c_EncGames)
         glEncGamesP.Clear() : glEncGamesP.Add(New c_EncGames)
-        glEncTeamHigh.Clear() : glEncTeamHighPO.Clear() : glEncTeamHighChamp.Clear()
-        glEncIndHigh.Clear() : glEncIndHighPO.Clear() : glEncIndHighChamp.Clear()
+        For Each l As IList(Of c_EncGameRec) In {glEncTeamHigh, glEncTeamHighPO, glEncTeamHighChamp, glEncIndHigh, glEncIndHighPO, glEncIndHighChamp}
+            l.Clear() : l.Add(New c_EncGameRec)
+        Next
     End Sub
 
     ''' <summary>
