@@ -57,7 +57,10 @@ Module Display_Game_Film
     Sub ShowFilmPlay()
         Dim h As c_FilmHeader = glGA(glGlobal.RTSGame).FilmHeader(mFilmNo)
         Dim p As c_PBP = Nothing
-        If h.PBP >= 0 And h.PBP < glGA(glGlobal.RTSGame).GAPBP.Count Then p = glGA(glGlobal.RTSGame).GAPBP(h.PBP)
+        ' SetGameFilmHeader stores the entry count at the snap; the play's own entry, added by
+        ' SetPBP_Snap before it, is the one below.
+        Dim iPBP As Integer = h.PBP - 1
+        If iPBP >= 0 And iPBP < glGA(glGlobal.RTSGame).GAPBP.Count Then p = glGA(glGlobal.RTSGame).GAPBP(iPBP)
         ShowFilmScoreboard(h, p)
         ShowFilmField(h, p)
         ShowFilmButtons()
@@ -82,7 +85,8 @@ Module Display_Game_Film
         'Dice
         glSeasonW.stk_filmdice.Children.Clear()
         For i As Integer = 0 To UBound(h.Dice)
-            If h.Dice(i) IsNot Nothing Then
+            ' StorePlayTestDice fills the slots past the play's dice with blank ones.
+            If h.Dice(i) IsNot Nothing AndAlso Trim(h.Dice(i).Title) <> "" Then
                 With h.Dice(i)
                     Dim tb As New TextBlock
                     tb.Text = .Title & "  " & Format(.Dice1, "") & " " & Format(.Dice2, "") & " " & Format(.Dice3, "") & " " & Format(.Dice4, "")
@@ -126,7 +130,7 @@ Module Display_Game_Film
             Dim s As String = fGetTH(p.Qtr) & " Qtr"
             If p.Qtr > 4 Then s = "OT"
             AddGridTB(g, s, New SolidColorBrush(glSkin.High), 0, 1, "C", 16)
-            AddGridTB(g, Format(Int(p.Seconds / 60), "#0") & ":" & Format(p.Seconds Mod 60, "00"), New SolidColorBrush(glSkin.High), 1, 1, "CB", 24)
+            AddGridTB(g, Format(Int(p.Time / 60), "#0") & ":" & Format(p.Time Mod 60, "00"), New SolidColorBrush(glSkin.High), 1, 1, "CB", 24)
             s = fGetTH(p.Down) & " & " & Format(p.ToGo, "") & " on the " & fGetYL(p.YardLine)
             If h.NeedXP Then s = "Try"
             AddGridTB(g, s, glGlobal.fBrush, 2, 1, "C", 14)

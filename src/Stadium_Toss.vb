@@ -22,6 +22,9 @@ Module Stadium_Toss
             mChoice = 0
             mEditWeather = False
             mWinner = .Toss
+            ' The second half has no new toss: the loser of the opening one has the choice, which
+            ' also puts the teams at the other ends (TossChoose).
+            If glGA(glGlobal.RTSGame).Quarter = 3 Then mWinner = 1 - .Toss : mCall = -1
             ' Overtime gets its own toss; the opening one was drawn with the game. It is drawn as a
             ' game roll, so over the internet both copies take the host's number.
             If glGA(glGlobal.RTSGame).Quarter > 4 Then
@@ -32,7 +35,8 @@ Module Stadium_Toss
         HideTable()
         glSeasonW.cnv_field.Visibility = Visibility.Hidden
         glSeasonW.bdr_toss.Visibility = Visibility.Visible
-        DrawToss()
+        ' An AI team with the second-half choice receives at once, as in TossCall.
+        If mCall = -1 And glGame(glGlobal.RTSGame).Teams(mWinner).AIToss Then TossChoose(2) Else DrawToss()
     End Sub
 
     ''' <summary>
@@ -79,7 +83,8 @@ Module Stadium_Toss
                     s &= " (waiting)"
                 End If
             ElseIf mChoice = 0 Then
-                s = fGetTossTeam(0) & " calls " & fGetCoin(mCall) & ". It's " & fGetCoin(fGetCoinFace()) & ". " & fGetTossTeam(mWinner) & " wins the toss"
+                s = fGetTossResult() & fGetTossTeam(mWinner) & " wins the toss"
+                If mCall = -1 Then s = fGetTossTeam(mWinner) & " has the second-half choice"
                 If AmIInternetTeam(mWinner) Then
                     stk.Children.Add(AddButton("Receive", "2", 15, 0, 0, True, False, False, False, 1, 0, w))
                     stk.Children.Add(AddButton("Kick", "1", 15, 0, 0, True, False, False, False, 1, 0, w))
@@ -87,7 +92,7 @@ Module Stadium_Toss
                     s &= " (waiting)"
                 End If
             Else
-                s = fGetTossTeam(0) & " calls " & fGetCoin(mCall) & ". It's " & fGetCoin(fGetCoinFace()) & ". " & fGetTossTeam(mWinner)
+                s = fGetTossResult() & fGetTossTeam(mWinner)
                 If mChoice = 2 Then s &= " elects to receive. " Else s &= " elects to kick. "
                 s &= fGetTossTeam(.KickOff) & " will kick off"
                 ' Online only the winner's copy starts, so TOSS is sent once.
@@ -111,6 +116,14 @@ Module Stadium_Toss
 
     Function fGetTossTeam(ByVal iT As Integer) As String
         Return fGetYearTeam(glGA(glGlobal.RTSGame).TeamID(iT))
+    End Function
+
+    ''' <summary>
+    ''' The call and the face that landed; none in the second half (mCall -1).
+    ''' </summary>
+    Function fGetTossResult() As String
+        If mCall = -1 Then Return ""
+        Return fGetTossTeam(0) & " calls " & fGetCoin(mCall) & ". It's " & fGetCoin(fGetCoinFace()) & ". "
     End Function
 
     Function fGetCoin(ByVal iFace As Integer) As String
@@ -144,7 +157,7 @@ Module Stadium_Toss
         With glGame(glGlobal.RTSGame)
             If glGA(glGlobal.RTSGame).Quarter > 4 Then
                 glGA(glGlobal.RTSGame).OTTossChoice = iChoice
-            Else
+            ElseIf mCall <> -1 Then ' the opening choice stays recorded
                 glGA(glGlobal.RTSGame).TossChoice = iChoice
             End If
             If iChoice = 2 Then .KickOff = 1 - mWinner Else .KickOff = mWinner
