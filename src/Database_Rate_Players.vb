@@ -146,9 +146,10 @@ Module Database_Rate_Players
     End Sub
 
     ''' <summary>
-    ''' Hurry, sack and scramble lines from the sacks taken. A QB is hurried more as he is sacked
-    ''' more than the league; a sack comes on a hurried drop when the dice reach the Sack line, and
-    ''' a scramble when they stay under SCR.
+    ''' Hurry, sack and scramble lines from the sacks taken. The pass is hurried when the 0-99 roll
+    ''' reaches HUR, so 100 - HUR is the hurry share: 20 for a QB sacked at the league rate (HUR 80,
+    ''' BaseHUR 36 in Draft_DV), more as he is sacked more. A sack comes on a hurried drop when the
+    ''' dice reach the Sack line, and a scramble when they stay under SCR.
     ''' </summary>
     Private Sub SetQBSacks(ByVal i As Integer, ByVal sacks As Single)
         Dim p As c_PlayersDB = glPlayersDB(i)
@@ -159,10 +160,11 @@ Module Database_Rate_Players
         Dim lgSack As Single = mGLSack
         If lgSack <= 0 Then lgSack = sackPct
         With p.QB
-            .HUR = 36
-            If lgSack > 0 Then .HUR = CSng(Math.Round(fClamp(36 * sackPct / lgSack, 20, 60), 0))
-            .Sack = CSng(Math.Round(fClamp(101 - sackPct * 100 / .HUR, 1, 100), 0))
-            .SCR = CInt(fClamp(Math.Round(s(12) / drops * 100 * 100 / .HUR), 0, 50))
+            Dim hur As Single = 20
+            If lgSack > 0 Then hur = CSng(Math.Round(fClamp(20 * sackPct / lgSack, 5, 45), 0))
+            .HUR = 100 - hur
+            .Sack = CSng(Math.Round(fClamp(101 - sackPct * 100 / hur, 1, 100), 0))
+            .SCR = CInt(fClamp(Math.Round(s(12) / drops * 100 * 100 / hur), 0, 50))
         End With
     End Sub
 
@@ -194,8 +196,8 @@ Module Database_Rate_Players
     End Sub
 
     ''' <summary>
-    ''' Run card: carries a game, the average built as Draft_DV reads it back
-    ''' (0.2 * (Rat + 15.5 + LGR + 2 * RatA) + 0.5 yards a carry), touchdown letter and workload.
+    ''' Run card: carries a game, the rating as the engine's run table reads it (columns 1 to 38,
+    ''' about six columns a yard, column 1 near 2.25 yards a carry), touchdown letter and workload.
     ''' </summary>
     Private Sub SetRunCard(ByVal p As c_PlayersDB)
         Dim s() As Single = p.RealStatsT
@@ -205,7 +207,7 @@ Module Database_Rate_Players
             If s(12) <= 0 Then Exit Sub
             SetLong(s(16), .LGR, .LGRD)
             Dim ypc As Single = s(13) / s(12)
-            .Rat = CSng(Math.Round((ypc - 0.5) / 0.2 - 15.5 - .LGR - 2 * .RatA, 1))
+            .Rat = CSng(Math.Round(fClamp(1 + (ypc - 2.25) * 6, 1, 38), 1))
             .RatI = .Rat
             .RatO = .Rat
             ' a+ (1) to f (6) by touchdowns a carry.

@@ -8,7 +8,8 @@ Module Legacy_UID
     ''' <summary>
     ''' Rebuilds glUIDDB from the players and defenders. Records with the same first name, surname
     ''' and draft year are one person and get the same UID; everything else in the old list is
-    ''' dropped.
+    ''' dropped. The Cross arrays are rebuilt for the new numbers, as the ID reset option reads
+    ''' them with no CrossUID of its own.
     ''' </summary>
     Public Sub ResetUIDFull()
         glUIDDB.Clear()
@@ -26,6 +27,7 @@ Module Legacy_UID
                 AddTeamUID(Trim(.cName), Trim(.sName), .UID, .Team, .DraftYear)
             End With
         Next
+        CrossUID()
     End Sub
 
     ''' <summary>
