@@ -1438,9 +1438,6 @@ Partial Module Display_BoxScore
 		Next
 	End Sub
 	''' <summary>
-	''' Player i goes on row iRow + i; two spacer rows are added after the list.
-	''' </summary>
-	''' <summary>
 	''' One stat block for team iT on the last row of g: the header, then every player of the team
 	''' whose qualifying value is above 0, highest first. iQual is a GAStats column, or -9 for
 	''' kicking (points and attempts) and -11 for tackles, assists and sacks together. iSort is the
@@ -1479,6 +1476,9 @@ Partial Module Display_BoxScore
 		Next
 		ShowIndBoxStats(g, iT, iP, iNOP, Stats, iRow)
 	End Sub
+	''' <summary>
+	''' Player i goes on row iRow + i; two spacer rows are added after the list.
+	''' </summary>
 	Sub ShowIndBoxStats(g As Grid, iT As Int32, iP(,) As Int32, iNOP() As Int32, Stats As String, iRow As Int32)
 		'display all guys who had stats for this team, from QB on down
 		Dim f As Media.Brush = New SolidColorBrush(glSkin.Fore)

@@ -22,9 +22,7 @@ Module Standings_WC
     Public mToSort(20) As Integer
 
     ''' <summary>
-    ''' Applies the tiebreakers listed in glTBWC, in order, to the teams at mToSort positions 1 to
-    ''' sNOT, and a code of 0 skips an entry. Stages may shrink sNOT by eliminating teams. The first
-    ''' stage that advances a team ends the pass.
+    ''' Orders the wild-card teams of one conference, glWC(1..nTeams), breaking ties with SortWCTeams.
     ''' </summary>
     Public Sub SortWC(ByVal nTeams As Integer, ByVal sConf As Integer)
         Dim i As Integer, mNOT As Integer, tPct As Single, bDone As Boolean
@@ -72,6 +70,11 @@ Module Standings_WC
         Loop Until bDone
     End Sub
 
+    ''' <summary>
+    ''' Applies the tiebreakers listed in glTBWC, in order, to the teams at mToSort positions 1 to
+    ''' sNOT, and a code of 0 skips an entry. Stages may shrink sNOT by eliminating teams. The first
+    ''' stage that advances a team ends the pass.
+    ''' </summary>
     Public Sub SortWCTeams(ByVal sNOT As Integer, ByVal sConf As Integer)
 
         Dim sNOTo As Integer, x As Integer
