@@ -24,6 +24,10 @@ Module Internet_SendData
         End With
         glInternet.ClientTeam = 1 - glInternet.ServerTeam
         glInternet.bSave = bSave
+        ' The guest is at the stadium only once it answers for this game's file.
+        glInternet.ClientHuddle = False
+        ' The overtime toss is drawn here, as the opening one is, so it reaches the guest in the file.
+        If glGA(g).Quarter < 5 Then glGA(g).OTToss = CInt(fRand(2, 0)) - 1
 
         Dim sDir As String = glUserPath & "InternetSend\"
         If IO.Directory.Exists(sDir) Then IO.Directory.Delete(sDir, True)

@@ -25,10 +25,10 @@ Module Stadium_Toss
             ' The second half has no new toss: the loser of the opening one has the choice, which
             ' also puts the teams at the other ends (TossChoose).
             If glGA(glGlobal.RTSGame).Quarter = 3 Then mWinner = 1 - .Toss : mCall = -1
-            ' Overtime gets its own toss; the opening one was drawn with the game. It is drawn as a
-            ' game roll, so over the internet both copies take the host's number.
+            ' Overtime gets its own toss; the opening one was drawn with the game. Over the internet
+            ' the host drew it with the game as well (SendInternetGame), so both copies agree.
             If glGA(glGlobal.RTSGame).Quarter > 4 Then
-                IRN("OTToss") : mWinner = CInt(fRand(2, 1)) - 1
+                If glInternet.Connected Then mWinner = glGA(glGlobal.RTSGame).OTToss Else mWinner = CInt(fRand(2, 0)) - 1
                 glGA(glGlobal.RTSGame).OTToss = mWinner
             End If
         End With
