@@ -21,7 +21,7 @@ Public Class SeasonFilesTests
     ''' </summary>
     <Fact> Public Sub SeasonTablesSaveAndLoadBack()
         Dim sDir As String = NewDir()
-        Dim team As New c_TeamDB With {.Name = "Chicago", .Nickname = "Bears"}
+        Dim team As New c_TeamDB With {.Name = "Riverton", .Nickname = "Otters"}
         Dim player As New c_PlayersDB With {.sName = "Smith", .Team = 1}
         Dim tables As Object() = {
             New Collection(Of c_PlayersDB) From {Nothing, player},
@@ -55,7 +55,7 @@ Public Class SeasonFilesTests
 
         Dim teams As Object = Nothing
         LSBinary(teams, IO.Path.Combine(sDir, "3.s10"), True)
-        Assert.Equal("Bears", teams(1).Nickname)
+        Assert.Equal("Otters", teams(1).Nickname)
 
         Dim rules As Object = New c_SeasonRulesDB With {.FGYL = 37, .GPBack = True}
         Serializexml(rules, IO.Path.Combine(sDir, "rules.xml"))
