@@ -13,7 +13,7 @@ Module Enc_Create
     ''' <summary>
     ''' Lower-case team key "name_nickname" to its franchise key, read by fFFOK from the franchise
     ''' definition file. Each line of that file lists team keys separated by commas; the first
-    ''' names the franchise, e.g. "Phoenix_Cardinals,Chicago_Cardinals,St. Louis_Cardinals".
+    ''' names the franchise, e.g. "Riverton_Otters,Lakeside_Otters".
     ''' Teams not listed are franchises of their own.
     ''' </summary>
     Private mFranchiseMap As New Dictionary(Of String, String)
