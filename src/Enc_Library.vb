@@ -57,7 +57,7 @@ Module Enc_Library
     ''' <summary>
     ''' Team text for player stat line iStat, from glEncPlayerStatsPO when iShowing is 1 and from
     ''' glEncPlayerStats otherwise. A line with a team names that team; a career line lists the
-    ''' franchises the player's franchise lines belong to, e.g. "Chi, Det".
+    ''' franchises the player's franchise lines belong to, e.g. "Riv, Lak".
     ''' </summary>
     Public Function fGetEncPlayerTeam(ByVal iStat As Long, ByVal iShowing As Integer) As String
         Dim cStats = If(iShowing = 1, glEncPlayerStatsPO, glEncPlayerStats)

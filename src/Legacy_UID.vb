@@ -136,9 +136,7 @@ Module Legacy_UID
 
     Private Sub SetUIDName(ByVal i As Integer)
         With glUIDDB(i)
-            Dim c As String = Trim(.cName), s As String = Trim(.sName)
-            ' An initial such as "J." joins the surname with no space, as in fGetNameP.
-            If Right(c, 1) = "." Or c = "" Or s = "" Then .Name = c & s Else .Name = c & " " & s
+            .Name = fGetNameP(i)
             .dName = fShortUIDName(i)
         End With
     End Sub
