@@ -380,10 +380,10 @@ Module Print_BoxscoreSummary
 
                 mThisRow = mThisRow + 1
                 PrintText(e, "Punts - average", mLMargin, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
-                ' GATeam(137) is kept in tenths and divided by 10 for one decimal place. "#00.0"
-                ' pads to two integer digits, so 423 prints as 42.3 and 5 prints as 00.5.
-                PrintTextR(e, Format(.GATeam(50, 0), "") & "-" & Format(.GATeam(137, 0) / 10, "#00.0"), mLMargin + mStatSpace + (mStatPoint * 0), mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
-                PrintTextR(e, Format(.GATeam(50, 1), "") & "-" & Format(.GATeam(137, 1) / 10, "#00.0"), mLMargin + mStatSpace + (mStatPoint * 1), mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
+                ' GATeam(137) holds the gross punting average that SetTeamCalcs rounds for the game.
+                ' "#00.0" pads to two integer digits, so 42 prints as 42.0.
+                PrintTextR(e, Format(.GATeam(50, 0), "") & "-" & Format(.GATeam(137, 0), "#00.0"), mLMargin + mStatSpace + (mStatPoint * 0), mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
+                PrintTextR(e, Format(.GATeam(50, 1), "") & "-" & Format(.GATeam(137, 1), "#00.0"), mLMargin + mStatSpace + (mStatPoint * 1), mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
 
                 mThisRow = mThisRow + 1
                 PrintText(e, "Punt returns - yards", mLMargin, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)

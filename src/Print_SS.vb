@@ -457,7 +457,7 @@ Module Print_SS
         If Not glSeasonOpt.Playoff Then If glStandingsDB(glGlobal.Team).Games = 0 Then Exit Sub
 
         Dim Name, SName As String, Z, Divisor, Offset, Comp, StatNo As Integer
-        Dim V, VO2 As Integer
+        Dim V, VO2 As Single
         Dim j, Disp, II As Integer
         For Z = 1 To UBound(glTables.TSRepTeam)
             'POffen -- Pstats:DataArray
@@ -490,20 +490,20 @@ Module Print_SS
                     Name = Format(Int(V / 60), "#0")
                     Name = Name & ":" & Format(V - Int(V / 60) * 60, "00")
                 Else
-                    ' Format 1 stores tenths (253 prints "25.3"); format 2 is a ratio printed
+                    ' Format 1 prints one decimal (25.3 prints "25.3"); format 2 is a ratio printed
                     ' times 100.
                     If Offset = 1 Then
-                        Name = Format(V / 10, "##0.0")
+                        Name = Format(V, "##0.0")
                     ElseIf Offset = 2 Then
                         Name = Format(V * 100, "##0.0")
                     Else
                         Name = Format(V, "")
                     End If
-                    ' A nonzero companion field adds "-" and its value, shown in tenths when the
+                    ' A nonzero companion field adds "-" and its value, shown with one decimal when the
                     ' divisor digit is 1.
                     If Comp > 0 Then
                         If Divisor = 1 Then
-                            Name = Name & "-" & Format(VO2 / 10, "##0.0")
+                            Name = Name & "-" & Format(VO2, "##0.0")
                         Else
                             Name = Name & "-" & Format(VO2, "")
                         End If
