@@ -212,11 +212,7 @@ Module Display_Leaders
                 Case 2, 4
                     Dim local As Boolean
                     local = mShowWhat = 4
-                    ' On defense only penalties (19) is inverted.
-                    Select Case glReport.Sort
-                        Case 19
-                            local = Not local
-                    End Select
+                    ' GetReportTeamDef itself turns penalties (19) and times sacked (41) round.
                     GetReportTeamDef(local)
 
                 Case 5

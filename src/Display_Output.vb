@@ -423,8 +423,6 @@ Module Display_Output
                         ' Conference filters are offset by 200, so a conference number is not
                         ' mistaken for a team number.
                         glReport.Filter = glGlobal.ConfFilter + 200
-                    ElseIf glGlobal.Team > 0 Then
-                        glReport.Filter = glGlobal.Team
                     End If
                     glReport.Sort = glRep(glReport.ID).Sort
                     glReport.Team = True

@@ -558,9 +558,13 @@ Module Display_Stats
 
     ''' <summary>
     ''' Team defense report: the stats are the opponents', so the fewest come first, or the most
-    ''' when bHigh is set.
+    ''' when bHigh is set. As in SortTeamsDB, the columns where more is good turn that round.
     ''' </summary>
     Public Sub GetReportTeamDef(ByVal bHigh As Boolean)
+        Select Case glReport.Sort
+            Case 15, 17, 19, 20, 40 To 42, 77
+                bHigh = Not bHigh
+        End Select
         GetReportTeam(False, Not bHigh)
     End Sub
 
