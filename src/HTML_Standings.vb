@@ -37,9 +37,9 @@ Module HTML_Standings
             End If
         Next
 
-        ' Wild card and leader tables need tie-breakers to be shown, fewer than 90 free teams and
-        ' the Playoff option off.
-        If glGlobal.ShowTB = True And glSeasonOpt.FreeTeams < 90 And glSeasonOpt.Playoff = False Then HTMLWildCard()
+        ' Wild card and leader tables need the wild card tab to be shown, fewer than 90 free teams
+        ' and the Playoff option off.
+        If glGlobal.ShowWC = True And glSeasonOpt.FreeTeams < 90 And glSeasonOpt.Playoff = False Then HTMLWildCard()
 
 
         ' Closes the last table, which ShowHTMLStandings or HTMLWildCard leaves open.

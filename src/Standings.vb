@@ -283,10 +283,10 @@ Module Standings
             Next sT
         Next sC
         SortChampMaster()
-        ' The wild card tab and the tie-breaker notes belong to the seasons whose options show the
-        ' Tie Breakers page: not college, exhibition or playoff seasons.
-        glGlobal.ShowTB = Not (glUserOpt.College Or glSeasonOpt.Exhibition Or glSeasonOpt.Playoff)
-        glGlobal.ShowWC = glGlobal.ShowTB
+        ' The tie-breaker notes belong to league seasons, college ones too (Standings_C writes
+        ' theirs); the wild card tab only to the seasons whose options show the Tie Breakers page.
+        glGlobal.ShowTB = Not (glSeasonOpt.Exhibition Or glSeasonOpt.Playoff)
+        glGlobal.ShowWC = glGlobal.ShowTB And Not glUserOpt.College
     End Sub
 
     ''' <summary>
