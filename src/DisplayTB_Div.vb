@@ -66,6 +66,7 @@ Private mNoTBs As Integer, mTB(20) As Integer, mOK As Boolean, mTags() As Intege
 
         For i = 1 To mNoTBs
             If mTB(i) > 0 Then
+                k += 1
                 Dim stk As New StackPanel
                 stk.Orientation = Orientation.Horizontal
 
@@ -75,9 +76,9 @@ Private mNoTBs As Integer, mTB(20) As Integer, mOK As Boolean, mTags() As Intege
                 ' and 40-pixel rows.
                 t.Width = glSeasonW.ActualWidth / 40
                 t.VerticalAlignment = VerticalAlignment.Top
-                ' Active rows show their current position, so clicking Order without changes keeps
-                ' the same order.
-                t.Text = i
+                ' Active rows show their place in the current order, so clicking Order without
+                ' changes keeps the same order.
+                t.Text = k
                 AddHandler t.TextChanged, AddressOf TBDiv_Changed
 
                 stk.Children.Add(t)
@@ -92,20 +93,19 @@ Private mNoTBs As Integer, mTB(20) As Integer, mOK As Boolean, mTags() As Intege
 
                 AddStkTB(stk, glTBDivN(mTB(i)), 0, "W", "")
 
-                t.Tag = i
-                mText(i) = i
-                mTags(i) = mTB(i)
+                t.Tag = k
+                mText(k) = k
+                mTags(k) = mTB(i)
                 mUsed(mTB(i)) = True
-
-                k += 1
 
             End If
         Next
 
-        ' A tie-breaker without a position gets a blank box. Val reads a blank as 0, which means
-        ' switched off.
+        ' A tie-breaker without a position gets a blank box in the rows after the active ones. Val
+        ' reads a blank as 0, which means switched off.
         For i = 1 To mNoTBs
             If mUsed(i) = False Then
+                k += 1
                 Dim stk As New StackPanel
                 stk.Orientation = Orientation.Horizontal
 
@@ -123,12 +123,10 @@ Private mNoTBs As Integer, mTB(20) As Integer, mOK As Boolean, mTags() As Intege
 
                 AddStkTB(stk, glTBDivN(i), 0, "W", "")
 
-                t.Tag = 0
+                t.Tag = k
 
-                mText(i) = ""
-                mTags(i) = i
-
-                k += 1
+                mText(k) = ""
+                mTags(k) = i
 
             End If
         Next

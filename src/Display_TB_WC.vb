@@ -48,17 +48,18 @@ Module Display_TB_WC
         ' t(k) marks tie-breaker k as already listed, so the second loop adds only the disabled
         ' ones.
         Dim t(mNoTBs) As Boolean
-        ' Active tie-breakers come first, in their current position. The box shows that position,
-        ' and its tag sends edits to mText(i).
+        ' Active tie-breakers come first, in their current order. The box shows the place in that
+        ' order, and its tag sends edits to mText(cnt), the row's own entry.
         For i = 1 To mNoTBs
             If mTB(i) > 0 Then
+                cnt = cnt + 1
                 Dim stkptop As New StackPanel
 
                 stkptop.Orientation = Orientation.Horizontal
                 Dim tb As TextBox = GetTextBox()
                 tb.Width = glSeasonW.ActualWidth / 40
                 tb.VerticalAlignment = VerticalAlignment.Top
-                tb.Text = i
+                tb.Text = cnt
                 AddHandler tb.TextChanged, AddressOf TBWC_Changed
                 stkptop.Children.Add(tb)
                 stkptop.Height = glSeasonW.ActualHeight / 20
@@ -67,17 +68,17 @@ Module Display_TB_WC
                 Grid.SetRow(stkptop, gd.RowDefinitions.Count - 1)
                 gd.Children.Add(stkptop)
                 AddStkTB(stkptop, glTBWCN(mTB(i)), 0, "W", "")
-                tb.Tag = i
-                mText(i) = i
-                mTags(i) = mTB(i)
+                tb.Tag = cnt
+                mText(cnt) = cnt
+                mTags(cnt) = mTB(i)
                 t(mTB(i)) = True
-                cnt = cnt + 1
             End If
         Next i
-        ' Disabled tie-breakers follow with a blank box, which Val reads as 0 unless a position is
-        ' typed.
+        ' Disabled tie-breakers follow in the next rows with a blank box, which Val reads as 0
+        ' unless a position is typed.
         For i = 1 To mNoTBs
             If t(i) = False Then
+                cnt = cnt + 1
                 Dim stkptop As New StackPanel
 
                 stkptop.Orientation = Orientation.Horizontal
@@ -90,10 +91,9 @@ Module Display_TB_WC
                 gd.RowDefinitions.Add(New RowDefinition())
                 Grid.SetRow(stkptop, gd.RowDefinitions.Count - 1)
                 AddStkTB(stkptop, glTBWCN(i), 0, "W", "")
-                tb.Tag = 0
-                mText(i) = ""
-                mTags(i) = i
-                cnt = cnt + 1
+                tb.Tag = cnt
+                mText(cnt) = ""
+                mTags(cnt) = i
             End If
         Next i
         gd.RowDefinitions.Add(New RowDefinition())
