@@ -1008,10 +1008,9 @@ Module Print_Boxscore
             mOpt2 = Val(Mid(glTables.TSRep(mRowCount), 34, 3))
             PrintText(e, mLine, mLMargin, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
             For mTeam = 0 To 1
-                ' Row number 0 prints red-zone scores (row 164, touchdowns plus field goals), a hyphen, then
-                ' red-zone trips (row 161), as the on-screen and HTML box scores do.
+                ' Row number 0 prints the sum of rows 146 and 147, a hyphen, then row 148.
                 If mPos = 0 Then
-                    mLine = Format(glGA(glGlobal.RTSGame).GATeam(164, mTeam), "") & "-" & Format(glGA(glGlobal.RTSGame).GATeam(161, mTeam), "")
+                    mLine = Format(glGA(glGlobal.RTSGame).GATeam(146, mTeam) + glGA(glGlobal.RTSGame).GATeam(147, mTeam), "") & "-" & Format(glGA(glGlobal.RTSGame).GATeam(148, mTeam), "")
                 Else
                     ' Row 21 is a count of seconds.
                     If mPos = 21 Then
