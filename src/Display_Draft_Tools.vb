@@ -1269,6 +1269,7 @@ Public Module Display_Draft_Tools
                 LSBinary(Team, f, True)
             End If
             Team.Team.Stadium = FindStadiumID(Team.Stadium)
+            glTeamDB(1) = Team.Team
         End If
     End Sub
 

@@ -589,7 +589,7 @@ Module Display_Exhibition
 
             msg.Close()
             Mouse.SetCursor(Cursors.Wait)
-            LoadSaveSeason()
+            LoadSaveSeason(True, False)
             glGlobal.Menu = 1
             SetSeasonMenu(1)
 

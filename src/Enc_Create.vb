@@ -479,8 +479,10 @@ Module Enc_Create
             End If
         Next
 
-        ' Season UIDs are new each season, so the matches start again.
+        ' Season UIDs are new each season, so the matches start again, and the name map is built
+        ' again from the encyclopedia open now.
         mUIDPlayer.Clear()
+        mPlayerKey.Clear()
         mOffDB.Clear()
         mDefDB.Clear()
         For i As Integer = 1 To glPlayersDB.Count - 1
@@ -901,7 +903,8 @@ Module Enc_Create
                 ReDim es.PlayoffPos(3)
             End If
         Next
-        For Each es As c_EncStandings In glEncStandings
+        ' fGetEncStandRow can add a career line, so the loop runs over a copy of the list.
+        For Each es As c_EncStandings In glEncStandings.ToList
             If es.Year > 0 And es.Opp = 0 And es.FID > 0 Then
                 With glEncStandings(fGetEncStandRow(es.FID, 0, 0, 0))
                     For k As Integer = 0 To 1 : .PORecord(k) += es.PORecord(k) : Next

@@ -327,6 +327,9 @@ Module Internet_Data
 
         Dim hdr As New c_InternetHeader
         DeSerializexml(hdr, sDir & "header.xml")
+        ' hdr.Year names a season folder: none of the characters IsInvalidDir refuses in season
+        ' names, and not "." or "..".
+        If IsInvalidDir(hdr.Year) Or Replace(hdr.Year, ".", "") = "" Then Internet_NoSeason() : Exit Sub
         glUserOpt.College = hdr.College
         glGlobal.Year = hdr.Year
         Dim sSeason As String = glUserPath & fSeasonDir() & "\" & hdr.Year

@@ -181,7 +181,7 @@ Public Class Client
     Public Event Received(ByVal sender As Client, ByVal Text As String)
     Public Event Lost(ByVal sender As Client)
 
-    ''' <summary> Folder a received file is written to, under the name the sender gives. </summary>
+    ''' <summary> Folder the received Internet.zip is written to. </summary>
     Public FileFolder As String = ""
 
     Private Const BufSize As Integer = 8192
@@ -237,7 +237,10 @@ Public Class Client
                     Case CommandEnum.Message
                         RaiseEvent Received(Me, ReadText())
                     Case CommandEnum.TransferFile
-                        Dim sPath As String = IO.Path.Combine(FileFolder, IO.Path.GetFileName(ReadText()))
+                        ' The program only ever sends Internet.zip; any other name, or a path, is refused.
+                        Dim sName As String = ReadText()
+                        If sName <> "Internet.zip" Then Throw New IO.InvalidDataException("Unexpected file")
+                        Dim sPath As String = IO.Path.Combine(FileFolder, sName)
                         Dim lLength As Integer = ReadInteger()
                         ' Written aside and moved in whole, so the file is never seen half written.
                         Using fs As New IO.FileStream(sPath & ".part", IO.FileMode.Create)

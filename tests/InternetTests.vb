@@ -89,7 +89,7 @@ Public Class InternetTests
     End Sub
 
     ''' <summary>
-    ''' A file sent by the other side lands in FileFolder under its bare name, and a file that
+    ''' Internet.zip sent by the other side lands in FileFolder whole, and a file that
     ''' cannot be opened sends nothing, so the link stays in step for the next message.
     ''' </summary>
     <Fact> Public Sub FilesArriveWholeAndAMissingOneSendsNothing()
@@ -100,12 +100,12 @@ Public Class InternetTests
         Dim tcp As TcpClient = Connect(host, hostEvents, guest, guestEvents)
         host.FileFolder = sDir
 
-        Assert.ThrowsAny(Of IO.IOException)(Sub() guest.Send(Client.CommandEnum.TransferFile, New String() {IO.Path.Combine(sDir, "none.zip"), "internet.zip"}))
+        Assert.ThrowsAny(Of IO.IOException)(Sub() guest.Send(Client.CommandEnum.TransferFile, New String() {IO.Path.Combine(sDir, "none.zip"), "Internet.zip"}))
         ' A file command as Send writes it, the content in one write.
         Dim content(20000) As Byte
         content(20000) = 9
         Dim raw As New StreamHelper(tcp.GetStream, 8192)
-        Dim name() As Byte = raw.GetBytes("../elsewhere/internet.zip")
+        Dim name() As Byte = raw.GetBytes("Internet.zip")
         raw.Write(CInt(Client.CommandEnum.TransferFile))
         raw.Write(name.Length)
         raw.Write(name)
@@ -114,10 +114,37 @@ Public Class InternetTests
         guest.Send(Client.CommandEnum.Message, New String() {"#DONE"})
 
         Assert.Equal("R:#DONE", NextEvent(hostEvents))
-        Assert.Equal(content, IO.File.ReadAllBytes(IO.Path.Combine(sDir, "internet.zip")))
+        Assert.Equal(content, IO.File.ReadAllBytes(IO.Path.Combine(sDir, "Internet.zip")))
         Assert.Equal(1, IO.Directory.GetFiles(sDir).Length)
         host.Dispose()
         guest.Dispose()
+        IO.Directory.Delete(sDir, True)
+    End Sub
+
+    ''' <summary>
+    ''' The program only ever sends Internet.zip: a file under another name, or with a path, is not
+    ''' written anywhere, and the link drops.
+    ''' </summary>
+    <Fact> Public Sub OtherFileNamesAndPathsAreRefused()
+        Dim sDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "s10net_" & Guid.NewGuid.ToString("N"))
+        Dim sUser As String = IO.Path.Combine(sDir, "user")
+        IO.Directory.CreateDirectory(sUser)
+        For Each sName As String In {"FinalWhistle.txt", "../Internet.zip"}
+            Dim hostEvents As New BlockingCollection(Of String), guestEvents As New BlockingCollection(Of String)
+            Dim host As Client = Nothing, guest As Client = Nothing
+            Dim raw As New StreamHelper(Connect(host, hostEvents, guest, guestEvents).GetStream, 8192)
+            host.FileFolder = sUser
+            Dim name() As Byte = raw.GetBytes(sName)
+            raw.Write(CInt(Client.CommandEnum.TransferFile))
+            raw.Write(name.Length)
+            raw.Write(name)
+            raw.Write(3)
+            raw.Write(New Byte() {1, 2, 3})
+            Assert.Equal("L", NextEvent(hostEvents))
+            host.Dispose()
+            guest.Dispose()
+        Next
+        Assert.Empty(IO.Directory.GetFiles(sDir, "*", IO.SearchOption.AllDirectories))
         IO.Directory.Delete(sDir, True)
     End Sub
 
