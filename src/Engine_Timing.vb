@@ -1117,7 +1117,7 @@ Module Engine_Timing
                 If .OTPoss(0) = .OTPoss(1) And Not bLevel Then GameOver() Else SetOTPoss()
                 Exit Sub
             End If
-            If .Play.NeedXP Then Exit Sub
+            If .Play.ThisPlay <> 6 And .Play.NeedXP Then Exit Sub
             If .Seconds > 0 Then Exit Sub
 
             If glGA(glGlobal.RTSGame).Quarter >= 4 And (Not bLevel Or (glGA(glGlobal.RTSGame).Quarter = 5 And Not glSeasonOpt.Playoff)) Then
