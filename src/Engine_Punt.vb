@@ -761,12 +761,12 @@ End Sub
                         ' yards at 4 + column*3 and one result code at 6 + column*3. So column 2
                         ' reads yards from characters 10-11 and the code from 12.
                         If sDR < 6 Then
-                            .TableRes.FinalRating = rL
+                            .TableRes.FinalRating = rL + 1
                             .Play.ReturnYds = Val(Mid(glTables.Punt(sDR), 4 + rL * 3, 2))
 
                             StrBK = Mid(glTables.Punt(sDR), 6 + rL * 3, 1)
                         Else
-                            .TableRes.FinalRating = qB
+                            .TableRes.FinalRating = Math.Min(qB, 14) + 1
                             tRat = qB
                             If tRat > 14 Then tRat = 14
                             .Play.ReturnYds = Val(Mid(glTables.Punt(sDR), 4 + tRat * 3, 2))
@@ -866,7 +866,7 @@ End Sub
                         If sDR <> sOD2 Then
                             glGlobal.DiceLines(2) &= " = " & Format(sDR, "")
                         End If
-                        .TableRes.FinalLine = sDR
+                        .TableRes.FinalLine = sDR + 14
 
                         Select Case sDR
                             Case 1 To 10

@@ -156,7 +156,7 @@ Module Engine_Punt_Pooch
                     If DR1 < 1 Then DR1 = 1
 
                     .TableRes.FinalLine = DR1
-                    .TableRes.FinalRating = Rating
+                    .TableRes.FinalRating = Rating + 1
 
                     ' Each rating has a 3-character column starting at character 4: two digits of
                     ' yards, then one code character. Rating 2 reads yards from characters 10-11
@@ -190,7 +190,7 @@ Module Engine_Punt_Pooch
 
                     If RetYds <> DR1 Then glGlobal.DiceLines(2) = glGlobal.DiceLines(2) & " = " & Format(DR1)
 
-                    .TableRes.FinalLine = DR1
+                    .TableRes.FinalLine = DR1 + 14
 
                     ' ReturnYds here is the punt distance from YardLine, not a return. Rows 1-10
                     ' land DR1 yards short of the goal line: from the 60, row 4 gives 36 yards, to

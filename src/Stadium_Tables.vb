@@ -23,7 +23,7 @@ Module Stadium_Tables
 
     ''' <summary>
     ''' Table numbers are the ones the engine sets in .Table: 1 pass completion, 2 punt, 3 kickoff
-    ''' return, 4 sack, 5 end-around, 6 scramble, 7 and 8 rushing.
+    ''' return, 4 sack, 5 end-around, 6 scramble, 7 rushing, 8 short yardage.
     ''' </summary>
     Function fGetTableRows(ByVal iTable As Integer, ByRef sTitle As String) As String()
         Select Case iTable
@@ -33,7 +33,8 @@ Module Stadium_Tables
             Case 4 : sTitle = "SACK" : Return glTables.Sack
             Case 5 : sTitle = "END AROUND" : Return glTables.EAR
             Case 6 : sTitle = "SCRAMBLE" : Return glTables.Scramble
-            Case 7, 8 : sTitle = "RUSHING" : Return glTables.Rush
+            Case 7 : sTitle = "RUSHING" : Return glTables.Rush
+            Case 8 : sTitle = "SHORT YARDAGE" : Return glTables.SY
         End Select
         Return Nothing
     End Function
