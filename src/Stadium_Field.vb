@@ -7,7 +7,8 @@ Imports System.Windows.Shapes
 ''' Marks on the stadium field. The canvas spans 120 yards, a 10-yard end zone at each side, the
 ''' same scale the formation markers use. cnv_overlay holds the drawn field (lines, numbers, end
 ''' zones) and the weather wash; cnv_field holds the line of scrimmage, the first-down line, the
-''' ball, all tagged "Field" so each update replaces them.
+''' ball, all tagged "Field" so each update replaces them. cnv_overlay is cnv_field's first child,
+''' so it lies over the stadium picture (cnv_field's background) and under these marks.
 ''' </summary>
 Module Stadium_Field
 
@@ -146,14 +147,14 @@ Module Stadium_Field
             If .NeedWeather Then
                 ClearCanvasTag(cnv, "Weather")
                 With fGetGameWeather(0)
-                    If glUserOpt.FieldWeather And glSeasonOpt.Weather And Not .Dome And (.sNoW > 0 Or .Rain > 0) Then
+                    If glUserOpt.FieldWeather And glSeasonOpt.Weather And Not .Dome And (.sNoW > 1 Or .Rain > 1) Then
                         Dim r As New Rectangle
                         r.Width = w
                         r.Height = h
                         r.Tag = "Weather"
                         r.IsHitTestVisible = False
                         ' Snow whitens the field and rain darkens it, more with each level.
-                        If .sNoW > 0 Then
+                        If .sNoW > 1 Then
                             r.Fill = Brushes.White
                             r.Opacity = 0.12 * Math.Min(.sNoW, 3)
                         Else

@@ -58,7 +58,7 @@ Module Stadium_Toss
                 With fGetGameWeather(0)
                     s = GetTossWindDes()
                     If Not .Dome Then s &= ", " & Format(.Temp, "") & " degrees"
-                    If .sNoW > 0 Then s &= ", snow" Else If .Rain > 0 Then s &= ", rain"
+                    If .sNoW > 1 Then s &= ", snow" Else If .Rain > 1 Then s &= ", rain"
                     If .Dome Then s = "Indoors"
                 End With
                 AddGridTB(g, s, glGlobal.fBrush, 2, 0, "CIW", 16)
@@ -224,7 +224,7 @@ Module Stadium_Toss
         SetGrid(gw, 6, 2, 0, "11")
         gw.HorizontalAlignment = HorizontalAlignment.Center
         With fGetGameWeather(0)
-            Dim sLab() As String = Split("Temperature:Wind Speed:Wind Direction (1-8):Rain (0-3):Snow (0-3)", ":")
+            Dim sLab() As String = Split("Temperature:Wind Speed:Wind Direction (1-8):Rain (0-7):Snow (0-7)", ":")
             Dim sVal() As Integer = { .Temp, .WindS, .WindD, .Rain, .sNoW}
             Dim sTag() As String = Split("TEMP:WINDS:WINDD:RAIN:SNOW", ":")
             For i As Integer = 0 To 4
@@ -261,12 +261,21 @@ Module Stadium_Toss
                             Case "TEMP" : .Temp = v
                             Case "WINDS" : .WindS = Math.Max(0, v)
                             Case "WINDD" : .WindD = Math.Min(8, Math.Max(1, v))
-                            Case "RAIN" : .Rain = Math.Min(3, Math.Max(0, v))
-                            Case "SNOW" : .sNoW = Math.Min(3, Math.Max(0, v))
+                            Case "RAIN" : .Rain = Math.Min(7, Math.Max(0, v))
+                            Case "SNOW" : .sNoW = Math.Min(7, Math.Max(0, v))
                         End Select
                     End If
                 Next
-                .WetToday = (.Rain > 0 Or .sNoW > 0)
+                .WetToday = (.Rain > 1 Or .sNoW > 1)
+            End With
+            With glGame(glGlobal.RTSGame)
+                ' GetWeatherForecast takes the weather's RF change off again, so the change it made
+                ' for the weather before the edit is given back first, mapped as it maps it.
+                Dim fOld As Single = .Weather(2, 0) + .Weather(3, 0) / 3 + .Weather(4, 0) / 5
+                RoundMe(fOld, 0)
+                If Math.Abs(fOld) > 6 Then fOld = Math.Sign(fOld) * (6 + (Math.Abs(fOld) - 6) * 2)
+                If Math.Abs(fOld) > 3 Then .Teams(0).RF += fOld : .Teams(1).RF += fOld
+                .WeatherRun(0) = 0 : .WeatherRun(1) = 0
             End With
             GetWeatherForecast()
             With glGame(glGlobal.RTSGame)
