@@ -18,6 +18,11 @@ Module Comm_Fire
         Dim i As Integer = 0
         Dim sDelay As Single
         With glGame(glGlobal.RTSGame)
+            ' The cheerleader picture (ShowCheer) holds the commentary until Signal_Tick clears
+            ' PauseCommentary and stops gltmr_Signal.
+            Do While glGlobal.PauseCommentary And gltmr_Signal.IsEnabled
+                DoEvents()
+            Loop
             If bCLS And .ShowComm Then Comm_Game.CommCLS()
 
             ' The list is read by index and its count checked on every pass, because the DoEvents
