@@ -35,7 +35,7 @@ Module RTS_ShowScores
         glSeasonW.stk_RTS.Children.Clear()
 
         glSeasonW.bdr_RTS.Visibility = Windows.Visibility.Visible
-        Panel.SetZIndex(glSeasonW.bdrRTS, 100)
+        Panel.SetZIndex(glSeasonW.bdr_RTS, 100)
 
         For b = 0 To glRTS.RTSScores.Count - 1
             g = glRTS.RTSScores(b).Game
@@ -139,7 +139,7 @@ Module RTS_ShowScores
 
             ' Refreshing and scrolling for each card lets it appear before the delay.
             Refresh(glSeasonW.bdr_playcall)
-            Refresh(glSeasonW.bdrRTS)
+            Refresh(glSeasonW.bdr_RTS)
             glSeasonW.sv_RTSGame.ScrollToBottom()
             If glUserOpt.RTSDelayG > 0 Then Delay(glUserOpt.RTSDelayG)
         Next 'b
