@@ -6,14 +6,14 @@
 Module Legacy_UID
 
     ''' <summary>
-    ''' Rebuilds glUIDDB from the players and defenders. Records with the same first name, surname
-    ''' and draft year are one person and get the same UID; everything else in the old list is
-    ''' dropped. The Cross arrays are rebuilt for the new numbers, as the ID reset option reads
-    ''' them with no CrossUID of its own.
+    ''' Relinks the players and defenders to glUIDDB. Records with the same first name, surname
+    ''' and draft year are one person and get the same UID. Existing entries keep their numbers,
+    ''' so their stats rows, games, MVP points and the college team entries (glTeamDB().Franchise)
+    ''' stay linked; a record with no matching entry gets a new one. The Cross arrays are rebuilt,
+    ''' as the ID reset option reads them with no CrossUID of its own.
     ''' </summary>
     Public Sub ResetUIDFull()
-        glUIDDB.Clear()
-        glUIDDB.Add(New c_UIDDB)
+        If glUIDDB.Count = 0 Then glUIDDB.Add(New c_UIDDB)
 
         For i As Integer = 1 To glPlayersDB.Count - 1
             With glPlayersDB(i)
