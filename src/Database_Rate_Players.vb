@@ -18,10 +18,10 @@ Module Database_Rate_Players
     Private mGLRecAvg As Single     'yards per catch
 
     ''' <summary>
-    ''' Gathers the league figures of glGlobal.Team's season: the passing and receiving rates are
-    ''' summed over every loaded player of a team of that year, or over all loaded players when that
-    ''' season holds too few passes; the sack rate comes from the team's Avg_Stats when it has
-    ''' one.
+    ''' Gathers the league figures of glGlobal.Team's season from the team's season averages
+    ''' (Avg_Stats: 1 completion fraction, 2 yards a completion, 4 sacks per 100 attempts, 5 TD
+    ''' per 100 attempts) where it has them; the rest are summed over every loaded player of a team
+    ''' of that year, or over all loaded players when that season holds too few passes.
     ''' </summary>
     Public Sub SetRealGLs()
         Dim iYear As Integer = 0
@@ -41,7 +41,10 @@ Module Database_Rate_Players
         If s(17) > 0 Then mGLRecAvg = s(18) / s(17)
         If bTeam Then
             With glTeamDB(glGlobal.Team)
-                If .Avg_Stats(4) > 0 Then mGLSack = .Avg_Stats(4)
+                If .Avg_Stats(1) > 0 Then mGLComp = .Avg_Stats(1) * 100
+                If .Avg_Stats(2) > 0 Then mGLYPC = .Avg_Stats(2) : mGLRecAvg = .Avg_Stats(2)
+                If .Avg_Stats(4) > 0 Then mGLSack = .Avg_Stats(4) * 100 / (100 + .Avg_Stats(4))
+                If .Avg_Stats(5) > 0 Then mGLTD = .Avg_Stats(5)
             End With
         End If
     End Sub
@@ -169,16 +172,15 @@ Module Database_Rate_Players
     End Sub
 
     ''' <summary>
-    ''' Spreads the team's sacks over its QBs that use team sacks (UseSacks 0), by attempts, and
-    ''' re-rates their sack lines.
+    ''' Spreads the team's sacks allowed (StatsO(12)) over its QBs that use team sacks (UseSacks 0),
+    ''' by attempts, and re-rates their sack lines.
     ''' </summary>
     Public Sub EstimateSacks()
-        Dim att As Single = 0, sacks As Single = 0
+        Dim att As Single = 0, sacks As Single = glTeamDB(glGlobal.Team).StatsO(12)
         For i As Integer = 1 To glPlayersDB.Count - 1
             With glPlayersDB(i)
                 If .Team = glGlobal.Team And .QB.IsQB And .RealStatsT(2) > 0 Then
                     att += .RealStatsT(2)
-                    sacks += .RealStatsT(9)
                 End If
             End With
         Next
@@ -219,10 +221,11 @@ Module Database_Rate_Players
 
     ''' <summary>
     ''' Receiving card: catches a game, letter and completion adjustments (short from volume, long
-    ''' from the catch average against the league's), yardage band, long gain, red zone, and the
-    ''' end-around line for a receiver who carries.
+    ''' from the catch average against the league's), yardage band (pass lengths 1 short to 5 long,
+    ''' a third of the catch average), long gain, red zone, and the end-around line for a receiver
+    ''' who carries.
     ''' </summary>
-    Private Sub SetRecCard(ByVal p As c_PlayersDB)
+    Friend Sub SetRecCard(ByVal p As c_PlayersDB)
         Dim s() As Single = p.RealStatsT
         With p.Rec
             SetPerGame(s(17), fGames(p), .CPG, .CPGAdd, .CPGS)
@@ -235,8 +238,8 @@ Module Database_Rate_Players
             .PRR = CInt(fClamp(Math.Round(6 - cpg), 1, 7))
             .PCRS = CSng(fClamp(Math.Round(cpg - 4), -5, 5))
             .PCRL = CSng(fClamp(Math.Round((ypr - lgAvg) / 1.5), -5, 5))
-            .Yds(1) = CInt(fClamp(Math.Round(ypr / 2), 1, 12))
-            .Yds(0) = CInt(fClamp(.Yds(1) - 2, 1, 12))
+            .Yds(1) = CInt(fClamp(Math.Round(ypr / 3), 1, 5))
+            .Yds(0) = CInt(fClamp(.Yds(1) - 2, 1, 5))
             Dim d As Integer
             SetLong(s(21), .LGR, d)
             Dim tdr As Single = s(20) / s(17) * 100
@@ -251,6 +254,7 @@ Module Database_Rate_Players
         Dim p As c_PlayersDB = glPlayersDB(i)
         SetRunCard(p)
         SetRecCard(p)
+        RatePlayerOption(i)
         SaveRB(i)
     End Sub
 
@@ -277,14 +281,16 @@ Module Database_Rate_Players
 
     ''' <summary>
     ''' Option pass by a back or receiver (never a QB): attempts, a completion grade above 2 when
-    ''' he can throw, and the pass length from his yards a completion (1 long to 5 short).
+    ''' he can throw, and the pass length from his yards a completion (1 long to 5 short). A player
+    ''' with no real passes keeps the values his team file carries.
     ''' </summary>
     Public Sub RatePlayerOption(ByVal i As Integer)
         Dim p As c_PlayersDB = glPlayersDB(i)
         Dim s() As Single = p.RealStatsT
         With p.RB
+            If s(2) <= 0 Then Exit Sub
             .OptionF = 0 : .OptionP = 0 : .OptionY = 0
-            If p.QB.IsQB Or s(2) <= 0 Then Exit Sub
+            If p.QB.IsQB Then Exit Sub
             .OptionF = CInt(s(2))
             .OptionP = CInt(fClamp(Math.Round(s(3) / s(2) * 10), 1, 9))
             Dim ypc As Single = 0
@@ -299,11 +305,16 @@ Module Database_Rate_Players
 
     ''' <summary>
     ''' Kicker: attempts, FG and XP percentages, longest field goal, touchback share and kickoff
-    ''' length (Draft_DV reads 0.9 * R30 + 0.3 * XP + LNG).
+    ''' length (Draft_DV reads 0.9 * R30 + 0.3 * XP + LNG). The engine kicks 71 - (KOR + d4)
+    ''' yards, d4 0 to 9, so KOR is how far his kicks fall short of 66.5 yards.
     ''' </summary>
     Public Sub RatePlayersK(ByVal i As Integer)
-        Dim s() As Single = glPlayersDB(i).RealStatsT
-        With glPlayersDB(i).K
+        SetKickCard(glPlayersDB(i))
+    End Sub
+
+    Friend Sub SetKickCard(ByVal p As c_PlayersDB)
+        Dim s() As Single = p.RealStatsT
+        With p.K
             .FG_Att = CInt(s(43)) : .BaseFG_Att = .FG_Att
             .XP_Att = CInt(s(45)) : .BaseXP_Att = .XP_Att
             .KO_Att = CInt(s(58)) : .BaseKO_Att = .KO_Att
@@ -312,14 +323,15 @@ Module Database_Rate_Players
             .LNG = CInt(s(41))
             If s(58) > 0 Then
                 .TB = CInt(Math.Round(s(59) / s(58) * 100))
-                .KOR = CInt(Math.Round(s(60) / s(58)))
+                .KOR = CInt(Math.Round(66.5 - s(60) / s(58)))
             End If
         End With
     End Sub
 
     ''' <summary>
     ''' Punter: gross average = (3410 + Rating * 100 + LG * 50 + (Blk - 101) * 120) / 100, as
-    ''' Draft_DV reads it; LG from the longest punt and Blk from the blocked share.
+    ''' Draft_DV reads it; LG from the longest punt and Blk from the blocked share. Rating stays in
+    ''' the punt table's 15 columns (1 to 15).
     ''' </summary>
     Public Sub RatePlayersP(ByVal i As Integer)
         Dim s() As Single = glPlayersDB(i).RealStatsT
@@ -328,7 +340,7 @@ Module Database_Rate_Players
             If s(33) <= 0 Then Exit Sub
             .LG = CInt(fClamp(Math.Round((s(35) - 50) / 5), 0, 9))
             .Blk = CInt(fClamp(Math.Round(101 - s(36) / s(33) * 100), 1, 101))
-            .Rating = CInt(Math.Round((s(34) / s(33) * 100 - 3410 - .LG * 50 - (.Blk - 101) * 120) / 100))
+            .Rating = CInt(fClamp(Math.Round((s(34) / s(33) * 100 - 3410 - .LG * 50 - (.Blk - 101) * 120) / 100), 1, 15))
         End With
     End Sub
 

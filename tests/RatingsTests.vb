@@ -1,0 +1,40 @@
+Imports Xunit
+Imports Second_and_Ten
+
+''' <summary>
+''' Ratings from a player's real stats (Database_Rate_Players) on the scales the engine reads,
+''' through the cards that RatePlayersK and RatePlayerRec/RatePlayerRB fill.
+''' </summary>
+Public Class RatingsTests
+
+    ''' <summary>
+    ''' Engine_Kickoff kicks 71 - (KOR + d4) yards (d4 0 to 9): 63.5 yards a kick is KOR 3, a
+    ''' 69.5-yard kicker -3.
+    ''' </summary>
+    <Fact> Public Sub KickoffRatingIsYardsShortOfTheEnginesKick()
+        Dim p As New c_PlayersDB
+        p.RealStatsT(58) = 20 : p.RealStatsT(60) = 1270
+        SetKickCard(p)
+        Assert.Equal(3, p.K.KOR)
+        p.RealStatsT(60) = 1390
+        SetKickCard(p)
+        Assert.Equal(-3, p.K.KOR)
+    End Sub
+
+    ''' <summary>
+    ''' Yds is the pass-length index 1 (short) to 5 (long): 16 yards a catch opens the long pass
+    ''' (5, band 3-5), 8 yards a catch is 3 (band 1-3).
+    ''' </summary>
+    <Fact> Public Sub ReceiverYardageOnPassLengthsOneToFive()
+        Dim p As New c_PlayersDB
+        p.RealStatsT(1) = 16 : p.RealStatsT(17) = 50 : p.RealStatsT(18) = 800
+        SetRecCard(p)
+        Assert.Equal(5, p.Rec.Yds(1))
+        Assert.Equal(3, p.Rec.Yds(0))
+        p.RealStatsT(18) = 400
+        SetRecCard(p)
+        Assert.Equal(3, p.Rec.Yds(1))
+        Assert.Equal(1, p.Rec.Yds(0))
+    End Sub
+
+End Class
