@@ -19,9 +19,9 @@ Module Database_Rate_Players
 
     ''' <summary>
     ''' Gathers the league figures of glGlobal.Team's season from the team's season averages
-    ''' (Avg_Stats: 1 completion fraction, 2 yards a completion, 4 sacks per 100 attempts, 5 TD
-    ''' per 100 attempts) where it has them; the rest are summed over every loaded player of a team
-    ''' of that year, or over all loaded players when that season holds too few passes.
+    ''' (Avg_Stats: 1 completion fraction, 2 yards a completion, 4 sacks per 100 attempts) where it
+    ''' has them; the rest (the TD rate) are summed over every loaded player of a team of that
+    ''' year, or over all loaded players when that season holds too few passes.
     ''' </summary>
     Public Sub SetRealGLs()
         Dim iYear As Integer = 0
@@ -44,7 +44,6 @@ Module Database_Rate_Players
                 If .Avg_Stats(1) > 0 Then mGLComp = .Avg_Stats(1) * 100
                 If .Avg_Stats(2) > 0 Then mGLYPC = .Avg_Stats(2) : mGLRecAvg = .Avg_Stats(2)
                 If .Avg_Stats(4) > 0 Then mGLSack = .Avg_Stats(4) * 100 / (100 + .Avg_Stats(4))
-                If .Avg_Stats(5) > 0 Then mGLTD = .Avg_Stats(5)
             End With
         End If
     End Sub
