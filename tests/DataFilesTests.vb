@@ -32,4 +32,23 @@ Public Class DataFilesTests
         Assert.True(comm.Count > 1)
     End Sub
 
+    <Fact> Public Sub ShippedCommentaryAndWeatherCoverWhatGamesAskFor()
+        ' End-of-game lines (ShowFinish) and the "-Coach" variants GetCoach asks for.
+        Dim head As Object = New Collection(Of c_CommH)
+        DeSerializeBinary(head, DataFile("CommH.s10"))
+        Dim names As New List(Of String)
+        For Each h As c_CommH In CType(head, Collection(Of c_CommH))
+            names.Add(h.File & "|" & h.Section)
+        Next
+        For Each n In {"GameEnd|Result15-28Pts", "GameEndNick|Result29+", "GameEnd|PSFinal", "GameEndNick|PSSemi", "GameEnd|HomeTeamRecordWin", "GameEndNick|VisitingTeamLoseStreak", "Timeout|ForcedTO-Coach", "Timeout|ForcedTODef-Coach", "Down|4thDown-Coach", "Punt|Punt-Coach", "Fumble|DummyYes-Coach"}
+            Assert.Contains(n, names)
+        Next
+
+        ' Stadium profiles start at 1 (0 is "none"); Optimize reads line Weather * 12 + month.
+        Dim profiles As Object = New ObservableCollection(Of c_WeatherProfile)
+        DeSerializeBinary(profiles, DataFile("Weatherprofiles.dat"))
+        Assert.True(profiles.Count > 1)
+        Assert.Equal(profiles.Count * 12, IO.File.ReadAllLines(DataFile("WeatherAverages.dat")).Length)
+    End Sub
+
 End Class
