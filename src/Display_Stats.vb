@@ -374,7 +374,6 @@ Module Display_Stats
                     For n = 0 To 90
                         Select Case n
                             ' Slots 46 to 51 keep the highest single-team value instead of a sum.
-                            ' The conference branch below does this only for 46 to 50.
                             Case 46 To 51
                                 If glTeamDB(i).StatsO(n) > mRealStatsO(n) Then mRealStatsO(n) = glTeamDB(i).StatsO(n)
                                 If glTeamDB(i).StatsD(n) > mRealStatsD(n) Then mRealStatsD(n) = glTeamDB(i).StatsD(n)
@@ -390,7 +389,7 @@ Module Display_Stats
                     If glTeamDB(i).Conf = glReport.Filter - 200 Then
                         For n = 0 To 90
                             Select Case n
-                                Case 46 To 50
+                                Case 46 To 51
                                     If glTeamDB(i).StatsO(n) > mRealStatsO(n) Then mRealStatsO(n) = glTeamDB(i).StatsO(n)
                                     If glTeamDB(i).StatsD(n) > mRealStatsD(n) Then mRealStatsD(n) = glTeamDB(i).StatsD(n)
                                 Case Else
