@@ -215,7 +215,8 @@ Module Display_Optimize
                     f = FreeFile()
 
                     ' Domed stadiums read the zone 0 block, whatever their zone is.
-                    If s.Dome > 0 Then s.Weather = 0
+                    Dim z As Integer = s.Weather
+                    If s.Dome > 0 Then z = 0
                     d = glPath & "data\WeatherAverages.dat"
                     If glUserOpt.College = True Then d = glPath & "data\WeatherAveragesC.dat"
 
@@ -224,7 +225,7 @@ Module Display_Optimize
                     Dim fs As System.IO.FileStream = New System.IO.FileStream(d, System.IO.FileMode.Open)
                     Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs)
                     Dim myStr() As String = Split("", ",")
-                    For r = 1 To s.Weather * 12 + m
+                    For r = 1 To z * 12 + m
                         myStr = Split(sr.ReadLine(), ",")
                     Next
                     sr.Close()
