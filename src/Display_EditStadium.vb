@@ -228,11 +228,11 @@ Module Display_EditStadium
                 End If
                 msg.FontSize = GetFontSize(14)
 
+                cb.Items.Add(item)
                 If mStadium.Weather = i Then
                     cb.SelectedIndex = i
                 End If
 
-                cb.Items.Add(item)
             Next
             ' If no profile matched, the hidden placeholder is shown. This happens before the
             ' handler is attached, so the stadium's loaded Weather value is not overwritten.
