@@ -302,9 +302,9 @@ Public Sub DisplayEditSchedule(ByVal iG As Integer)
         mTempW.sNoW = fGetGameWeather(iG).sNoW
         mTempW.Rain = fGetGameWeather(iG).Rain
         ' This is the inverse of Weather_Rain_Click. sNoW 2 gives index 7, Rain 3 gives index 2,
-        ' and Rain 0 or 1 gives Dry. The handler is attached above, so setting SelectedIndex here
-        ' rewrites mTempW.Rain and sNoW. Rain 0 with no snow comes back as Rain 1.
-        If fGetGameWeather(iG).sNoW > 0 Then
+        ' and Rain 0 or 1 gives Dry, as does sNoW 1. The handler is attached above, so setting
+        ' SelectedIndex here rewrites mTempW.Rain and sNoW, and Dry comes back as Rain 1, sNoW 0.
+        If fGetGameWeather(iG).sNoW > 1 Then
             cbxTeam.SelectedIndex = 5 + fGetGameWeather(iG).sNoW
         Else
             If fGetGameWeather(iG).Rain = 0 Then
