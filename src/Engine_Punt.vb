@@ -428,7 +428,7 @@ End Sub
             If glUserOpt.Test_LP = True Then qB = 19
 
             'Code in to stop no rating error
-            If qB < 0 Then qB = qB
+            If qB < 0 Then qB = 0
             If rL < 0 Then rL = rL
 
             ' Wind over 13 moves the long-punt column down one into the wind and up one with it,
