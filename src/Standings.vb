@@ -269,10 +269,18 @@ Module Standings
                         nChamp += 1
                         CopyTB(glLS(sT), glChampP(nChamp, sC))
                         glChampP(nChamp, sC).Sorted = False
-                    ElseIf nWC < 20 Then
-                        nWC += 1
-                        CopyTB(glLS(sT), glWC(nWC))
-                        glWC(nWC).Sorted = False
+                    Else
+                        ' The conference's best 20 are kept: the team takes the slot of the worst one
+                        ' held (by Pct, then pos) if it is better. A new slot, Pct -1, is the worst.
+                        If nWC < 20 Then nWC += 1 : glWC(nWC).Pct = -1
+                        Dim w As Integer = 1
+                        For sR = 2 To nWC
+                            If glWC(sR).Pct < glWC(w).Pct Or (glWC(sR).Pct = glWC(w).Pct And glWC(sR).pos > glWC(w).pos) Then w = sR
+                        Next sR
+                        If glLS(sT).Pct > glWC(w).Pct Or (glLS(sT).Pct = glWC(w).Pct And glLS(sT).pos < glWC(w).pos) Then
+                            CopyTB(glLS(sT), glWC(w))
+                            glWC(w).Sorted = False
+                        End If
                     End If
                 End If
             Next sT

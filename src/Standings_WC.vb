@@ -25,7 +25,7 @@ Module Standings_WC
     ''' Orders the wild-card teams of one conference, glWC(1..nTeams), breaking ties with SortWCTeams.
     ''' </summary>
     Public Sub SortWC(ByVal nTeams As Integer, ByVal sConf As Integer)
-        Dim i As Integer, mNOT As Integer, tPct As Single, bDone As Boolean
+        Dim i As Integer, j As Integer, k As Integer, mNOT As Integer, tPct As Single, bDone As Boolean, bTake As Boolean
 
         ' Orders glWC(1..nTeams) by Pct, then by place in the division, as SortChamp does for
         ' the winners.
@@ -40,17 +40,26 @@ Module Standings_WC
         Loop Until bDone
         If nTeams < 2 Then Exit Sub
 
-        ' Each pass takes the unsorted teams sharing the best remaining Pct and breaks their tie.
+        ' Each pass takes the unsorted teams sharing the best remaining Pct, at most one from each
+        ' division (its best-placed unsorted team, so a division keeps its order), moves them up to
+        ' the first unsorted slots and breaks their tie.
         Do
             mNOT = 0
             tPct = -1
             For i = 1 To nTeams
                 mToSort(i) = 0
                 If Not glWC(i).Sorted Then
-                    If tPct = -1 Then tPct = glWC(i).Pct
-                    If glWC(i).Pct = tPct And mNOT < 20 Then
+                    If tPct = -1 Then tPct = glWC(i).Pct : j = i
+                    bTake = glWC(i).Pct = tPct And mNOT < 20
+                    For k = 1 To nTeams
+                        If Not glWC(k).Sorted And glWC(k).Div = glWC(i).Div And glWC(k).pos < glWC(i).pos Then bTake = False
+                    Next k
+                    If bTake Then
                         mNOT += 1
-                        mToSort(mNOT) = i
+                        mToSort(mNOT) = j + mNOT - 1
+                        For k = i - 1 To mToSort(mNOT) Step -1
+                            SortTB(glWC(k), glWC(k + 1))
+                        Next k
                     End If
                 End If
             Next i
