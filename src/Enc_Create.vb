@@ -463,6 +463,16 @@ Module Enc_Create
                         ts.DataD(k) = glTStatsD(k, t)
                     Next
                 End If
+                ' The record cards read 159 to 179 as per game figures (slot 1 is games) and as the
+                ' interception, sack and catch rates, where the season rows hold red zone counts.
+                For Each d As Single() In {ts.DataO, ts.DataD}
+                    Dim a() As Single = {d(19), d(35), d(40), d(41), d(46), d(115), d(61), d(62), d(93), d(97), d(152), d(153), d(156), d(50), d(51), d(84), d(85), d(88), d(89), d(39), d(36)}
+                    Dim n() As Single = {d(1), d(1), d(34), d(34) + d(41), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(1), d(35)}
+                    For k As Integer = 0 To 20
+                        d(159 + k) = 0
+                        If n(k) > 0 Then d(159 + k) = a(k) / n(k)
+                    Next
+                Next
                 For k As Integer = 0 To 90
                     ts.RealStatsO(k) = glTeamDB(t).StatsO(k)
                     ts.RealStatsD(k) = glTeamDB(t).StatsD(k)
