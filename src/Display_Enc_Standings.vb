@@ -133,7 +133,7 @@ Module Display_Enc_Standings
                         ' Name sort: franchise alias ascending, then year.
                         If glEncFranchises(glEncStandings(glEncSortNo(I)).FID).AKA > glEncFranchises(glEncStandings(glEncSortNo(I + 1)).FID).AKA Then DoSwap = True
                         If glEncFranchises(glEncStandings(glEncSortNo(I)).FID).AKA = glEncFranchises(glEncStandings(glEncSortNo(I + 1)).FID).AKA Then
-                            If glEncYear(glEncStandings(glEncSortNo(I)).Year).Year >= glEncYear(glEncStandings(glEncSortNo(I + 1)).Year).Year Then DoSwap = True
+                            If glEncYear(glEncStandings(glEncSortNo(I)).Year).Year > glEncYear(glEncStandings(glEncSortNo(I + 1)).Year).Year Then DoSwap = True
                         End If
                     Case 1
                         ' Year sort: earliest year first.

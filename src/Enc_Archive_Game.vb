@@ -494,6 +494,7 @@ Module Enc_Archive_Game
             Next
 
             AddEncIndHighlights(lHigh, D1, P, T, TOpp, mYear, iSched)
+            If bChamp Then AddEncIndHighlights(glEncIndHighPO, D1, P, T, TOpp, mYear, iSched)
         Next
     End Sub
 

@@ -27,7 +27,8 @@ Module Enc_Create
     Private mCoachG(,) As Integer
     Private mCoachID(,) As Integer
     ''' <summary>
-    ''' Players by "cname|sname", and the season's player UIDs already matched to them.
+    ''' Players by "cname|sname" (the latest of a name), and the season's player UIDs already
+    ''' matched to them.
     ''' </summary>
     Private mPlayerKey As New Dictionary(Of String, Integer)
     Private mUIDPlayer As New Dictionary(Of Integer, Integer)
@@ -397,21 +398,26 @@ Module Enc_Create
 
     ''' <summary>
     ''' The encyclopedia player for UID of the season loaded now, matched across seasons by name and
-    ''' added when new.
+    ''' added when new. A player already matched to another UID of this season is not matched
+    ''' again: another player of that name not yet matched is taken, else a new one added.
     ''' </summary>
     Public Function fGetEncPlayerByUID(ByVal UID As Integer) As Integer
         If mUIDPlayer.ContainsKey(UID) Then Return mUIDPlayer(UID)
-        If mPlayerKey.Count <> glEncPlayers.Count - 1 Then
-            mPlayerKey.Clear()
+        If mPlayerKey.Count = 0 Then
             For i As Integer = 1 To glEncPlayers.Count - 1
                 mPlayerKey(LCase(Trim(glEncPlayers(i).cName)) & "|" & LCase(Trim(glEncPlayers(i).sName))) = i
             Next
         End If
         Dim sKey As String = LCase(Trim(glUIDDB(UID).cName)) & "|" & LCase(Trim(glUIDDB(UID).sName))
-        Dim P As Integer
-        If mPlayerKey.ContainsKey(sKey) Then
-            P = mPlayerKey(sKey)
-        Else
+        Dim P As Integer = 0
+        If mPlayerKey.ContainsKey(sKey) Then P = mPlayerKey(sKey)
+        If P > 0 AndAlso mUIDPlayer.ContainsValue(P) Then
+            P = 0
+            For i As Integer = 1 To glEncPlayers.Count - 1
+                If P = 0 AndAlso LCase(Trim(glEncPlayers(i).cName)) & "|" & LCase(Trim(glEncPlayers(i).sName)) = sKey AndAlso Not mUIDPlayer.ContainsValue(i) Then P = i
+            Next
+        End If
+        If P = 0 Then
             Dim ep As New c_EncPlayer
             ep.cName = Trim(glUIDDB(UID).cName)
             ep.sName = Trim(glUIDDB(UID).sName)
@@ -764,7 +770,8 @@ Module Enc_Create
                 ' Franchise 0 keeps the league's top games.
                 SetEncTopGames(glEncFranchises(0).TopGamesPO, g, eg.Score(s), eg.Score(1 - s))
             Next
-            AddEncTeamHighlights(If(bChamp, glEncTeamHighChamp, glEncTeamHighPO), eg, i)
+            AddEncTeamHighlights(glEncTeamHighPO, eg, i)
+            If bChamp Then AddEncTeamHighlights(glEncTeamHighChamp, eg, i)
             Return g
         End If
 
@@ -813,7 +820,8 @@ Module Enc_Create
     ''' <summary>
     ''' Team game highlights: 1 points, 2 combined points, 3 fewest combined points, 4 winning
     ''' margin, 5 fewest points, 6 points in a half, 7 combined in a half, 8 points in a quarter, 9
-    ''' combined in a quarter, 10 comeback. Stats(0) is the value; Stats(1) the half or quarter.
+    ''' combined in a quarter, 10 comeback. Stats(0) is the value; Stats(1) the half or quarter,
+    ''' or for 3 and 5 the value negated, which SortNo 1 ranks on so the fewest come first.
     ''' A game is kept when it passes the loosest of the three minimums.
     ''' </summary>
     Private Sub AddEncTeamHighlights(ByVal lHigh As IList(Of c_EncGameRec), ByVal eg As c_EncGames, ByVal iSched As Integer)
@@ -884,6 +892,7 @@ Module Enc_Create
         rec.SortNo = 0
         rec.Stats(0) = v
         rec.Stats(1) = v1
+        If id = 3 Or id = 5 Then rec.SortNo = 1 : rec.Stats(1) = -v
         lHigh.Add(rec)
         Return rec
     End Function
