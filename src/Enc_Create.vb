@@ -27,8 +27,8 @@ Module Enc_Create
     Private mCoachG(,) As Integer
     Private mCoachID(,) As Integer
     ''' <summary>
-    ''' Players by "cname|sname" (the latest of a name), and the season's player UIDs already
-    ''' matched to them.
+    ''' Players by "cname|sname" (the first of a name, so players of one name are matched in the
+    ''' same order on each pass), and the season's player UIDs already matched to them.
     ''' </summary>
     Private mPlayerKey As New Dictionary(Of String, Integer)
     Private mUIDPlayer As New Dictionary(Of Integer, Integer)
@@ -405,7 +405,8 @@ Module Enc_Create
         If mUIDPlayer.ContainsKey(UID) Then Return mUIDPlayer(UID)
         If mPlayerKey.Count = 0 Then
             For i As Integer = 1 To glEncPlayers.Count - 1
-                mPlayerKey(LCase(Trim(glEncPlayers(i).cName)) & "|" & LCase(Trim(glEncPlayers(i).sName))) = i
+                Dim k As String = LCase(Trim(glEncPlayers(i).cName)) & "|" & LCase(Trim(glEncPlayers(i).sName))
+                If Not mPlayerKey.ContainsKey(k) Then mPlayerKey(k) = i
             Next
         End If
         Dim sKey As String = LCase(Trim(glUIDDB(UID).cName)) & "|" & LCase(Trim(glUIDDB(UID).sName))
@@ -423,7 +424,7 @@ Module Enc_Create
             ep.sName = Trim(glUIDDB(UID).sName)
             glEncPlayers.Add(ep)
             P = glEncPlayers.Count - 1
-            mPlayerKey(sKey) = P
+            If Not mPlayerKey.ContainsKey(sKey) Then mPlayerKey(sKey) = P
         End If
         ' The seasons a player is listed in: first and last year, and their names.
         Dim iY As Integer = glEncYear.Count - 1
