@@ -62,25 +62,25 @@ Module Database_Rate_Players
     End Sub
 
     ''' <summary>
-    ''' Games the rates are spread over: games played, else games less games missed, else 1.
+    ''' Games the rates are spread over: the team's games (Games), else games played, else 1. The
+    ''' engine stretches a card over the games missed (InjRat) itself.
     ''' </summary>
     Private Function fGames(ByVal p As c_PlayersDB) As Single
-        If p.RealStatsT(1) > 0 Then Return p.RealStatsT(1)
-        If p.Games - p.InjRat > 0 Then Return p.Games - p.InjRat
         If p.Games > 0 Then Return p.Games
+        If p.RealStatsT(1) > 0 Then Return p.RealStatsT(1)
         Return 1
     End Function
 
     ''' <summary>
     ''' A per-game count as the cards show it: 4.5 a game is 5 with Add set ("4-5"), under half a
-    ''' game is 1 with S set (a spot player).
+    ''' game is the season count with S set (a spot player).
     ''' </summary>
     Private Sub SetPerGame(ByVal total As Single, ByVal games As Single, ByRef nPer As Integer, ByRef nAdd As Integer, ByRef nSpot As Integer)
         nPer = 0 : nAdd = 0 : nSpot = 0
         If total <= 0 Then Exit Sub
         Dim pg As Single = total / games
         If pg < 0.5 Then
-            nPer = 1 : nSpot = 1
+            nPer = CInt(Math.Max(1, total)) : nSpot = 1
             Exit Sub
         End If
         Dim f As Single = pg - Int(pg)
@@ -111,7 +111,7 @@ Module Database_Rate_Players
         Dim p As c_PlayersDB = glPlayersDB(i)
         Dim s() As Single = p.RealStatsT
         With p.QB
-            .ATTS = CInt(s(2))
+            .ATTS = CInt(s(2) / fGames(p))
             .BaseATT = .ATTS
             If s(2) <= 0 Then Exit Sub
 
@@ -376,7 +376,7 @@ Module Database_Rate_Players
             Dim tbl As String = "0090019003100410051006100710083009300990"
             If .LGRD <> 0 Then tbl = "0000000000000490061007600910103011101110"
             Dim adj As Single = Val(Mid(tbl, 1 + (.LGR * 4), 4))
-            .Rat = CInt(Math.Round((s(23) / s(22) * 100 + 100 - adj) / 100))
+            .Rat = CInt(fClamp(Math.Round((s(23) / s(22) * 100 + 100 - adj) / 100), 1, 15))
         End With
     End Sub
 

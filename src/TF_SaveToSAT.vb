@@ -94,6 +94,7 @@ spPart2:
             Case 2015 : sPath = sPath & "2015"
             Case 2016 : sPath = sPath & "2016"
             Case 2017 : sPath = sPath & "2017"
+            Case 2018 : sPath = sPath & "2018"
             Case 2019 : sPath = sPath & "2019"
             Case 2020 : sPath = sPath & "2020"
             Case 2021 : sPath = sPath & "2021"

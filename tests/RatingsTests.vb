@@ -37,4 +37,20 @@ Public Class RatingsTests
         Assert.Equal(1, p.Rec.Yds(0))
     End Sub
 
+    ''' <summary>
+    ''' The engine reads CPG as catches a team game (a season is CPG * Games) and, with CPGS set,
+    ''' as the season count: 48 catches in 10 of 16 games is 3 a game, 7 catches a spot 7.
+    ''' </summary>
+    <Fact> Public Sub CatchesOverTeamGamesAndSpotKeepsSeasonCount()
+        Dim p As New c_PlayersDB
+        p.Games = 16 : p.InjRat = 6
+        p.RealStatsT(1) = 10 : p.RealStatsT(17) = 48 : p.RealStatsT(18) = 480
+        SetRecCard(p)
+        Assert.Equal(3, p.Rec.CPG)
+        p.RealStatsT(17) = 7 : p.RealStatsT(18) = 70
+        SetRecCard(p)
+        Assert.Equal(7, p.Rec.CPG)
+        Assert.Equal(1, p.Rec.CPGS)
+    End Sub
+
 End Class
