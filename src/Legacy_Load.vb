@@ -148,6 +148,8 @@ Friend Module Legacy_Load
                 Path = Path & "2016"
             Case 2017
                 Path = Path & "2017"
+            Case 2018
+                Path = Path & "2018"
             Case 2019
                 Path = Path & "2019"
             Case 2020
