@@ -244,9 +244,9 @@ Module AI_Formation
                 If .Teams(.Poss).FL50 Then
                     ' Y50 teams reuse FTotal as a threshold read from an inline 3-digit table
                     ' indexed by ForLine. The table has 16 entries, one per base formation line.
-                    FTotal = Val(Mid("050040020100100040020000100080100100040000000040", 1 + ((ForLine - 1) * 3), 3))
+                    FTotal = Val(Mid("050040020100100040020000100080100100040000000040", 1 + (((ForLine - 1) Mod 16) * 3), 3))
                 Else
-                    FTotal = Val(Mid("080060020080080080060020100080100100060020000060", 1 + ((ForLine - 1) * 3), 3))
+                    FTotal = Val(Mid("080060020080080080060020100080100100060020000060", 1 + (((ForLine - 1) Mod 16) * 3), 3))
                     ' Type 3 leaves the threshold unchanged; each Type step above or below moves
                     ' it by 10.
                     FTotal += (.Teams(.Poss).Type - 3) * 10
@@ -371,6 +371,7 @@ Module AI_Formation
             If Rec = 3 Then
                 Rec = Check2TE()
             End If
+            SetRecBase = Rec
             ' Up to five attempts. FMarker counts them, and the loop ends on a valid group or when
             ' FMarker reaches 6. After a failed attempt, FMarker 2 and 4 step Rec through the
             ' fallback table and 3 and 5 reset it to SetRecBase. From attempt 3 on, FormSide is 2.
@@ -447,7 +448,7 @@ Module AI_Formation
                     ' If side 0 could not supply all ST players, side 1 is asked for the
                     ' shortfall.
                     If ST > .Formation(.Poss, 2) Then
-                        GetTEForm_New(ST, 1, False)
+                        GetTEForm_New(ST - .Formation(.Poss, 2), 1, False)
                     End If
                 End If
 
@@ -468,14 +469,14 @@ Module AI_Formation
                 If FMarker = 3 Or FMarker = 4 Then
                     If RB > .Formation(.Poss, 1) Then GetRBForm_New(RB - .Formation(.Poss, 1), 1, False)
                     If TE > .Formation(.Poss, 3) Then GetWRForm_New(TE - .Formation(.Poss, 3), 1, False)
-                    If WR > .Formation(.Poss, 2) + .Formation(.Poss, 3) Then GetRecForm_New(.Formation(.Poss, 2) + .Formation(.Poss, 3) - WR, 1, False)
+                    If WR > .Formation(.Poss, 2) + .Formation(.Poss, 3) Then GetRecForm_New(WR - (.Formation(.Poss, 2) + .Formation(.Poss, 3)), 1, False)
 
                 End If
                 If FMarker = 5 Or FMarker = 6 Then
                     If RB > .Formation(.Poss, 1) Then GetRBForm_New(RB - .Formation(.Poss, 1), 2, False)
                     If TE > .Formation(.Poss, 3) Then GetWRForm_New(TE - .Formation(.Poss, 3), 2, False)
-                    If ST > .Formation(.Poss, 2) Then GetWRForm_New(ST - .Formation(.Poss, 2), 2, False)
-                    If WR > .Formation(.Poss, 2) + .Formation(.Poss, 3) Then GetRecForm_New(.Formation(.Poss, 2) + .Formation(.Poss, 3) - WR, 2, False)
+                    If ST > .Formation(.Poss, 2) Then GetTEForm_New(ST - .Formation(.Poss, 2), 2, False)
+                    If WR > .Formation(.Poss, 2) + .Formation(.Poss, 3) Then GetRecForm_New(WR - (.Formation(.Poss, 2) + .Formation(.Poss, 3)), 2, False)
                 End If
                 If Not fValidFormation() Then
                     FMarker += 1
@@ -778,6 +779,7 @@ Module AI_Formation
                             Exit For
                         End If
                     Next
+                    If .Formation(.Poss, 1) + .Formation(.Poss, 2) + .Formation(.Poss, 3) = 5 Then Exit For
                 Next
             End If
 
