@@ -74,8 +74,8 @@ Module AI_Formation_Get
                     stepBy = -1
                 End If
 
-                ' Unlike the WR and receiver forms, this loop does not stop at sNo, so every
-                ' selectable key TE is added.
+                ' Like the WR and receiver forms, this loop stops once sNo TEs are placed, so
+                ' selectable key TEs are added only up to that count.
                 For k = StartFrom To [goTo] Step stepBy
                     p_Index = g.Teams(g.Poss).RecNos(k)
                     WR = g.Players(g.Poss).Players(p_Index)
@@ -83,6 +83,7 @@ Module AI_Formation_Get
                         If WR.Key = True Then
                             AddWR(p_Index)
                             TEAdded += 1
+                            If TEAdded = sNo Then Exit For
                         End If
                     End If
                     WR = Nothing
