@@ -110,7 +110,7 @@ Module AI_Offense
                     End If
 
 
-                    .Outside = fGetOutSide()
+                    fGetOutSide()
 
                     ' Returning here also skips the AIOverRide reset further down.
                     If .Play.ThisPlay = 6 Then
