@@ -422,8 +422,8 @@ IsD2A:          Select Case sToGo
                     ' 20% of L and ML go into M. Slot 3 takes their rounded sum, so the total is
                     ' kept.
                     Case 1 '2nd and 1
-                        mAdj(1) = mBasePass(1) * 0.2
-                        mAdj(2) = mBasePass(2) * 0.2
+                        mAdj(1) = (0 - mBasePass(1)) * 0.2
+                        mAdj(2) = (0 - mBasePass(2)) * 0.2
                         mAdj(3) = 0 - mAdj(1) - mAdj(2)
                         TrackPass("D2 and 1")
                     Case 2 To 6 '2nd and 2-6
@@ -934,7 +934,9 @@ sc:                 If sSwitch = False Then
                     If mScreenRN <= mDest Then
                         If sAP = True Then
                             IRN("AI Screen2")
-                            .Play.PassLength = 1 + fRand(2, 1)
+                            .Play.PassLength = fRand(2, 1)
+                            ' Same field cap as setPL above, which has already run.
+                            If .Play.PassLength = 1 And .YardLine > 70 Then .Play.PassLength = 2
                             .Play.PlayNumber = 11 - .Play.PassLength
                             TrackOffense("Screen to L/ML (AP Set)")
                         Else
