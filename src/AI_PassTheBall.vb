@@ -71,7 +71,7 @@ Module AI_PassTheBall
             Case 2
               If .Players(.Poss).Players(.Teams(.Poss).PassMatrix(i, 6)).NewInj Then Receiver(i) = 0
               If .Players(.Poss).Players(.Teams(.Poss).PassMatrix(i, 6)).UID = .Players(.Poss).Players(.QB(.Poss)).UID Then Receiver(i) = 0
-              If .Players(.Poss).Players(.Teams(.Poss).PassMatrix(i, 6)).Rec.Pos = 0 And .Teams(.Poss).BB <> .Teams(.Poss).PassMatrix(i, 6) Then Receiver(i) = 0 'If Not in TE Position#
+              If .Players(.Poss).Players(.Teams(.Poss).PassMatrix(i, 6)).RB.Pos = 0 And .Teams(.Poss).BB <> .Teams(.Poss).PassMatrix(i, 6) Then Receiver(i) = 0 'If Not in TE Position#
               If .Play.PlayNumber = 6 Then Receiver(i) = 0
               If .Players(.Poss).Players(.Teams(.Poss).PassMatrix(i, 6)).PickedRB = False Then Receiver(i) = 0
               If Not .Play.PassLength = 5 Then
