@@ -54,12 +54,12 @@ Module AI_Rest
 
             For i = 1 To .Players(.Poss).Players.Count - 1
                 With .Players(.Poss).Players(i)
-                    ' And binds tighter than Or. A flagged player has the sign of Resting flipped,
+                    ' And binds tighter than Or. A flagged player has Resting made negative,
                     ' so his rest is held as a negative value. Otherwise the count is made
                     ' positive and one play of rest is used up.
                     If RestRB = True And .RB.Pos > 0 Or _
                        RestWR = True And .Rec.CPG > 3 Then
-                        .Resting = 0 - .Resting
+                        .Resting = 0 - Math.Abs(.Resting)
                     Else
                         .Resting = Math.Abs(.Resting)
                         If .Resting > 0 Then .Resting -= 1
