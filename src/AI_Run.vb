@@ -468,7 +468,7 @@ Module AI_Run
                                     RunTypeLook(RunCount) = 2
                                     'Don't run with a WR "Blocker"
                                     If .RB.Pos = 1 Then
-                                        If Not glGame(glGlobal.RTSGame).Teams(glGame(glGlobal.RTSGame).Poss).BB = GetNo Then RunValues(RunCount) = 0
+                                        If Not glGame(glGlobal.RTSGame).Teams(glGame(glGlobal.RTSGame).Poss).BB = GetPlayer Then RunValues(RunCount) = 0
                                     End If
                                     If .InjNew_Inj = True Then RunValues(RunCount) = 0
                                     RunTotals += RunValues(RunCount)
