@@ -77,7 +77,7 @@ Module Animation_OffFormation
         ' receiving goal line.
         Dim tpo As Single
         tpo = 65 * glSeasonW.cnv_field.ActualWidth / 120 ' 120 field yards
-        If iGame.YardLine + 65 = 105 Then tpo = (105 - iGame.YardLine) * glSeasonW.cnv_field.ActualWidth / 120
+        If iGame.YardLine + 65 > 105 Then tpo = (105 - iGame.YardLine) * glSeasonW.cnv_field.ActualWidth / 120
 
         ' Two returners split to lanes 5 and 9. With one, slot 1 takes lane 7, and unlabelled slot
         ' 2 sits 20 yards shorter in lane 7.
@@ -670,7 +670,7 @@ Module Animation_OffFormation
         ' remove (negative). Example: a 4-3-4 set with tc 7 gives pnt 3. LBs fall from 3 to 1,
         ' then one lineman moves, ending 3-1-7.
         Dim pnt As Integer = tc - LBS(3)
-        If pnt > 0 Then
+        If pnt > 0 And LBS(2) > 1 Then
             ' Loop Until tests after each move, so once entered the loop moves one player before
             ' checking the LB floor of 1. The same applies to the DL cap of 5 below.
             Do
