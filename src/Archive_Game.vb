@@ -884,7 +884,7 @@ Module Archive_Game
                         If .Data(24) > 1 Then
                             glScheduleDB(glGA(glGlobal.RTSGame).Id).Def(sT).UIDS = CInt(.Data(0))
                             glScheduleDB(glGA(glGlobal.RTSGame).Id).Def(sT).Sacks = CInt(.Data(24))
-                            glScheduleDB(glGA(glGlobal.RTSGame).Id).Def(sT).YdsS = CInt(.Data(7))
+                            glScheduleDB(glGA(glGlobal.RTSGame).Id).Def(sT).YdsS = CInt(.Data(25))
                         End If
 
                         If .Data(20) > 1 Then
