@@ -605,7 +605,7 @@ Module Archive_MVP
                     Exit For
                 End If
             Next
-            pT = pC
+            pT = pT + pC
 
             'STUFF
             pC = Len(glMVP.Stuffs) / 3
