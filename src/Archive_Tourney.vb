@@ -76,8 +76,10 @@ Module Archive_Tourney
 								glScheduleDB(ID).t(0) = RID
 								If ID = glScheduleDB.Count - 1 And Math.Abs(glSeasonOpt.Playoff_Stadium) <> 0 Then
 									glScheduleDB.Item(ID).Stadium = Math.Abs(glSeasonOpt.Playoff_Stadium)
-									If glTeamDB(glScheduleDB(ID).t(1)).Stadium <> glSeasonOpt.Playoff_Stadium Then
+									If glTeamDB(glScheduleDB(ID).t(1)).Stadium <> Math.Abs(glSeasonOpt.Playoff_Stadium) Then
 										glScheduleDB(ID).Neutral = True
+									Else
+										glScheduleDB(ID).Neutral = False
 									End If
 								Else
 									glScheduleDB(ID).Stadium = glTeamDB(glScheduleDB(ID).t(1)).Stadium
@@ -327,7 +329,14 @@ Module Archive_Tourney
 					glScheduleDB(i).t(1) = -Draw(k)
 				End If
 			End If
-			If glScheduleDB(i).t(1) > 0 Then glScheduleDB(i).Stadium = glTeamDB(glScheduleDB(i).t(1)).Stadium
+			If glScheduleDB(i).t(1) > 0 Then
+				If i = glScheduleDB.Count - 1 And glSeasonOpt.Playoff_Stadium <> 0 Then
+					glScheduleDB.Item(i).Stadium = Math.Abs(glSeasonOpt.Playoff_Stadium)
+					If glTeamDB(glScheduleDB(i).t(1)).Stadium <> Math.Abs(glSeasonOpt.Playoff_Stadium) Then glScheduleDB(i).Neutral = True
+				Else
+					glScheduleDB(i).Stadium = glTeamDB(glScheduleDB(i).t(1)).Stadium
+				End If
+			End If
 		Next 
 	End Sub
 	
@@ -351,6 +360,9 @@ Module Archive_Tourney
 				Select Case glScheduleDB.Item(i).Month
 					Case 4, 6, 9, 11
 						D = 30
+					Case 2
+						D = 28
+						If glScheduleDB.Item(i).Year Mod 4 = 0 And (glScheduleDB.Item(i).Year Mod 100 <> 0 Or glScheduleDB.Item(i).Year Mod 400 = 0) Then D = 29
 					Case Else
 						D = 31
 				End Select
