@@ -245,11 +245,11 @@ Module Comm_Complete
                                     PlayMessage = "OB"
                                 End If
                             Else
-                                PassChange = "Pass\PassShort" & IBOB
+                                PassChange = "Pass\PassMedium" & IBOB
                                 PlayMessage = "IB"
                             End If
                         End If
-                    ElseIf .Play.ReturnYds - .PassCatch >= 8 And .Play.ReturnYds - .PassCatch <= 15 Then
+                    ElseIf t1 >= 8 And t1 <= 15 Then
                         If .Play.PassTD = True Or .Play.Good = True Then
                             PassChange = "Pass\PassLong-TD"
                             PlayMessage = "TD"
