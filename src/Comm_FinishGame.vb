@@ -231,7 +231,7 @@ Module Comm_FinishGame
 
                 'Count the archived games
                 For i = 1 To glScheduleDB.Count - 1
-                    If glScheduleDB(i).t(0) = g Or glScheduleDB(i).t(1) = g Then
+                    If glScheduleDB(i).t(0) = .TeamID(g) Or glScheduleDB(i).t(1) = .TeamID(g) Then
                         If glScheduleDB(i).Archived = True Then
                             WeekDone = WeekDone + 1
                         End If
