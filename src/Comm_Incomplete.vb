@@ -110,10 +110,10 @@ Module Comm_Incomplete
                     ' PlayNumber is 10.
                     If fRand(20, 2) = 1 And Not .Play.PenNo = 5 And Not .Play.PenNo = 6 And Not .Play.PlayNumber = 10 Then
                         ShowComm("Incomplete\Inc-Bat", "Bat", "", False, False)
-                    ElseIf Not bQuery And .Play.PenNo = 5 And fRand(4, 2) = 1 And iPD = 8 Then
+                    ElseIf Not bQuery And .Play.PenNo = 5 And fRand(4, 2) = 1 And iPD = 7 Then
                         .Play.DummyPI = -1
                         ShowComm("Incomplete\Inc-PI", sTrimMid + "PI", "", False, False)
-                    ElseIf Not bQuery And Not .Play.FlagDown And fRand(50, 2) = 1 And iPD = 8 And .Play.PenNo = 0 Then
+                    ElseIf Not bQuery And Not .Play.FlagDown And fRand(50, 2) = 1 And iPD = 7 And .Play.PenNo = 0 Then
                         ShowComm("Incomplete\Inc-PI", sTrimMid + "PINO", "", False, False)
                     Else 'Incomplete
                         'Defensive Battled Down
