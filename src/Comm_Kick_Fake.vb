@@ -122,10 +122,10 @@ Module Comm_Kick_Fake
                     .Play.NewFlagThrown = -1
                 End If
             End If
-            ' Gains of 0, 1-3, 4-8 and 9-20 have their own lines; everything else goes to the
+            ' Gains of 0 or less, 1-3, 4-8 and 9-20 have their own lines; everything else goes to the
             ' long-gain routine after "Long".
             Select Case .Play.ReturnYds
-                Case 0
+                Case Is <= 0
                     If .Play.PlayOB Then
                         ShowComm("Kick\KickerRun", "NoGain-OB", "", False, False)
                     Else
