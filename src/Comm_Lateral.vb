@@ -83,8 +83,9 @@ Module Comm_Lateral
                         End If
                     End If
                     If .Play.OriginalYardLine + .PassCatch < i + 10 Then
-                        ' An end spot exactly on a mark counts as not passed and ends the walk.
-                        If .Play.OriginalYardLine + .Play.ReturnYds > i + 10 Then
+                        ' An end spot exactly on a mark counts as not passed and ends the walk,
+                        ' except at the goal line, which is called as a touchdown.
+                        If .Play.OriginalYardLine + .Play.ReturnYds > i + 10 Or (i = 90 And .Play.OriginalYardLine + .Play.ReturnYds >= 100) Then
                             If i = 40 Then
                                 ShowComm("Long\Long", "OverMidField", "", False, False)
                             ElseIf i = 90 And .Play.OriginalYardLine + .Play.ReturnYds >= 100 Then
