@@ -31,7 +31,8 @@ Module Comm_KOReturn
 
             d = "Kick\KOReturn-F"
 
-            If bFumb = True Then
+            ' Set only when a line below will use the fumble file.
+            If bFumb = True And .Play.SAF = False And .Play.TB = False And .Play.PlayOB = False And (.Play.ReturnYds <= 40 Or .Play.RushTD = False) Then
                 .Play.NoShowFumble = True
             End If
 

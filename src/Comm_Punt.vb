@@ -37,9 +37,10 @@ Module Comm_Punt
 
             If .Play.HoldingPen = True Then ThrowFlagOnField()
 
-            ' Raised only when the fumble wording survived the roll above, so it matches the lines
-            ' actually chosen.
-            If sFumb = True Then .Play.NoShowFumble = True
+            ' Raised only when the fumble wording survived the roll above and one of the lines
+            ' below will use the fumble file; safety, Stuff, touchdown, out-of-bounds and a good
+            ' long try leave the fumble to CommFumble.
+            If sFumb = True And Not .Play.PlayOB And Not (.Play.ReturnYds < 0 And .Play.SAF) And Not (.Play.ReturnYds = 0 And .Play.Stuff) And Not (.Play.ReturnYds > 0 And .Play.RushTD) And Not (.Play.ReturnYds > 20 And .Play.Good) Then .Play.NoShowFumble = True
 
             sCT = .ToGo
 

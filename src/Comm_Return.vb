@@ -87,7 +87,8 @@ Module Comm_Return
             If fRand(100, 2) > glOptions.FumbleDes And sFumb = True Then
                 sFumb = False
             End If
-            If sFumb = True Then
+            If sFumb = True And .Play.SAF = False And .Play.TB = False And .Play.PlayOB = False And (.Play.ReturnYds <= 0 Or (.Play.RushTD = False And .Play.IntTD = False And (.Play.ReturnYds < 16 Or .Play.Pt2Def <= 0 Or .Play.Good = False))) Then
+                ' Set only when this routine will voice the fumble itself.
                 .Play.NoShowFumble = True
             End If
             Dim sLoc As String = "Return\Return-F"
