@@ -201,6 +201,7 @@ Module Comm_Return
                                         End If
                                         If fRand(10, 2) <= longgone Then
                                             ShowComm("Long\Long", "Gone", "", False, False)
+                                            .Play.SafToDef = False
                                             Exit For
                                         End If
                                     End If

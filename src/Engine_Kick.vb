@@ -489,6 +489,7 @@ Module Engine_Kick
                 If J > 3 Then
                     If fRand(10, 2) <= J Then
                         ShowComm("Long\Long", "Gone", "", False, False)
+                        .Play.SafToDef = False
                         Exit For
                     End If
                 End If
