@@ -56,7 +56,7 @@ Module Comm_Show
             If sSection = "FumbGain" Then j = -1
             If sSection = "D1" Then j = -2
             If sSection = "D1Goal" Then j = -2
-            If sSection = "4thDown - Coach" Then j = -2 ' Defense forced by not scoring on 4th down...
+            If sSection = "4thDown-Coach" Then j = -2 ' Defense forced by not scoring on 4th down...
 
             If sSection = "4thDown" Then j = -2
             If sSection = "3rdShortJust" Then j = -2 ' Defense forced by not scoring on 3rd down
@@ -200,7 +200,7 @@ Module Comm_Show
     End Function
 
     ''' <summary>
-    ''' On play 19 this returns .Play.Player. Otherwise it returns the RBNos position c of the
+    ''' On play 19 this returns .Play.Player. Otherwise it returns the player index of the
     ''' picked back with the highest RB.OptionF. If no picked back has an OptionF above 0, it uses
     ''' the highest RB.RPG instead. It returns 0 when neither pass finds anyone.
     ''' </summary>
@@ -220,7 +220,7 @@ Module Comm_Show
                         If .PickedRB = True Then
                             If .RB.OptionF > bID Then
                                 bID = .RB.OptionF
-                                fGetWildcatRB = c
+                                fGetWildcatRB = rID
                             End If
                         End If
                     End With
@@ -235,7 +235,7 @@ Module Comm_Show
                         If .PickedRB = True Then
                             If .RB.RPG > bID Then
                                 bID = .RB.RPG
-                                fGetWildcatRB = c
+                                fGetWildcatRB = rID
                             End If
                         End If
                     End With
@@ -845,7 +845,7 @@ Module Comm_Show
                         fGetCommSacker = fGetDef(2, True)
                         .Play.CommSackDummy = .Play.DefPlayer(2)
                         .Play.CommSackDummyUID = .Players(1 - .Poss).Players(.Play.CommSackDummy).UID
-                        .Play.DefPlayer(4) = 0
+                        .Play.DefPlayer(2) = 0
                     Case 8
                         fGetCommSacker = fGetDef(4, True)
                         .Play.CommSackDummy = .Play.DefPlayer(4)
@@ -1301,7 +1301,7 @@ Module Comm_Show
                     Case Else
                         BPT = " " & Format(ReturnYards, "") & " yard"
                 End Select
-                If InStr(sDes, "RYDS+") = 3 Then
+                If InStr(sDes, "*RYDS+*") = 3 Then
                     sDes = Replace(sDes, "*RYDS+*", "A" & BPT)
                 Else
                     sDes = Replace(sDes, "*RYDS+*", "a" & BPT)
@@ -2059,7 +2059,7 @@ Module Comm_Show
                 If iA > 99 Then
                     DYL = "Into the End Zone"
                 Else
-                    If .YardLine < 1 Then
+                    If iA < 1 Then
                         DYL = "Into the End Zone"
                     Else
                         If .Play.OriginalYardLine < 51 And iA > 50 Then
