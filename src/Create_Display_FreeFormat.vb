@@ -144,7 +144,7 @@ Module Create_Display_FreeFormat
                         Exit For
                     End If
                 End If
-                nTemp(iConf) += Val(mText(iDiv + (iConf - 1) * 4).Text)
+                If Val(mText(iDiv + (iConf - 1) * 4).Text) > 0 Then nTemp(iConf) += Val(mText(iDiv + (iConf - 1) * 4).Text)
             Next
             ' A conference may hold at most 20 teams across its four divisions, e.g. 8 + 8 + 5
             ' fails.
