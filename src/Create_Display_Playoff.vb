@@ -35,6 +35,7 @@ Module Create_Display_Playoff
         For I = 1 To 62
             mES(I) = sr.ReadLine
         Next
+        sr.Close() : fs.Close()
         ' Clears the previous source and team pick, so slot clicks do nothing until a team is
         ' chosen again.
         mCurrentYear = "" : mCurrentTeamID = "" : mBlock = False
@@ -237,6 +238,7 @@ Module Create_Display_Playoff
     Public Sub Seeding_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
         e.Handled = True
         glSeasonCreation.Seeding = Not glSeasonCreation.Seeding
+        CheckPlayoffSave()
     End Sub
 
     Public Sub CreatePlayoffChange(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
@@ -245,6 +247,7 @@ Module Create_Display_Playoff
         ' negated.
         Dim sr() As String = Split(sender.Tag, "#")
         mBlock = True
+        mCurrentTeamID = ""
         If Val(sr(sender.selectedindex)) < 0 Then
             ' A negative mCurrentYear marks a team-file source and holds the negated folder
             ' index. Otherwise mCurrentYear holds the season name.
@@ -438,6 +441,8 @@ Module Create_Display_Playoff
                     .Background = Brushes.DarkRed
                     glSeasonCreation.TeamID(I) = ""
                     glSeasonCreation.TeamYear(I) = ""
+                    glSeasonCreation.Seeds(I) = 0
+                    mTeamTB(I).Text = ""
                 End If
             End With
         Next
@@ -462,6 +467,7 @@ Module Create_Display_Playoff
         If mThisSeed > 0 Then
             mSeed.Foreground = glGlobal.fBrush : mSeed.FontWeight = FontWeights.Normal
         End If
+        If TypeOf sender Is Border Then sender = sender.Tag
         mThisSeed = Val(sender.Tag)
         mSeed = sender
         mSeed.Foreground = glGlobal.hbrush : mSeed.FontWeight = FontWeights.Bold
@@ -501,6 +507,7 @@ Module Create_Display_Playoff
                 mTeamTB(tv).Text = ""
                 glSeasonCreation.TeamID(tv) = ""
                 glSeasonCreation.TeamYear(tv) = ""
+                glSeasonCreation.Seeds(tv) = 0
             Else
                 ' For a team file, the label is the file name without its four-character
                 ' extension, with underscores shown as spaces. For example, "Home_Team.T10"
