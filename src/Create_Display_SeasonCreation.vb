@@ -246,7 +246,7 @@ Module Create_Display_SeasonCreation
         End Select
     End Sub
     ''' <summary>
-    ''' Years must be 1800-2099. February 29 is accepted whenever the year divides by 4, for example
+    ''' Years must be 1800-2099. February 29 is accepted only in leap years, for example
     ''' 2024.
     ''' </summary>
     Public Function fDateOK(ByVal d As Integer, ByVal m As Integer, ByVal year As Integer) As Boolean
@@ -261,7 +261,7 @@ Module Create_Display_SeasonCreation
             Case 4, 6, 9, 11
                 If d > 30 Then fDateOK = False
             Case 2
-                If year Mod 4 = 0 Then
+                If year Mod 4 = 0 And (year Mod 100 <> 0 Or year Mod 400 = 0) Then
                     If d > 29 Then fDateOK = False
                 Else
                     If d > 28 Then fDateOK = False
@@ -419,7 +419,10 @@ Module Create_Display_SeasonCreation
                     If glUserOpt.College Then iStad = glStadiumSortC(iT) Else iStad = glStadiumSortP(iT)
                     cbi.Content = GetStadiumName(iStad) : cbi.Tag = iStad : ComboStadium(iY - 1).Items.Add(cbi)
                 Next
-                ComboStadium(iY - 1).SelectedIndex = glSeasonCreation.Stadium(iY - 1)
+                ComboStadium(iY - 1).SelectedIndex = 0
+                For iSt As Integer = 0 To ComboStadium(iY - 1).Items.Count - 1
+                    If CInt(CType(ComboStadium(iY - 1).Items(iSt), ComboBoxItem).Tag) = glSeasonCreation.Stadium(iY - 1) Then ComboStadium(iY - 1).SelectedIndex = iSt
+                Next
                 If Not glSeasonCreation.Neutral(iY - 1) Then ComboStadium(iY - 1).Visibility = Visibility.Hidden
                 ' The handler is attached after the initial SelectedIndex, so building the list
                 ' does not overwrite the stored stadium.
@@ -449,6 +452,7 @@ Module Create_Display_SeasonCreation
         If glSeasonCreation.Neutral(sTag) Then
             glSeasonCreation.Home(sTag) = False : mBlock = True : chkHome(sTag).IsChecked = False : mBlock = False
             ComboStadium(sTag).Visibility = Visibility.Visible : ComboStadium(sTag).SelectedIndex = 0
+            If glUserOpt.College Then glSeasonCreation.Stadium(sTag) = glStadiumSortC(1) Else glSeasonCreation.Stadium(sTag) = glStadiumSortP(1)
         Else
             glSeasonCreation.Stadium(sTag) = 0 : ComboStadium(sTag).Visibility = Visibility.Hidden
         End If

@@ -288,8 +288,8 @@ Module Create_Playoff
         Select Case m
             Case 2
                 mxd = 28
-                ' Every year divisible by 4 is treated as a leap year.
-                If y Mod 4 = 0 Then
+                ' February has 29 days only in leap years (not 1800 or 1900, but 2000).
+                If y Mod 4 = 0 And (y Mod 100 <> 0 Or y Mod 400 = 0) Then
                     mxd = 29
                 End If
             Case 4, 6, 9, 11
@@ -335,7 +335,7 @@ Module Create_Playoff
         Select Case m
             Case 2
                 mxd = 28
-                If y Mod 4 = 0 Then
+                If y Mod 4 = 0 And (y Mod 100 <> 0 Or y Mod 400 = 0) Then
                     mxd = 29
                 End If
             Case 4, 6, 9, 11
@@ -377,7 +377,7 @@ Module Create_Playoff
         Select Case m
             Case 2
                 mxd = 28
-                If y Mod 4 = 0 Then
+                If y Mod 4 = 0 And (y Mod 100 <> 0 Or y Mod 400 = 0) Then
                     mxd = 29
                 End If
             Case 4, 6, 9, 11
@@ -422,7 +422,7 @@ Module Create_Playoff
         Select Case m
             Case 2
                 mxd = 28
-                If y Mod 4 = 0 Then
+                If y Mod 4 = 0 And (y Mod 100 <> 0 Or y Mod 400 = 0) Then
                     mxd = 29
                 End If
             Case 4, 6, 9, 11

@@ -496,14 +496,14 @@ Module Create_Season
                         Else
                             .Month = glScheduleDB(glScheduleDB.Count - 2).Month
                             .Year = glScheduleDB(glScheduleDB.Count - 2).Year
-                            ' Month lengths use Mod 4 for February. For example, 28 Sep + 7 = 35,
+                            ' February has 29 days only in leap years. For example, 28 Sep + 7 = 35,
                             ' which exceeds 30, so the date becomes 5 Oct.
                             .Day = glScheduleDB(glScheduleDB.Count - 2).Day + 7
                             Dim iThurs As Integer = 0
                             Select Case .Month
                                 Case 2
                                     iThurs = 28
-                                    If .Year Mod 4 = 0 Then iThurs = 29
+                                    If .Year Mod 4 = 0 And (.Year Mod 100 <> 0 Or .Year Mod 400 = 0) Then iThurs = 29
                                 Case 4, 6, 9, 11
                                     iThurs = 30
                                 Case Else
@@ -745,7 +745,7 @@ Module Create_Season
                                 Select Case iMnth
                                     Case 2
                                         iNoDays = 28
-                                        If iYr Mod 4 = 0 Then iNoDays = 29
+                                        If iYr Mod 4 = 0 And (iYr Mod 100 <> 0 Or iYr Mod 400 = 0) Then iNoDays = 29
                                     Case 4, 6, 9, 11
                                         iNoDays = 30
                                     Case Else

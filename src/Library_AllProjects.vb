@@ -84,7 +84,7 @@ Module Library_AllProjects
         Dim d As Date
 
         If glScheduleDB(sS).Month = 2 Then  ' all other months have their max value set in database
-            If glScheduleDB(sS).Year Mod 4 = 0 Then ' is February 29th
+            If glScheduleDB(sS).Year Mod 4 = 0 And (glScheduleDB(sS).Year Mod 100 <> 0 Or glScheduleDB(sS).Year Mod 400 = 0) Then ' is February 29th
                 If glScheduleDB(sS).Day > 29 Then glScheduleDB(sS).Day = 29
 
             Else
