@@ -123,11 +123,17 @@ Module Create_Season_From_File
                     .Show()
                     DimScreen()
                 End With
-                ClearSeason()
 
                 Dim tpath As String
                 tpath = glUserPath & "Season Creation\"
                 If glUserOpt.College Then tpath = glUserPath & "Season Creation_C\"
+                If Not File.Exists(tpath & mSeasons(mSel) & "\" & mSeasons(mSel) & "_Setup.txt") Then
+                    Msg.Close()
+                    BrightScreen()
+                    RooMessage("Setup Issue", mSeasons(mSel) & "_Setup.txt", "Does not exist")
+                    Exit Sub
+                End If
+                ClearSeason()
                 ' The folder name becomes the season year and is compared as a string, so the
                 ' "2024" and "2025" checks need that exact folder name.
                 glGlobal.Year = mSeasons(mSel)
@@ -161,8 +167,8 @@ Module Create_Season_From_File
 
                 Dim mfile As String
                 mfile = mSeasons(mSel) & "\" & mSeasons(mSel) & "_Setup.txt"
-                ' FileMode.Open throws when the setup file is missing, and by this point the
-                ' season folder has already been deleted and recreated.
+                ' The setup file was checked above, before the season folder was deleted and
+                ' recreated.
                 Dim maFile As New FileStream(tpath & mfile, FileMode.Open)
                 Dim s(0) As String
                 Dim ms As New StreamReader(maFile)
@@ -300,6 +306,8 @@ Module Create_Season_From_File
                         AddTeamFilePlayers(mpath & "\" & s(0) & ".t10", glTeamDB.Count - 1)
                     End If
                 Next i
+                ms.Close()
+                maFile.Close()
                 ' Lines are "cName,sName,team AKA,GOut,GIn,new cName,new sName", and every line
                 ' needs all seven fields. Empty rename fields keep the current name.
                 If glGlobal.Year = "2025" And Not glUserOpt.College Then
@@ -354,7 +362,7 @@ Module Create_Season_From_File
                         mfile = mSeasons(mSel) & "\ProBowl.txt"
                         maFile = New FileStream(tpath & mfile, FileMode.Open)
                         ms = New StreamReader(maFile)
-                        Dim mManFile As New FileStream(tpath & mSeasons(mSel) & "\ProBowlOutput.txt", FileMode.OpenOrCreate)
+                        Dim mManFile As New FileStream(tpath & mSeasons(mSel) & "\ProBowlOutput.txt", FileMode.Create)
                         Dim writeM As New StreamWriter(mManFile)
                         Do Until ms.EndOfStream
                             s = Split(ms.ReadLine, ",")
@@ -407,7 +415,7 @@ Module Create_Season_From_File
                             .Neutral = (s(6) = "1")
                             .Night = (s(7) = "1")
                             .Name = s(8)
-                            If glUserOpt.College = True Then
+                            If glUserOpt.College = True AndAlso UBound(s) > 8 Then
                                 If Val(s(9)) > 0 Then .Stadium = Val(s(9))
                             End If
                             If .Name <> "" Then .NoConf = True
@@ -638,7 +646,12 @@ Module Create_Season_From_File
         For i As Integer = 1 To glScheduleDB.Count - 1
             With glScheduleDB(i)
                 Dim ms1 As String
-                ms1 = .Week & "," & .Day & "," & .Month & "," & .Year & "," & glTeamDB(.t(0)).Name & "," & glTeamDB(.t(1)).Name & ","
+                ms1 = .Week & "," & .Day & "," & .Month & "," & .Year & ","
+                If glUserOpt.College Then
+                    ms1 = ms1 & glTeamDB(.t(0)).Name & "," & glTeamDB(.t(1)).Name & ","
+                Else
+                    ms1 = ms1 & glTeamDB(.t(0)).Name & " " & glTeamDB(.t(0)).Nickname & "," & glTeamDB(.t(1)).Name & " " & glTeamDB(.t(1)).Nickname & ","
+                End If
                 If .Neutral = True Then
                     ms1 = ms1 & "1,"
                 Else
@@ -694,7 +707,7 @@ Module Create_Season_From_File
                     .Neutral = (s(6) = "1")
                     .Night = (s(7) = "1")
                     .Name = s(8)
-                    If glUserOpt.College = True Then
+                    If glUserOpt.College = True AndAlso UBound(s) > 8 Then
                         If Val(s(9)) > 0 Then .Stadium = Val(s(9))
                     End If
                     If .Name <> "" Then .NoConf = True
