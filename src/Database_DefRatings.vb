@@ -547,6 +547,7 @@ Module Database_DefRatings
             If glDefDB(aPos(y)).Def.RunDef = 0 Then glDefDB(aPos(y)).Def.RunDef = sMAX
         Next
 
+        Dim sRest As Integer = sMAX
         sMAX = 100
 
         'Update Ratings LB
@@ -559,6 +560,7 @@ Module Database_DefRatings
             End If
         Next
 
+        If sMAX = 100 Then sMAX = sRest
         For y = 1 To bq
             If glDefDB(bPos(y)).Def.RunDef = 0 Then glDefDB(bPos(y)).Def.RunDef = sMAX
         Next
@@ -839,6 +841,7 @@ Module Database_DefRatings
             If glDefDB(aPos(y)).Def.PCDef = 0 Then glDefDB(aPos(y)).Def.PCDef = sMAX
         Next
 
+        Dim sRest As Integer = sMAX
         sMAX = 100
 
         'Update Ratings
@@ -849,6 +852,7 @@ Module Database_DefRatings
             End If
         Next
 
+        If sMAX = 100 Then sMAX = sRest
         For y = 1 To bq
             If glDefDB(bPos(y)).Def.PCDef = 0 Then glDefDB(bPos(y)).Def.PCDef = sMAX
         Next
@@ -1321,8 +1325,9 @@ Module Database_DefRatings
         For x = 1 To glDefDB.Count - 1
             With glDefDB(x)
                 If .Def.DefPos > 0 And .Team = glGlobal.Team Then
-                    ' SackDef is not reset here, so when the team has no sacks the routine exits
-                    ' and every player keeps his earlier SackDef.
+                    ' SackDef is reset here, so when the team has no sacks the routine exits
+                    ' with every player's SackDef at 0.
+                    .Def.SackDef = 0
                     sTSack = sTSack + .Def.SackNum
                 End If
             End With
