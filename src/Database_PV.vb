@@ -367,6 +367,7 @@ Module Database_PV
 
         For J = 1 To glPlayersDB.Count - 1
             With glPlayersDB(J)
+                RushGames = 16
                 If .Games > 0 Then RushGames = .Games
                 If .RB.Pos > 0 Then
 
@@ -654,7 +655,7 @@ Module Database_PV
         'Purpose:   Calculate and set PV values for all OL and C players in the db
         '           based on games played
 
-        Dim J, IR, Games As Integer
+        Dim J, IR, Games, BaseGames As Integer
         Dim RBlock, Rec As Integer
         Dim fudge1, Inter, [Catch] As Single
 
@@ -667,9 +668,11 @@ Module Database_PV
         Else
             Games = glSeasonOpt.PVGames
         End If
+        BaseGames = Games
 
         For J = 1 To glDefDB.Count - 1
             With glDefDB(J)
+                Games = BaseGames
                 If .Games > 0 Then Games = .Games
                 ' 16 games is assumed here so the averages below never divide by zero.
                 If Games = 0 Then Games = 16
@@ -718,10 +721,13 @@ Module Database_PV
         Else
             Games = glSeasonOpt.PVGames
         End If
+        Dim BaseGames As Integer = Games
 
         For J = 1 To glDefDB.Count - 1
             With glDefDB(J)
+                Games = BaseGames
                 If .Games > 0 Then Games = .Games
+                If Games = 0 Then Games = 16
                 ' DefPos 15 to 17.
                 If .Def.DefPos > 14 And .Def.DefPos < 18 Then
                     IR = .InjRat
@@ -767,10 +773,13 @@ Module Database_PV
         Else
             Games = glSeasonOpt.PVGames
         End If
+        Dim BaseGames As Integer = Games
 
         For J = 1 To glDefDB.Count - 1
             With glDefDB(J)
+                Games = BaseGames
                 If .Games > 0 Then Games = .Games
+                If Games = 0 Then Games = 16
                 ' DefPos 18 and 19.
                 If .Def.DefPos > 17 And .Def.DefPos < 20 Then
                     IR = .InjRat
@@ -785,6 +794,7 @@ Module Database_PV
                     fudge1 = (PCat - glOptions.PVMean(14)) / glOptions.PVSTD(14)
                     fRunDef = fudge1
                     'LB Pass Completion penalization
+                    Add_In = glOptions.Draft_Min
                     If .Def.PCDef < Add_In Then Add_In = .Def.PCDef - 0.5
                     PCat = ((.Def.PCDef * (Games - IR)) + (Add_In * IR)) / Games
                     fudge1 = (PCat - glOptions.PVMean(15)) / glOptions.PVSTD(15)
@@ -820,10 +830,13 @@ Module Database_PV
         Else
             Games = glSeasonOpt.PVGames
         End If
+        Dim BaseGames As Integer = Games
 
         For J = 1 To glDefDB.Count - 1
             With glDefDB(J)
+                Games = BaseGames
                 If .Games > 0 Then Games = .Games
+                If Games = 0 Then Games = 16
                 ' DefPos 21 to 27.
                 If .Def.DefPos > 20 And .Def.DefPos < 28 Then        'DB's and BoxB's
                     IR = .InjRat
@@ -838,6 +851,8 @@ Module Database_PV
                     fudge1 = (MidPC - glOptions.PVMean(18)) / glOptions.PVSTD(18)
                     MidPC = fudge1
                     '
+                    Add_In = glOptions.Draft_Min
+                    If .Def.LPCDef < Add_In Then Add_In = .Def.LPCDef - 0.5
                     LongPC = (((.Def.LPCDef * (Games - IR)) + (Add_In * IR)) / Games)
                     fudge1 = (LongPC - glOptions.PVMean(19)) / glOptions.PVSTD(19)
                     LongPC = fudge1  'Deep coverage
