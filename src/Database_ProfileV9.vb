@@ -282,7 +282,7 @@ Module Database_ProfileV9
         Next
         For i = 1 To glPlayersDB.Count - 1
             With glPlayersDB(i)
-                If .Team = sT And .K.BaseFG_Att > 0 Then
+                If .Team = sT And .K.FG_Att > 0 Then
                     If (.GOut = 0 Or .GOut >= CurWeek) And (.GIn = 0 Or .GIn <= CurWeek) Then
                         ' Each kicker's R30 and LNG are weighted by his share of the team's field
                         ' goal attempts.
@@ -934,7 +934,7 @@ Module Database_ProfileV9
         ' weather offsets in the same slots.
         Carries = glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.PC(3) + glGame(glGlobal.RTSGame).Weather(2, 0) + glGame(glGlobal.RTSGame).Weather(3, 0) - glGame(glGlobal.RTSGame).Teams(sT).Weather(2) - glGame(glGlobal.RTSGame).Teams(sT).Weather(3)
         Atts = glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.PC(1) + glGame(glGlobal.RTSGame).Weather(2, 0) + glGame(glGlobal.RTSGame).Weather(4, 0) - glGame(glGlobal.RTSGame).Teams(sT).Weather(2) - glGame(glGlobal.RTSGame).Teams(sT).Weather(4)
-        Cat = glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.Intercept + glGame(glGlobal.RTSGame).Weather(2, 0) + glGame(glGlobal.RTSGame).Weather(5, 0) - glGame(glGlobal.RTSGame).Teams(sT).Weather(5)
+        Cat = glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.Intercept + glGame(glGlobal.RTSGame).Weather(2, 0) + glGame(glGlobal.RTSGame).Weather(5, 0) - glGame(glGlobal.RTSGame).Teams(sT).Weather(2) - glGame(glGlobal.RTSGame).Teams(sT).Weather(5)
         ' Wind here holds the pressure score, against the opponent's sack rating. Example: HUR 20,
         ' QB Sack 90 and opponent Sack 5 give 8 * (101 - 85) = 128, which is QBS 1.
         Wind = (10 - glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.HUR / 10) * (101 - (glGame(glGlobal.RTSGame).Players(sT).Players(QB).QB.Sack - Sack))
