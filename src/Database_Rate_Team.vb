@@ -130,7 +130,7 @@ Module Database_Rate_Team
                 ' estimate is truncated with Int.
                 DefTDs = EstTDs
             End If
-            If DefTDPts > 0 Then
+            If DefTDPts = 0 Then
                 If .Year < 1980 Then
                     DefTDPts = DefTDs * 8
                 Else
@@ -153,11 +153,11 @@ Module Database_Rate_Team
 
             .RunDef = StacksD
 
-            If glUserOpt.College And glTeamDB(glGlobal.Team).Year = 1987 Then
+            If glUserOpt.College And .Year = 1987 Then
                 Dim iAT As Integer
                 ' DefRun falls 5 for each point of RunDef, so a RunDef of 2 gives 50.
-                iAT = 60 - (glTeamDB(glGlobal.Team).RunDef * 5)
-                glTeamDB(glGlobal.Team).DefRun = iAT
+                iAT = 60 - (.RunDef * 5)
+                .DefRun = iAT
             End If
 
             OffPassAtt = .StatsD(10)
@@ -302,6 +302,7 @@ Module Database_Rate_Team
             RoundMe(FumbLostD, 2)
             ' A team exactly at the per-game league average scores 0. With an average of 1.0 over
             ' 16 games, 24 gives 24*50/16 - 50 = 25.
+            StacksD = 0
             If .Avg_Stats(6) * .StatsO(60) > 0 Then
                 StacksD = (FumbLostD * 50) / (.Avg_Stats(6) * .StatsO(60)) - 50
             End If
