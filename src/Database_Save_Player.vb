@@ -202,7 +202,7 @@ NextAD400:
 
         ' An offensive record with no role is removed, which shifts the index of every later
         ' record. OffID is set to 0 so no later step uses the stale index.
-        If fDoWeHaveAPlayerOff(OffID) = False Then
+        If OffID > 0 AndAlso fDoWeHaveAPlayerOff(OffID) = False Then
             glPlayersDB.RemoveAt(OffID)
             If DefID > 0 Then
                 glDefDB(DefID).CrossSkill = 0
@@ -212,7 +212,7 @@ NextAD400:
 
         ' Same for the defensive record; DefID is set to 0 and the offensive cross link is
         ' cleared.
-        If fDoWeHaveAPlayerDef(DefID) = False Then
+        If DefID > 0 AndAlso fDoWeHaveAPlayerDef(DefID) = False Then
             glDefDB.RemoveAt(DefID)
             If OffID > 0 Then
                 glPlayersDB(OffID).CrossDef = 0
