@@ -374,6 +374,7 @@ Module Display_AddSchedule
         End Select
     End Sub
     Public Sub AddScheduleDate(sender As Object, e As Windows.Controls.SelectionChangedEventArgs)
+        If Not CType(sender, Windows.Controls.Calendar).SelectedDate.HasValue Then Exit Sub
         mDate = CType(sender, Windows.Controls.Calendar).SelectedDate.Value
     End Sub
     Public Sub AddScheduleTeam(sender As Object, e As Windows.Controls.SelectionChangedEventArgs)
@@ -381,13 +382,14 @@ Module Display_AddSchedule
         ' state.
         If sender.selectedindex < 1 Then Exit Sub
         ' One team cannot be both visitor and home. The tag (0 visiting, 1 home) picks the other
-        ' combo's slot. A clash hides both add buttons and leaves this slot's old value in mT.
+        ' combo's slot. This slot's value in mT always follows its combo, and a clash hides both
+        ' add buttons.
+        mT(Val(CType(sender, Windows.FrameworkElement).Tag)) = glGlobal.TeamSort(sender.selectedindex)
         If mT(1 - Val(CType(sender, Windows.FrameworkElement).Tag)) = glGlobal.TeamSort(sender.selectedindex) Then
             mButton.Visibility = Windows.Visibility.Hidden
             mButton1.Visibility = Windows.Visibility.Hidden
             Exit Sub
         End If
-        mT(Val(CType(sender, Windows.FrameworkElement).Tag)) = glGlobal.TeamSort(sender.selectedindex)
         If mT(0) > 0 And mT(1) > 0 Then
             mButton.Visibility = Windows.Visibility.Visible
             mButton1.Visibility = Windows.Visibility.Visible
