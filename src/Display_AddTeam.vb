@@ -187,8 +187,11 @@ Module Display_AddTeam
     Public Sub AddTeamChange(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
         e.Handled = True
         ' ShowTeamTeam and ShowTeamYear clear this list, which raises this handler with index -1.
-        ' The guard ignores that.
-        If sender.selectedindex < 1 Then Exit Sub
+        ' The guard hides Add Team and otherwise ignores that.
+        If sender.selectedindex < 1 Then
+            mButton.Visibility = Windows.Visibility.Hidden ' Add Team Button
+            Exit Sub
+        End If
 
         Dim TagParts() As String = Split(CType(sender, FrameworkElement).Tag, "#")
 
