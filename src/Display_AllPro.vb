@@ -167,7 +167,7 @@ Module Display_AllPro
             ' ADD OFFENSE MVP
             AddGridRow(OurGrid, glSeasonW.ActualHeight / iSize)
             iRow = OurGrid.RowDefinitions.Count - 1
-            iUID = glAllProDB(MVPI + 3, jj).UID
+            If MVPMax > 0 Then iUID = glAllProDB(MVPI + 3, jj).UID Else iUID = 0
 
             If iUID > 0 Then
                 AddGridTB(OurGrid, "MVP", glGlobal.hbrush, iRow, 0, "C", 16, 1, 1, "", "", 0, 0, 0)
@@ -220,7 +220,7 @@ Module Display_AllPro
             ' ADD DEFENSE MVP
             AddGridRow(OurGrid, glSeasonW.ActualHeight / iSize)
             iRow = OurGrid.RowDefinitions.Count - 1
-            iUID = glAllProDB(MVPI + 17, jj).UID
+            If MVPMax > 0 Then iUID = glAllProDB(MVPI + 17, jj).UID Else iUID = 0
 
             If iUID > 0 Then
                 AddGridTB(OurGrid, "MVP", glGlobal.hbrush, iRow, 0, "C", 16, 1, 1, "", "", 0, 0, 0)
@@ -1165,6 +1165,7 @@ Module Display_AllPro
             PutD(UIDList(1, 1))
             PutD(UIDList(1, 2))
             PutD(UIDList(1, 3))
+            PutD(UIDList(1, 4))
 
             ' The pairs read as UIDList(1, 1) to UIDList(1, 4), placing the four linebackers in
             ' slots 22 to 25. All four slots are written, even when a rank is still 0.
