@@ -1152,8 +1152,8 @@ Partial Module Display_BoxScore
 									iNumb = counter
 								End If
 							Case 3
-								If glGA(glGlobal.RTSGame).GAStats(counter).Data(78) > iValue Then
-									iValue = glGA(glGlobal.RTSGame).GAStats(counter).Data(78)
+								If glGA(glGlobal.RTSGame).GAStats(counter).Data(79) > iValue Then
+									iValue = glGA(glGlobal.RTSGame).GAStats(counter).Data(79)
 									iNumb = counter
 								End If
 						End Select
@@ -1570,8 +1570,8 @@ Partial Module Display_BoxScore
 				Else
 					If .GAPBP(counter).Qtr <> .GAPBP(counter - 1).Qtr Then
 						s = fGetTH(.GAPBP(counter).Qtr) & " QUARTER"
-						' Quarter 5 is labelled "OVERTIME"; other quarters use fGetTH.
-						If .GAPBP(counter).Qtr = 5 Then s = "OVERTIME"
+						' Any quarter past 4 is labelled "OVERTIME"; other quarters use fGetTH.
+						If .GAPBP(counter).Qtr > 4 Then s = "OVERTIME"
 						AddGridRow(glSeasonW.g_BoxDetail, ip)
 						AddGridTB(glSeasonW.g_BoxDetail, s, hBrush, iR, 0, "CB", 16, 1, 8, "", "", 0, 0, 0)
 						iR += 1
