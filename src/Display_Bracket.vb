@@ -322,6 +322,7 @@ Module Display_Bracket
         gPart.Margin = New Thickness(GetThickness(2), 0, GetThickness(2), 0)
         gPart.VerticalAlignment = VerticalAlignment.Center
 
+        If glScheduleDB.Count - 1 < 31 Then Exit Sub
         Dim ssg As c_ScheduleDB = glScheduleDB(31)
 
         ' This stays -1 for an unplayed final, so neither team is highlighted. A strict lead for
