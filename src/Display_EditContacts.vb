@@ -125,9 +125,11 @@ Module Display_EditContacts
         Select Case CInt(Val(DirectCast(sender, FrameworkElement).Tag))
             Case 1 ' NEW Contact
                 ' mID of -1 tells Save (case 5) to add the contact instead of overwriting one.
+                Dim prevID As Integer = mID
                 mID = -1 ' so we know that it's a new contact
                 mContact = New c_Contacts
                 ShowEditContact()
+                mID = prevID
 
             Case 2 ' Edit
                 ' The text boxes write into this copy as the user types. Cancel (case 6) therefore
