@@ -9,9 +9,10 @@ Module Display_EditPlayoff
     Private mButtonSel As Object = 0
     Private mTeamButton(16) As Border
     ''' <summary>
-    ''' Editing is refused while any game is in progress or when the next unplayed week is week 1.
-    ''' Otherwise it is allowed only if no game of that week is archived yet, so a partly played
-    ''' round cannot change. iArc is indexed by week, so weeks must stay within 0 to 10.
+    ''' Editing is refused while any game is in progress, when no unplayed game is left, or when the
+    ''' next unplayed week is week 1. Otherwise it is allowed only if no game of that week is archived
+    ''' yet, so a partly played round cannot change. iArc is indexed by week, so weeks must stay
+    ''' within 0 to 10.
     ''' </summary>
     Public Function fCanEditPO() As Boolean
 
@@ -32,7 +33,7 @@ Module Display_EditPlayoff
                 End If
             End With
         Next i
-        fCanEditPO = iArc(wk) = False
+        fCanEditPO = wk > 0 AndAlso iArc(wk) = False
     End Function
     Public Sub EditPlayoff()
         Dim cnt As Integer = 0
@@ -195,6 +196,8 @@ Module Display_EditPlayoff
         Else
             ' Clicking the selected team again clears the selection without swapping.
             If st(1) = mTeamSel Then
+                mTeamButton(mButtonSel).BorderBrush = Brushes.Transparent
+                CType(mTeamButton(mButtonSel).Child, Button).Foreground = glGlobal.fBrush
                 mTeamSel = 0
                 mButtonSel = 0
                 Return
