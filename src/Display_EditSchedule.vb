@@ -17,6 +17,7 @@ Dim mOldNight As Boolean
 Dim mSwapHA As Boolean
 Dim msg As New w_message
 Dim mTempW As New c_Weather
+Dim mOldW As New c_Weather
 
 Public Sub DisplayEditSchedule(ByVal iG As Integer)
     msg = New w_message
@@ -376,6 +377,8 @@ Public Sub DisplayEditSchedule(ByVal iG As Integer)
             Case 2, 6
                 cbxTeam.SelectedIndex = 0
         End Select
+        ' The weather as the editor shows it; Confirm compares against this to find user edits.
+        mOldW = New c_Weather With {.Cloud = mTempW.Cloud, .Rain = mTempW.Rain, .sNoW = mTempW.sNoW, .Temp = mTempW.Temp, .WindD = mTempW.WindD, .WindS = mTempW.WindS}
 
 
     End With
@@ -461,7 +464,7 @@ Public Sub EditOpt_Click(sender As Object, e As RoutedEventArgs)
     End Select
 End Sub
 Public Sub EditScheduleDate(sender As Object, e As SelectionChangedEventArgs)
-    mDate = CType(sender, Calendar).SelectedDate.Value
+    If CType(sender, Calendar).SelectedDate.HasValue Then mDate = CType(sender, Calendar).SelectedDate.Value
 End Sub
 ''' <summary>
 ''' The Tag "0" or "1" picks the team slot. The list starts at TeamSort(1), so the selected index is
@@ -532,19 +535,19 @@ Public Sub Edit_Schedule_Confirm(sender As Object, e As RoutedEventArgs)
         Else
             .Weather.Dome = CBool(glStadiumsPDB(.Stadium).Dome)
         End If
+        If Not mOldW.Cloud = mTempW.Cloud Then bWX = True
+        If Not mOldW.Rain = mTempW.Rain Then bWX = True
+        If Not mOldW.sNoW = mTempW.sNoW Then bWX = True
+        If Not mOldW.Temp = mTempW.Temp Then bWX = True
+        If Not mOldW.WindD = mTempW.WindD Then bWX = True
+        If Not mOldW.WindS = mTempW.WindS Then bWX = True
+
         .Weather.Cloud = mTempW.Cloud
         .Weather.Rain = mTempW.Rain
         .Weather.sNoW = mTempW.sNoW
         .Weather.Temp = mTempW.Temp
         .Weather.WindD = mTempW.WindD
         .Weather.WindS = mTempW.WindS
-
-        If Not .Weather.Cloud = mTempW.Cloud Then bWX = True
-        If Not .Weather.Rain = mTempW.Rain Then bWX = True
-        If Not .Weather.sNoW = mTempW.sNoW Then bWX = True
-        If Not .Weather.Temp = mTempW.Temp Then bWX = True
-        If Not .Weather.WindD = mTempW.WindD Then bWX = True
-        If Not .Weather.WindS = mTempW.WindS Then bWX = True
 
         ' And binds tighter than Or here. Weather is regenerated when (no weather change and a new
         ' stadium) or the night flag differs from its value when the dialog opened.

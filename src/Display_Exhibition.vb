@@ -766,7 +766,7 @@ Module Display_Exhibition
 
     Public Sub Ex_Date(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
 
-        mDate = CType(sender, Controls.Calendar).SelectedDate.Value
+        If CType(sender, Controls.Calendar).SelectedDate.HasValue Then mDate = CType(sender, Controls.Calendar).SelectedDate.Value
 
     End Sub
 
