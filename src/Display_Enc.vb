@@ -13,6 +13,9 @@ Module Display_Enc
 
 	End Sub
 
+	' Team-page value (2 counted as 1) that the summary's showing value gave at the last Teams load.
+	Private mTeamLoadShowing As Integer
+
 	'============================================================================================================
 	'   Set the Enc menu to iSel                                                                      Apr 20/11
 	'------------------------------------------------------------------------------------------------------------
@@ -72,11 +75,12 @@ Module Display_Enc
 			Case 5 	'Teams
 				' Teams reloads on a first visit and whenever the summary's showing value has
 				' changed since the last load.
-				If glGlobal.EncVisited(5) = False Or glGlobal.EncTeamShowing <> glGlobal.EncSummaryShowing Then
+				If glGlobal.EncVisited(5) = False Or mTeamLoadShowing <> If(glGlobal.EncSummaryShowing = 2, 1, glGlobal.EncSummaryShowing) Then
 					glGlobal.Team = glEncFranchiseSort(1)
 					Display_Enc_Team.AddEncTeamCombo(False)
 					glGlobal.EncTeamShowing = glGlobal.EncSummaryShowing
 					If glGlobal.EncSummaryShowing = 2 Then glGlobal.EncTeamShowing = 1
+					mTeamLoadShowing = glGlobal.EncTeamShowing
 					Display_Enc_Team.DisplayEncTeam(1)
 					glGlobal.EncVisited(5) = True
 				End If
