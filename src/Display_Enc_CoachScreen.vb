@@ -331,7 +331,7 @@ Module Display_Enc_CoachScreen
                 ' Starts at 1, so row 0 of glEncCoachStats is never matched.
                 For iGS = 1 To glEncCoachStats.Count - 1
                     With glEncCoachStats(iGS)
-                        If .CID = glGlobal.Coach And .FID = 0 And .TID = 0 And glEncYear(.Year).Year = Val(TitleY(i)) And .Opp = 0 Then
+                        If .CID = glGlobal.Coach And .FID = 0 And .TID = 0 And Array.IndexOf(Split(TitleY(i), ", "), Format(glEncYear(.Year).Year)) >= 0 And .Opp = 0 Then
                             AddGridRow(MainGrid, 0)
                             MainGrid.Children.Add(Display_Enc_Team.AddEncGame(glEncGamesP(.ChampID), MainGrid.RowDefinitions.Count - 1, .ChampionshipGame, .ChampID, True))
                         End If
@@ -516,7 +516,7 @@ Module Display_Enc_CoachScreen
             With glEncCoachStats(glEncCoaches(glGlobal.Coach).StatsID(i))
                 ' The key is the negated year, so ordering by ascending key lists the latest
                 ' season first.
-                If .FID > 0 And .Year > 0 And .TID = 0 Then AddCoachSort(glEncCoaches(glGlobal.Coach).StatsID(i), 0 - .Year)
+                If .FID > 0 And .Year > 0 And .TID = 0 And .Opp = 0 Then AddCoachSort(glEncCoaches(glGlobal.Coach).StatsID(i), 0 - .Year)
             End With
         Next
 
@@ -649,7 +649,7 @@ Module Display_Enc_CoachScreen
             If TitleT(i) = 3 Then
                 For iGS = 1 To glEncStandings.Count - 1
                     With glEncStandings(iGS)
-                        If .FID = glGlobal.Team And glEncYear(.Year).Year = Val(TitleY(i)) And .Opp = 0 Then
+                        If .FID = glGlobal.Team And Array.IndexOf(Split(TitleY(i), ", "), Format(glEncYear(.Year).Year)) >= 0 And .Opp = 0 Then
 
 
                             AddGridRow(MainGrid, 0)
