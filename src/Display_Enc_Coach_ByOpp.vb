@@ -66,8 +66,8 @@ Module Display_Enc_Coach_ByOpp
             Dim strAlignment As String = "CB"
 
             AddGridTB(myGrid2, "Click Opp name to view game-by-game", glGlobal.fBrush, 0, 0, "LI", 15, 1, 9)
-            AddGridTB(myGrid2, "Home", glGlobal.hbrush, 0, 7, "CB", 16, 1, 3)
-            AddGridTB(myGrid2, "Road", glGlobal.hbrush, 0, 10, "CB", 16, 1, 3)
+            AddGridTB(myGrid2, "Home", glGlobal.hbrush, 0, 8, "CB", 16, 1, 3)
+            AddGridTB(myGrid2, "Road", glGlobal.hbrush, 0, 11, "CB", 16, 1, 3)
 
             For J = 0 To UBound(strHeader)
                 strAlignment = "RB"
