@@ -301,10 +301,10 @@ Module Display_Enc_Coaches
             myComboBoxItem.Background = New SolidColorBrush(glSkin.Back_VD)
             myComboBoxItem.Content = glEncCoaches(glEncCoachSort(i)).cName & " " & glEncCoaches(glEncCoachSort(i)).sName
             myComboBox.Tag = glEncCoachSort(i)
+            myComboBox.Items.Add(myComboBoxItem)
             If glEncCoachSort(i) = glEncCoachReport.Filter Then
                 myComboBox.SelectedIndex = i
             End If
-            myComboBox.Items.Add(myComboBoxItem)
         Next
         ' The handler is attached only after the initial selection is set while filling, so that
         ' step does not fire DisplayEncCoaches.
@@ -348,10 +348,10 @@ Module Display_Enc_Coaches
                 myComboBoxItem.Background = New SolidColorBrush(glSkin.Back_VD)
                 myComboBoxItem.Content = glEncYear(i).Year
                 myComboBox.Tag = i
-                If i = glEncReport.Year Then
+                myComboBox.Items.Add(myComboBoxItem)
+                If i = glEncCoachReport.Year Then
                     myComboBox.SelectedIndex = i
                 End If
-                myComboBox.Items.Add(myComboBoxItem)
             Next
             AddHandler myComboBox.SelectionChanged, AddressOf EncCoachYear_Click
             glSeasonW.stk_EncCoaches_menu.Children.Add(myComboBox)

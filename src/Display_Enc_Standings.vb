@@ -299,8 +299,8 @@ Module Display_Enc_Standings
             cmbItem.Background = New SolidColorBrush(glSkin.Back_VD)
             cmbItem.Content = glEncFranchises(glEncFranchiseSort(X)).AKA
             cmb.Tag = glEncFranchiseSort(X)
-            If glEncFranchiseSort(X) = glEncReport.Filter Then cmb.SelectedIndex = X
             cmb.Items.Add(cmbItem)
+            If glEncFranchiseSort(X) = glEncReport.Filter Then cmb.SelectedIndex = X
         Next X
         ' The handler is attached after the initial SelectedIndex is set, so building the combo
         ' does not itself trigger a redisplay.
@@ -342,9 +342,8 @@ Module Display_Enc_Standings
                 ' Position 0 means all years.
                 cmbItem.Content = glEncYear(X).Year
                 cmb.Tag = X
-                If X = glEncReport.Year Then cmb.SelectedIndex = X
-
                 cmb.Items.Add(cmbItem)
+                If X = glEncReport.Year Then cmb.SelectedIndex = X
             Next X
             AddHandler cmb.SelectionChanged, AddressOf EncFranchiseYear_Click
             glSeasonW.stk_Encstandings_menu.Children.Add(cmb)
