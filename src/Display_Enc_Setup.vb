@@ -22,7 +22,8 @@ Module Display_Enc_Setup
     Dim msg As New w_message
     ''' <summary>
     ''' Seasons picked for a new encyclopedia. Once the selection has changed, index 0 is always an
-    ''' empty placeholder, so readers start at 1. Count stays 0 only if the selection never changed.
+    ''' empty placeholder, so readers start at 1. Count is 0 until the selection changes after the
+    ''' list is built.
     ''' </summary>
     Private mSeasonsEncSel As New Collection(Of String)
     ''' <summary>
@@ -528,6 +529,7 @@ Module Display_Enc_Setup
     End Function
     Public Sub ShowEnc()
         glSeasonW.stk_SeasonTools1.Children.Clear()
+        mSeasonsEncSel.Clear()
         Dim MainGrid As Grid
         Dim myStack As New StackPanel
 
@@ -645,6 +647,7 @@ Module Display_Enc_Setup
         Dim myStack As New StackPanel
 
         glSeasonW.stk_SeasonTools3.Children.Clear()
+        mSeasonsEncEdit.Clear()
         Dim comboSelect As ComboBox = GetNewComboBox()
 
 
@@ -704,6 +707,7 @@ Module Display_Enc_Setup
             AddHandler comboSelect.SelectionChanged, AddressOf Enc_Amend
 
             ' Until an encyclopedia is chosen, only the selector is shown.
+            If SelIndex = 0 Then mEncEdit = ""
             If mEncEdit = "" Then Return
 
             myStack.Orientation = Orientation.Vertical
@@ -865,7 +869,7 @@ Module Display_Enc_Setup
             SetUpMainScreen()
 
             Display_Enc.DisplayEnc()
-            msg.Hide()
+            msg.Close()
             BrightScreen()
 
 
@@ -922,8 +926,19 @@ Module Display_Enc_Setup
         msg.Show()
 
         ' The second argument is a bare name, not a path, so the folder stays under Encyclopedia.
-        My.Computer.FileSystem.RenameDirectory(glUserPath & "Encyclopedia\" & mRenameEncFrom _
-                                               , mRenameEncTo)
+        ' RenameDirectory fails when the target exists, so a listed encyclopedia the user has just
+        ' agreed to overwrite is removed first (not the source itself, when only the case differs).
+        Try
+            For Each sEnc As String In mEnc
+                If String.Compare(sEnc, mRenameEncTo, True) = 0 AndAlso String.Compare(sEnc, mRenameEncFrom, True) <> 0 Then
+                    System.IO.Directory.Delete(glUserPath & "Encyclopedia\" & sEnc, True)
+                End If
+            Next
+            My.Computer.FileSystem.RenameDirectory(glUserPath & "Encyclopedia\" & mRenameEncFrom _
+                                                   , mRenameEncTo)
+        Catch
+            RooMessage("Encyclopedia Rename", "Unable to Rename the Encyclopedia", "Please enter new name")
+        End Try
         ReShowEnc()
 
 
@@ -951,7 +966,7 @@ Module Display_Enc_Setup
         ' With no seasons picked, an update is still allowed if some year lacks imported playoffs
         ' and a completed pro playoff season named "<year name> Playoffs" exists. For example,
         ' year "Alpha" matches season "Alpha Playoffs".
-        If mSeasonsEncEdit.Count = 0 Then
+        If mSeasonsEncEdit.Count <= 1 Then
 
             For i As Integer = 1 To glEncYear.Count - 1
                 If glEncYear(i).PlayoffImported = True Then Continue For
@@ -1063,7 +1078,7 @@ Module Display_Enc_Setup
         SetUpMainScreen()
 
         Display_Enc.DisplayEnc()
-        msg.Hide()
+        msg.Close()
         BrightScreen()
         '-----------------------------------------------------------------
 #End Region
