@@ -59,8 +59,8 @@ Class Application
         column = CType(sender, Controls.Primitives.DataGridColumnHeader)
         display = column.DisplayIndex
         ' Here the clicked position is mapped through the report's ColSort table rather than used
-        ' as the sort key directly.
-        If glReport.Real Then
+        ' as the sort key directly. Real-stat definitions are used only in the regular season.
+        If glReport.Real And glGlobal.EncStatsShowing = 0 Then
             glReport.Sort = glRepReal(glReport.ID).ColSort(display)
         Else
             glReport.Sort = glRep(glReport.ID).ColSort(display)

@@ -159,7 +159,10 @@ Module Display_Enc_Stats
             c.Items.Add(item)
         Next
 
-        c.SelectedIndex = mRep
+        ' mRep holds a report ID, so the item shown is the one whose Tag slot holds that ID.
+        For w = 1 To UBound(s)
+            If Val(Mid(c.Tag, 1 + w * 2, 2)) = mRep Then c.SelectedIndex = w
+        Next
         ' Handlers are attached only after SelectedIndex is set, here and on the other dropdowns,
         ' so building the menu does not fire a report reload.
         AddHandler c.SelectionChanged, AddressOf EncStatIndDD
@@ -332,6 +335,15 @@ Module Display_Enc_Stats
             Exit Sub
         End If
         glGlobal.EncStatsShowing = sender.selectedindex
+        ' With real stats on, the grid switches definition (real ones only in the regular season),
+        ' so the sort code is taken from the definition now in use.
+        If glEnc.ShowRealStats = True Then
+            If glGlobal.EncStatsShowing = 0 Then
+                glReport.Sort = glRepReal(glReport.ID).Sort
+            Else
+                glReport.Sort = glRep(glReport.ID).Sort
+            End If
+        End If
         GetEncReport()
         ShowMainEncReport()
     End Sub
@@ -379,9 +391,10 @@ Module Display_Enc_Stats
         End If
 
         glReport.ID = fTemp
+        mRep = fTemp
         glReport.Team = False
         glReport.Real = glEnc.ShowRealStats
-        If glEnc.ShowRealStats = True Then
+        If glEnc.ShowRealStats = True And glGlobal.EncStatsShowing = 0 Then
             glReport.Sort = glRepReal(glReport.ID).Sort
         Else
             glReport.Sort = glRep(glReport.ID).Sort
@@ -395,6 +408,14 @@ Module Display_Enc_Stats
         glEnc.ShowRealStats = Not glEnc.ShowRealStats
         LSBinary(glEnc, glUserPath & "Encyclopedia\" & glGlobal.Enc & "\Enc.e10")
         glReport.Real = glEnc.ShowRealStats
+        ' In the regular season the grid switches definition, so the sort code follows it.
+        If glGlobal.EncStatsShowing = 0 Then
+            If glEnc.ShowRealStats = True Then
+                glReport.Sort = glRepReal(glReport.ID).Sort
+            Else
+                glReport.Sort = glRep(glReport.ID).Sort
+            End If
+        End If
         GetEncReport()
         ShowMainEncReport()
     End Sub
