@@ -443,7 +443,12 @@ Module Display_Enc_Summary
         bdr.Padding = New Thickness(GetThickness(5))
 
         Dim sX() As String
-        sX = Split(FindEncPlayerSummaryStats(iW, bYear), ":")
+        Dim sLeaders As String = FindEncPlayerSummaryStats(iW, bYear)
+        If sLeaders = "" Then
+            sX = New String() {}
+        Else
+            sX = Split(sLeaders, ":")
+        End If
         ' One header row plus four rows per leader: name, value, team, year. For example, 2 tied
         ' leaders need 9 rows. The photo spans the first three of each block.
         SetGrid(grdMain, 1 + (4 * (UBound(sX) + 1)), 2, 0, "12")
@@ -497,6 +502,7 @@ Module Display_Enc_Summary
 
         Dim sX() As String
         sX = Split(FindCoachSummaryWins(bYear), ":")
+        If sX(0) = "" Then sX = New String() {}
 
         AddGridTB(grdMain, "WINS", glGlobal.hbrush, 0, 1, "CB", , 1, 1)
         ' This gives the same 1 + 4 per leader layout as the player boxes. For example, 3 tied

@@ -1040,10 +1040,12 @@ Module Display_Enc_Team
             y = Split(FindEncPlayerStats(iW, bYear), ":")
 
         End If
+        ' An empty list splits into one empty entry; it means no leader, not index 0.
+        If y(0) = "" Then y = New String() {}
 
 
         ' Each leader gets three rows below the heading, so two tied leaders give 1 + 3 * 2 = 7
-        ' rows. An empty list still splits into one entry, which Val turns into index 0.
+        ' rows.
         SetGrid(gTitle, 1 + 3 * (UBound(y) + 1), 2, 0, "12")
         Dim sTitles As String() = Split("PASSING YDS" & "*" & "RUSHING YDS" & "*" & "RECEIVING YDS" & "*" & _
                                   "PASSING TD" & "*" & "RUSHING TD" & "*" & "RECEIVING TD" & "*" & "TOTAL POINTS" & "*" & _
@@ -1106,6 +1108,7 @@ Module Display_Enc_Team
         titleBrd.Padding = New Thickness(GetThickness(5))
 
         Dim y As String() = Split(FindCoachTeamWins(bYear), ":")
+        If y(0) = "" Then y = New String() {}
 
 
         AddGridTB(gTitle, "WINS", glGlobal.hBrush, 0, 1, "CB", 16, 1, 1, "", "", 0, 0, 0)
