@@ -116,8 +116,8 @@ Module Display_Enc_Summary_Records
                 AddGridTB(g, "LONGEST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
                 AddGridTB(g, "SHORTEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
             Case Else
-                If iW <> 44 And iW <> 49 Then AddGridTB(g, "MOST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
-                AddGridTB(g, "FEWEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+                AddGridTB(g, "MOST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+                If iW <> 44 And iW <> 49 Then AddGridTB(g, "FEWEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
         End Select
         ' Each record owns a fixed three-digit slice of this string, read as its stat index. For
         ' example, iW = 2 reads characters 4 to 6. Adding or reordering a record means editing
@@ -157,13 +157,15 @@ Module Display_Enc_Summary_Records
                 ' qualified, so it shows N/A.
                 If z < 0.0 Or z > 90000 Then a = "N/A"
                 AddGridTB(g, a, glGlobal.fBrush, 2, 0, "CB", 20, 1, 1, "", "", 0, 0.0F, 0.0F)
-                AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 0, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
-                Dim loc As String = fGetFranchiseLogo(rk)
-                ' Franchises without a logo path get no image, and the name row below still shows.
-                If loc <> "" Then
-                    AddGridImage(g, loc, 3, 0, 1, 1, glSeasonW.ActualHeight / 20, 0)
+                If a <> "N/A" Then
+                    AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 0, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+                    Dim loc As String = fGetFranchiseLogo(rk)
+                    ' Franchises without a logo path get no image, and the name row below still shows.
+                    If loc <> "" Then
+                        AddGridImage(g, loc, 3, 0, 1, 1, glSeasonW.ActualHeight / 20, 0)
+                    End If
+                    AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 0, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
                 End If
-                AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 0, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
             End If
             GetSummaryStatD(iStat, z, yr, rk, True)
             Select Case iW
@@ -183,13 +185,16 @@ Module Display_Enc_Summary_Records
                 Case 6, 9, 12, 13, 30, 38, 39, 43, 48
                     a2 = Format(z, "#,##0.0")
             End Select
+            If z < 0.0 Or z > 90000 Then a2 = "N/A"
             AddGridTB(g, a2, glGlobal.fBrush, 2, 1, "CB", 20, 1, 1, "", "", 0, 0.0F, 0.0F)
-            AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 1, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
-            Dim loc2 As String = fGetFranchiseLogo(rk)
-            If loc2 <> "" Then
-                AddGridImage(g, loc2, 3, 1, 1, 1, glSeasonW.ActualHeight / 20, 0)
+            If a2 <> "N/A" Then
+                AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 1, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+                Dim loc2 As String = fGetFranchiseLogo(rk)
+                If loc2 <> "" Then
+                    AddGridImage(g, loc2, 3, 1, 1, 1, glSeasonW.ActualHeight / 20, 0)
+                End If
+                AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 1, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
             End If
-            AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 1, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
         End If
         Return b
     End Function
@@ -301,15 +306,17 @@ Module Display_Enc_Summary_Records
             Case 6, 9, 12, 13, 30, 38, 39, 43, 48
                 a = Format(z, "#,##0.0")
         End Select
-        ' Only the highest value is checked against the sentinels here.
+        ' The highest value is checked against both sentinels here.
         If z < 0.0 Or z > 90000 Then a = "N/A"
         AddGridTB(g, a, glGlobal.fBrush, 2, 0, "CB", 20, 1, 1, "", "", 0, 0.0F, 0.0F)
-        AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 0, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
-        Dim loc As String = fGetFranchiseLogo(rk)
-        If loc <> "" Then
-            AddGridImage(g, loc, 3, 0, 1, 1, glSeasonW.ActualHeight / 20, 0)
+        If a <> "N/A" Then
+            AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 0, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+            Dim loc As String = fGetFranchiseLogo(rk)
+            If loc <> "" Then
+                AddGridImage(g, loc, 3, 0, 1, 1, glSeasonW.ActualHeight / 20, 0)
+            End If
+            AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 0, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
         End If
-        AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 0, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
 
         ' Records 44 and 49 show only the most, with no fewest row, matching the headers above.
         If iW <> 44 And iW <> 49 Then
@@ -332,13 +339,16 @@ Module Display_Enc_Summary_Records
                 Case 6, 9, 12, 13, 30, 38, 39, 43, 48
                     a = Format(z, "#,##0.0")
             End Select
+            If z > 90000 Then a = "N/A"
             AddGridTB(g, a, glGlobal.fBrush, 2, 1, "CB", 20, 1, 1, "", "", 0, 0.0F, 0.0F)
-            AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 1, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
-            Dim loc2 As String = fGetFranchiseLogo(rk)
-            If loc2 <> "" Then
-                AddGridImage(g, loc2, 3, 1, 1, 1, glSeasonW.ActualHeight / 20, 0)
+            If a <> "N/A" Then
+                AddGridTB(g, glEncYear(yr).Year, glGlobal.fBrush, 5, 1, "CI", 16, 1, 1, "", "", 0, 0.0F, 0.0F)
+                Dim loc2 As String = fGetFranchiseLogo(rk)
+                If loc2 <> "" Then
+                    AddGridImage(g, loc2, 3, 1, 1, 1, glSeasonW.ActualHeight / 20, 0)
+                End If
+                AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 1, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
             End If
-            AddGridTB(g, glEncFranchises(rk).AKA, glGlobal.fBrush, 4, 1, "C", 16, 1, 1, rk, "", 107, 0.0F, 0.0F)
         End If
 
         Return b
