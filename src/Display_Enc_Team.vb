@@ -152,23 +152,6 @@ Module Display_Enc_Team
                                  "Season Leaders" & "*" & "Game Offense" & "*" & "Game Defense" & "*" & _
                                  "Game Leaders", "*")
 
-        ' With the playoff filter on, the second item reads "Playoff Games" and ShowEncTeamMenu
-        ' sends it to ShowEncTeamPO instead of ShowEncTeamByOpp.
-        If glGlobal.EncTeamShowing = 1 Then
-            Titles = Split("Summary" & "*" & "Playoff Games" & "*" & "Career Leaders" & "*" & _
-                                     "Season Offense" & "*" & "Season Defense" & "*" & _
-                                     "Season Leaders" & "*" & "Game Offense" & "*" & "Game Defense" & "*" & _
-                                     "Game Leaders", "*")
-
-        End If
-
-        glSeasonW.stk_EncteamMenu.Children.Clear()
-        For X = 0 To UBound(Titles)
-            ' Menu numbers are 1-based to match the Case values in ShowEncTeamMenu. The item at
-            ' index TeamMenu - 1 is passed True.
-            glSeasonW.stk_EncteamMenu.Children.Add(MenuBorder(Format(X + 1, ""), Titles(X), CBool(X = glGlobal.TeamMenu - 1), "ENCTEAM", CInt((glSeasonW.ActualWidth / 15)), 0, False))
-        Next
-
         ' Playoff is the appearance count, PlayoffPos(0) + PlayoffPos(1), taken from the
         ' franchise's career row (Year = 0, Opp = 0). It stays 0 when no such row exists, and then
         ' no playoff choices are offered.
@@ -184,6 +167,24 @@ Module Display_Enc_Team
             Next
 
         End With
+
+        ' With the playoff filter on, the second item reads "Playoff Games" and ShowEncTeamMenu
+        ' sends it to ShowEncTeamPO instead of ShowEncTeamByOpp.
+        If glGlobal.EncTeamShowing > 0 And Playoff > 0 Then
+            Titles = Split("Summary" & "*" & "Playoff Games" & "*" & "Career Leaders" & "*" & _
+                                     "Season Offense" & "*" & "Season Defense" & "*" & _
+                                     "Season Leaders" & "*" & "Game Offense" & "*" & "Game Defense" & "*" & _
+                                     "Game Leaders", "*")
+
+        End If
+
+        glSeasonW.stk_EncteamMenu.Children.Clear()
+        For X = 0 To UBound(Titles)
+            ' Menu numbers are 1-based to match the Case values in ShowEncTeamMenu. The item at
+            ' index TeamMenu - 1 is passed True.
+            glSeasonW.stk_EncteamMenu.Children.Add(MenuBorder(Format(X + 1, ""), Titles(X), CBool(X = glGlobal.TeamMenu - 1), "ENCTEAM", CInt((glSeasonW.ActualWidth / 15)), 0, False))
+        Next
+
         Dim cmbbox As New ComboBox
 
         cmbbox = GetNewComboBox()
@@ -618,10 +619,10 @@ Module Display_Enc_Team
 
                 For Y As Integer = 1 To glEncStandings.Count - 1
                     With glEncStandings(Y)
-                        ' Val reads only the leading number of TitleY. For a title won in several
-                        ' seasons, stored as e.g. "2001, 2005", only 2001 is matched here.
+                        ' TitleY lists every season of the title, e.g. "2001, 2005", and each
+                        ' listed year is matched here.
                         If .FID = glGlobal.Team And _
-                            glEncYear(.Year).Year = Val(TitleY(X)) And _
+                            Array.IndexOf(Split(TitleY(X), ", "), Format(glEncYear(.Year).Year, "")) >= 0 And _
                             .Opp = 0 Then
 
 
