@@ -70,8 +70,8 @@ Module Display_Enc_Team_ByOpp
             Dim glStats() As String = Split("Opponents*G*W*L*T*Pct*PF*PA*W*L*T*W*L*T", "*")
             Dim sAlign As String = "CB"
             AddGridTB(Grid2, "Click Opp name to view game-by-game", glGlobal.fBrush, 0, 0, "LI", 15, 1, 9)
-            AddGridTB(Grid2, "Home", glGlobal.hbrush, 0, 7, "CB", 16, 1, 3)
-            AddGridTB(Grid2, "Road", glGlobal.hbrush, 0, 10, "CB", 16, 1, 3)
+            AddGridTB(Grid2, "Home", glGlobal.hbrush, 0, 8, "CB", 16, 1, 3)
+            AddGridTB(Grid2, "Road", glGlobal.hbrush, 0, 11, "CB", 16, 1, 3)
             For X = 0 To UBound(glStats)
                 sAlign = "RB" : If X = 0 Then sAlign = "LB"
                 AddGridTB(Grid2, glStats(X), glGlobal.hbrush, 1, X, sAlign, 16, 1, 1)
