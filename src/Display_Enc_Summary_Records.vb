@@ -145,6 +145,7 @@ Module Display_Enc_Summary_Records
                     Case 4
                         ' Time is held in seconds and shown as minutes:seconds, so 1845 becomes
                         ' 30:45.
+                        z = CSng(Math.Round(z))
                         a = Format(Int(z / 60), "#0")
                         a &= ":"
                         a &= Format(z - Int(z / 60) * 60, "00")
@@ -177,6 +178,7 @@ Module Display_Enc_Summary_Records
                 Case 3, 20, 25, 40, 44, 45, 49, 50
                     a2 = Format(z, "#,##0")
                 Case 4
+                    z = CSng(Math.Round(z))
                     a2 = Format(Int(z / 60), "#0")
                     a2 &= ":"
                     a2 &= Format(z - Int(z / 60) * 60, "00")
@@ -298,6 +300,7 @@ Module Display_Enc_Summary_Records
             Case 3, 20, 25, 40, 44, 45, 49, 50
                 a = Format(z, "#,##0")
             Case 4
+                z = CSng(Math.Round(z))
                 a = Format(Int(z / 60), "#0")
                 a &= ":"
                 a &= Format(z - Int(z / 60) * 60, "00")
@@ -331,6 +334,7 @@ Module Display_Enc_Summary_Records
                 Case 3, 20, 25, 40, 44, 45, 49, 50
                     a = Format(z, "#,##0")
                 Case 4
+                    z = CSng(Math.Round(z))
                     a = Format(Int(z / 60), "#0")
                     a &= ":"
                     a &= Format(z - Int(z / 60) * 60, "00")

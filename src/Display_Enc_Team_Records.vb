@@ -83,8 +83,8 @@ Module Display_Enc_Team_Records
                 AddGridTB(wg, "LONGEST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0, 0)
                 AddGridTB(wg, "SHORTEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0, 0)
             Case Else
-                If iW <> 44 And iW <> 49 Then AddGridTB(wg, "MOST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0, 0)
-                AddGridTB(wg, "FEWEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0, 0)
+                AddGridTB(wg, "MOST", glGlobal.hbrush, 1, 1, "CB", 16, 1, 1, "", "", 0, 0, 0)
+                If iW <> 44 And iW <> 49 Then AddGridTB(wg, "FEWEST", glGlobal.hbrush, 1, 0, "CB", 16, 1, 1, "", "", 0, 0, 0)
         End Select
         ' Each tile reads a 3-character field, starting at 1 + (iW - 1) * 3. Tile 2 reads
         ' characters 4 to 6. Any new tile needs a field here and a label in ss.
@@ -111,6 +111,7 @@ Module Display_Enc_Team_Records
                 ' The value is treated as seconds: 1,845 gives Int(1845 / 60) = 30 with 45 left
                 ' over, shown as "30:45".
                 Case 4
+                    insI = CSng(Math.Round(insI))
                     s = Format(Int(insI / 60), "#0")
                     s &= ":"
                     s &= Format(insI - Int(insI / 60) * 60, "00")
@@ -119,8 +120,13 @@ Module Display_Enc_Team_Records
             End Select
             If insI < 0 Or insI > 90000 Then s = "N/A"
             AddGridTB(wg, s, glGlobal.fBrush, 2, 0, "CB", 20, 1, 1, "", "", 0, 0, 0)
-            AddGridTB(wg, glEncYear(iyear).Year, glGlobal.fBrush, 3, 0, "CI", 16, 1, 1, "", "", 0, 0, 0)
-            AddGridTB(wg, fGetTH(iRank), glGlobal.fBrush, 4, 0, "C", 18, 1, 1, "", "", 0, 0, 0)
+            If s <> "N/A" Then
+                AddGridTB(wg, glEncYear(iyear).Year, glGlobal.fBrush, 3, 0, "CI", 16, 1, 1, "", "", 0, 0, 0)
+                AddGridTB(wg, fGetTH(iRank), glGlobal.fBrush, 4, 0, "C", 18, 1, 1, "", "", 0, 0, 0)
+            Else
+                AddGridTB(wg, "", glGlobal.fBrush, 3, 0, "CI", 16, 1, 1, "", "", 0, 0, 0)
+                AddGridTB(wg, "", glGlobal.fBrush, 4, 0, "C", 18, 1, 1, "", "", 0, 0, 0)
+            End If
         End If
         GetTeamStatD(s1, insI, iyear, iRank, True)
         Select Case iW
@@ -132,15 +138,22 @@ Module Display_Enc_Team_Records
         End Select
         Select Case iW
             Case 4
+                insI = CSng(Math.Round(insI))
                 s = Format(Int(insI / 60), "#0")
                 s &= ":"
                 s &= Format(insI - Int(insI / 60) * 60, "00")
             Case 18 : s = Format(insI, "#,##0.00")
             Case 6, 9, 12, 13, 30, 38, 39, 43, 48 : s = Format(insI, "#,##0.0")
         End Select
+        If insI < 0 Or insI > 90000 Then s = "N/A"
         AddGridTB(wg, s, glGlobal.fBrush, 2, 1, "CB", 20, 1, 1, "", "", 0, 0, 0)
-        AddGridTB(wg, glEncYear(iyear).Year, glGlobal.fBrush, 3, 1, "CI", 16, 1, 1, "", "", 0, 0, 0)
-        AddGridTB(wg, fGetTH(iRank), glGlobal.fBrush, 4, 1, "C", 18, 1, 1, "", "", 0, 0, 0)
+        If s <> "N/A" Then
+            AddGridTB(wg, glEncYear(iyear).Year, glGlobal.fBrush, 3, 1, "CI", 16, 1, 1, "", "", 0, 0, 0)
+            AddGridTB(wg, fGetTH(iRank), glGlobal.fBrush, 4, 1, "C", 18, 1, 1, "", "", 0, 0, 0)
+        Else
+            AddGridTB(wg, "", glGlobal.fBrush, 3, 1, "CI", 16, 1, 1, "", "", 0, 0, 0)
+            AddGridTB(wg, "", glGlobal.fBrush, 4, 1, "C", 18, 1, 1, "", "", 0, 0, 0)
+        End If
         Return ff
     End Function
     Sub GetTeamStatD(ByVal StatID As Integer, ByRef iStat As Single, ByRef iYear As Long, ByRef iRank As Long, ByVal bHigh As Boolean)
@@ -193,7 +206,7 @@ Module Display_Enc_Team_Records
                     If bHigh Then
                         If .DataD(StatID) > iStat Then iRank += 1
                     Else
-                        If .DataD(StatID) < iStat Then iRank += 1
+                        If .DataD(StatID) < iStat And .DataD(StatID) > 0 Then iRank += 1
                     End If
                 End If
             End With
@@ -247,6 +260,7 @@ Module Display_Enc_Team_Records
         Select Case iW
             ' Seconds to m:ss. For example, 1,845 becomes "30:45".
             Case 4
+                insI = CSng(Math.Round(insI))
                 s = Format(Int(insI / 60), "#0")
                 s &= ":"
                 s &= Format(insI - Int(insI / 60) * 60, "00")
@@ -278,6 +292,7 @@ Module Display_Enc_Team_Records
             End Select
             Select Case iW
                 Case 4
+                    insI = CSng(Math.Round(insI))
                     s = Format(Int(insI / 60), "#0")
                     s &= ":"
                     s &= Format(insI - Int(insI / 60) * 60, "00")
@@ -351,13 +366,13 @@ Module Display_Enc_Team_Records
                 t = glEncTeamStats(j)
             End If
             With t
-                ' Entries without a year or team are skipped. This count does not repeat the
-                ' search's "> 0" filter, so in a low search every zero value ranks ahead.
+                ' Entries without a year or team are skipped. The low-search count repeats the
+                ' search's "> 0" filter, so zero values do not rank ahead.
                 If .Year > 0 And .Team > 0 Then
                     If bHigh Then
                         If .DataO(StatID) > iStat Then iRank += 1
                     Else
-                        If .DataO(StatID) < iStat Then iRank += 1
+                        If .DataO(StatID) < iStat And (.DataO(StatID) > 0 Or StatID = 143) Then iRank += 1
                     End If
                 End If
             End With
