@@ -276,7 +276,7 @@ Module Create_Display_SeasonCreation
     ''' </summary>
     Public Function fNameOK() As Boolean
         If glSeasonCreation.Edit Then Return True
-        If IsInvalidDir(glSeasonCreation.Name) Then
+        If IsInvalidDir(glSeasonCreation.Name) OrElse Trim(glSeasonCreation.Name) = "" Then
             RooMessage("Season Creation", "Invalid Season Name (<>:" + Chr(34) + "/\|?*$@)", "Please enter new name", 2, True)
             Return False
         End If

@@ -30,6 +30,7 @@ Module Display_Exhibition
         ' Both teams start empty so Save stays hidden until each side is picked.
         mTeam(0) = ""
         mTeam(1) = ""
+        mStadium = 0
 
         msg = New w_message
         With msg
@@ -412,7 +413,7 @@ Module Display_Exhibition
     ''' inside the open setup dialog, whose content is replaced by a progress panel.
     ''' </summary>
     Public Sub Ex_GO()
-        If IsInvalidDir(mExName) Then
+        If IsInvalidDir(mExName) OrElse Trim(mExName) = "" Then
             RooMessage("Exhibition Creation", "Invalid Season Name (<>:" & Chr(34) & "/\|?*$@)", "Please enter new name")
             Return
         End If
@@ -618,6 +619,7 @@ Module Display_Exhibition
             mTeam(Val(sSplit(0))) = ""
             ShowTeamYear(Val(sSplit(0)))
         End If
+        mButton.Visibility = Windows.Visibility.Hidden
     End Sub
 
     Public Sub ExTeamChange(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
@@ -704,7 +706,9 @@ Module Display_Exhibition
 
         Next FF
 
+        mBlock = True
         CB.SelectedIndex = 0
+        mBlock = False
 
         CB = Nothing
 
