@@ -22,14 +22,17 @@ Module Display_ImportSchedule
     Dim dra As System.IO.FileInfo
     For Each dra In diar1
       ' Drops the last four characters as the extension, so "1951.txt" matches year 1951.
-      If Left(dra.Name, Len(dra.Name) - 4) = glGlobal.Year Then Return (True)
+      If Len(dra.Name) >= 4 AndAlso Left(dra.Name, Len(dra.Name) - 4) = CStr(glGlobal.Year) Then Return (True)
     Next
 
     Return (False)
   End Function
 
   Public Sub ExportSchedule()
-    Dim fs As New IO.FileStream(glUserPath & "ScheduleImportC\1951.txt", IO.FileMode.Create)
+    Dim FilePath As String = glUserPath & "ScheduleImport"
+    If glUserOpt.College Then FilePath = FilePath & "C"
+    IO.Directory.CreateDirectory(FilePath)
+    Dim fs As New IO.FileStream(FilePath & "\" & glGlobal.Year & ".txt", IO.FileMode.Create)
     Dim sw As New IO.StreamWriter(fs)
 
     For i As Integer = 1 To glScheduleDB.Count - 1
@@ -61,6 +64,7 @@ Module Display_ImportSchedule
     ' Slot 0 flags any error, and slots 1 to 4 flag each kind.
     Dim Error_Types(4) As Boolean
     Dim ErrorTeam As String = ""
+    Dim ErrorHomeTeam As String = ""
     Do While sr.EndOfStream = False
       Dim temps() As String = Split(sr.ReadLine(), ",")
       Dim fNextLine As Boolean = False
@@ -96,9 +100,9 @@ Module Display_ImportSchedule
             If LCase(Trim(glTeamDB(i).AKA)) = LCase(Trim(temps(4))) Then iT(0) = i
             If LCase(Trim(glTeamDB(i).AKA)) = LCase(Trim(temps(5))) Then iT(1) = i
           Next
-          ' Only the last unmatched name is kept, and both team messages show it.
+          ' The last unmatched visiting and home names are kept separately for their messages.
           If iT(0) = 0 Then Error_Types(3) = True : Error_Types(0) = True : ErrorTeam = Trim(temps(4))
-          If iT(1) = 0 Then Error_Types(4) = True : Error_Types(0) = True : ErrorTeam = Trim(temps(5))
+          If iT(1) = 0 Then Error_Types(4) = True : Error_Types(0) = True : ErrorHomeTeam = Trim(temps(5))
         End If
       End If
     Loop
@@ -118,7 +122,7 @@ Module Display_ImportSchedule
             Case 3
               Msg = Msg & "Visiting Team " & ErrorTeam & " is incorrect for at least one game." & vbCr
             Case 4
-              Msg = Msg & "Home Team " & ErrorTeam & " is incorrect for at least one game." & vbCr
+              Msg = Msg & "Home Team " & ErrorHomeTeam & " is incorrect for at least one game." & vbCr
           End Select
         End If
       Next
