@@ -357,8 +357,11 @@ Module Display_Bracket
             If ssg.t(it) > 0 Then
                 Dim sLogo As String = Library_Graphics.fGetTeamLogo(ssg.t(it), False)
                 If sLogo <> "" Then
-                    Dim lg As New BitmapImage(New Uri(sLogo))
+                    Dim lg As New BitmapImage()
+                    lg.BeginInit()
+                    lg.UriSource = New Uri(sLogo)
                     lg.CacheOption = BitmapCacheOption.OnLoad
+                    lg.EndInit()
 
                     Dim il As New Image()
                     il.Source = lg
@@ -476,8 +479,11 @@ Module Display_Bracket
                     If iR < 3 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage(New Uri(sLogo))
+                            Dim lg As New BitmapImage()
+                            lg.BeginInit()
+                            lg.UriSource = New Uri(sLogo)
                             lg.CacheOption = BitmapCacheOption.OnLoad
+                            lg.EndInit()
 
                             Dim il As New Image()
                             il.Source = lg
@@ -489,8 +495,11 @@ Module Display_Bracket
                     ElseIf iR = 3 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage(New Uri(sLogo))
+                            Dim lg As New BitmapImage()
+                            lg.BeginInit()
+                            lg.UriSource = New Uri(sLogo)
                             lg.CacheOption = BitmapCacheOption.OnLoad
+                            lg.EndInit()
 
                             Dim il As New Image()
                             il.Source = lg
@@ -505,8 +514,11 @@ Module Display_Bracket
                     ElseIf iR = 4 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage(New Uri(sLogo))
+                            Dim lg As New BitmapImage()
+                            lg.BeginInit()
+                            lg.UriSource = New Uri(sLogo)
                             lg.CacheOption = BitmapCacheOption.OnLoad
+                            lg.EndInit()
 
                             Dim il As New Image()
                             il.Source = lg

@@ -677,10 +677,13 @@ Module Display_Enc_Highlights
         Dim imgT As String = Enc_Graphics.fGetFranchiseLogo(Franchise)
 
         If imgT <> "" Then
-            Dim imgU As New Imaging.BitmapImage(New Uri(imgT))
+            Dim imgU As New Imaging.BitmapImage()
+            imgU.BeginInit()
+            imgU.UriSource = New Uri(imgT)
             ' OnLoad reads the whole image at load time, so the file is not held open by the
             ' bitmap.
             imgU.CacheOption = Imaging.BitmapCacheOption.OnLoad
+            imgU.EndInit()
             Dim imgItem As New Image
             imgItem.Source = imgU
             imgItem.Margin = New Thickness(GetThickness(4))

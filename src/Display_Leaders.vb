@@ -433,8 +433,11 @@ nextstat:
 
                                     myUriSource = New Uri(strPic)
 
-                                    Dim bitmap As New BitmapImage(myUriSource)
+                                    Dim bitmap As New BitmapImage()
+                                    bitmap.BeginInit()
+                                    bitmap.UriSource = myUriSource
                                     bitmap.CacheOption = BitmapCacheOption.OnLoad
+                                    bitmap.EndInit()
                                     Image1.Source = bitmap
 
 

@@ -32,8 +32,11 @@ Module Display_MainScreen
     Public Sub SetUpMainScreen()
         'add the top picture
         Dim main As New Image
-        Dim bi3 As New BitmapImage(New Uri(glPath & "Pictures\main.png"))
+        Dim bi3 As New BitmapImage()
+        bi3.BeginInit()
+        bi3.UriSource = New Uri(glPath & "Pictures\main.png")
         bi3.CacheOption = BitmapCacheOption.OnLoad
+        bi3.EndInit()
         ' Returning to the main screen resets both menu selections.
         glGlobal.Menu = 0
         glGlobal.TeamMenu = 0
@@ -226,8 +229,11 @@ Module Display_MainScreen
             Rnd1 -= 1
             If Rnd1 = 0 Then
                 Try
-                    Dim bi3 As New BitmapImage(New Uri(glGraphicsPath & "pictures\splash\" & sFile))
+                    Dim bi3 As New BitmapImage()
+                    bi3.BeginInit()
+                    bi3.UriSource = New Uri(glGraphicsPath & "pictures\splash\" & sFile)
                     bi3.CacheOption = BitmapCacheOption.OnLoad
+                    bi3.EndInit()
                     glSeasonW.img_splash.Source = bi3
                     glSeasonW.img_splash.Margin = New Thickness(GetThickness(10))
                     glSeasonW.img_splash.Stretch = Stretch.Uniform

@@ -128,8 +128,11 @@ Module Display_Schedule
         Dim myLGB As New LinearGradientBrush(glSkin.Back_VD, glSkin.Back_L, startPoint, endPoint)
         bdr.Background = myLGB
         If bHelp Then
-            Dim bitImage As New BitmapImage(New Uri(glPath & "pictures\help.png"))
+            Dim bitImage As New BitmapImage()
+            bitImage.BeginInit()
+            bitImage.UriSource = New Uri(glPath & "pictures\help.png")
             bitImage.CacheOption = BitmapCacheOption.OnLoad
+            bitImage.EndInit()
             image.MaxHeight = glSeasonW.ActualHeight / 25
             image.Source = bitImage
             image.Stretch = Stretch.Uniform

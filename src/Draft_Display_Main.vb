@@ -362,8 +362,11 @@ Module Draft_Display_Main
         If sImage = "" Then
             mLogo.Visibility = Windows.Visibility.Hidden
         Else
-            biImage = New BitmapImage(New Uri(sImage))
+            biImage = New BitmapImage()
+            biImage.BeginInit()
+            biImage.UriSource = New Uri(sImage)
             biImage.CacheOption = BitmapCacheOption.OnLoad
+            biImage.EndInit()
             mLogo.Source = biImage
             mLogo.Visibility = Windows.Visibility.Visible
         End If
@@ -1100,8 +1103,11 @@ Module Draft_Display_Main
         If sLogo = "" Then
             mLogo.Visibility = Windows.Visibility.Hidden
         Else
-            Dim biImage As New BitmapImage(New Uri(sLogo))
+            Dim biImage As New BitmapImage()
+            biImage.BeginInit()
+            biImage.UriSource = New Uri(sLogo)
             biImage.CacheOption = BitmapCacheOption.OnLoad
+            biImage.EndInit()
             mLogo.Source = biImage
             mLogo.Visibility = Windows.Visibility.Visible
         End If
@@ -1112,8 +1118,11 @@ Module Draft_Display_Main
             If sPic = "" Then
                 mPPic.Visibility = Windows.Visibility.Hidden
             Else
-                Dim biImage As New BitmapImage(New Uri(sPic))
+                Dim biImage As New BitmapImage()
+                biImage.BeginInit()
+                biImage.UriSource = New Uri(sPic)
                 biImage.CacheOption = BitmapCacheOption.OnLoad
+                biImage.EndInit()
                 mPPic.Source = biImage
                 mPPic.Visibility = Windows.Visibility.Visible
             End If

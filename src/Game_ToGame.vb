@@ -35,8 +35,11 @@ Module Game_ToGame
             ' UriSource for logos and helmets and IsNothing for uniforms.
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamLogo(t) = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
+                    glGlobal.TeamLogo(t) = New WPF.Media.Imaging.BitmapImage()
+                    glGlobal.TeamLogo(t).BeginInit()
+                    glGlobal.TeamLogo(t).UriSource = New Uri(sPic)
                     glGlobal.TeamLogo(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
+                    glGlobal.TeamLogo(t).EndInit()
                 Else
                     glGlobal.TeamLogo(t) = Nothing
                 End If
@@ -46,8 +49,11 @@ Module Game_ToGame
             glGlobal.TeamCoach(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamCoach(t) = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
+                    glGlobal.TeamCoach(t) = New WPF.Media.Imaging.BitmapImage()
+                    glGlobal.TeamCoach(t).BeginInit()
+                    glGlobal.TeamCoach(t).UriSource = New Uri(sPic)
                     glGlobal.TeamCoach(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
+                    glGlobal.TeamCoach(t).EndInit()
                 Else
                     glGlobal.TeamCoach(t) = Nothing
                 End If
@@ -63,8 +69,11 @@ Module Game_ToGame
             glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
+                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
+                    glGlobal.TeamUniform(t).BeginInit()
+                    glGlobal.TeamUniform(t).UriSource = New Uri(sPic)
                     glGlobal.TeamUniform(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
+                    glGlobal.TeamUniform(t).EndInit()
                 Else
                     glGlobal.TeamUniform(t) = Nothing
                 End If
@@ -74,8 +83,11 @@ Module Game_ToGame
             glGlobal.TeamHelmet(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamHelmet(t) = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
+                    glGlobal.TeamHelmet(t) = New WPF.Media.Imaging.BitmapImage()
+                    glGlobal.TeamHelmet(t).BeginInit()
+                    glGlobal.TeamHelmet(t).UriSource = New Uri(sPic)
                     glGlobal.TeamHelmet(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
+                    glGlobal.TeamHelmet(t).EndInit()
                 Else
                     glGlobal.TeamHelmet(t) = Nothing
                 End If
@@ -160,7 +172,8 @@ Module Game_ToGame
 
                 If sPic = "" Then glGame(glGlobal.RTSGame).NeedOverlay = True 'Added v2.7.6
 
-                Dim bi As New WPF.Media.Imaging.BitmapImage(New Uri(glPath & "pictures\blankgrass.jpg"))
+                Dim bi As New WPF.Media.Imaging.BitmapImage()
+                Dim sField As String = glPath & "pictures\blankgrass.jpg"
                 Dim sd As New c_StadiumDB
                 If glUserOpt.College Then
                     sd = glStadiumsCDB(glScheduleDB(glGA(glGlobal.RTSGame).id).Stadium)
@@ -169,12 +182,12 @@ Module Game_ToGame
                 End If
                 ' The blank field is grass only for Surface 1 and turf for any other value. Any
                 ' stadium or named-game picture replaces either one.
-                If sd.Surface <> 1 Then bi = New WPF.Media.Imaging.BitmapImage(New Uri(glPath & "pictures\blankturf.jpg"))
+                If sd.Surface <> 1 Then sField = glPath & "pictures\blankturf.jpg"
+                If sPic <> "" Then sField = sPic
+                bi.BeginInit()
+                bi.UriSource = New Uri(sField)
                 bi.CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
-                If sPic <> "" Then
-                    bi = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
-                    bi.CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
-                End If
+                bi.EndInit()
 
                 .HorizontalAlignment = WPF.HorizontalAlignment.Stretch
                 .VerticalAlignment = WPF.VerticalAlignment.Stretch
@@ -268,8 +281,11 @@ Module Game_ToGame
             glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage(New Uri(sPic))
+                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
+                    glGlobal.TeamUniform(t).BeginInit()
+                    glGlobal.TeamUniform(t).UriSource = New Uri(sPic)
                     glGlobal.TeamUniform(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
+                    glGlobal.TeamUniform(t).EndInit()
                 Else
                     glGlobal.TeamUniform(t) = Nothing
                 End If

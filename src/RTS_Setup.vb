@@ -246,8 +246,11 @@ Module RTS_Setup
         Dim MyImage As New Image
         Dim MyWord As String = "No" : If bYes = True Then MyWord = "Yes"
 
-        Dim MyPicture As New System.Windows.Media.Imaging.BitmapImage(New Uri(glPath & "pictures\" & MyWord & ".jpg"))
+        Dim MyPicture As New System.Windows.Media.Imaging.BitmapImage()
+        MyPicture.BeginInit()
+        MyPicture.UriSource = New Uri(glPath & "pictures\" & MyWord & ".jpg")
         MyPicture.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+        MyPicture.EndInit()
         MyImage.Source = MyPicture
         MyImage.Style = MyImage.FindResource("DisplayImage")
         MyImage.Margin = New Thickness(1)

@@ -121,8 +121,11 @@ sndToIt:
             Exit Sub
         End If
 
-        Dim bi As New BitmapImage(New Uri(sFN))
+        Dim bi As New BitmapImage()
+        bi.BeginInit()
+        bi.UriSource = New Uri(sFN)
         bi.CacheOption = BitmapCacheOption.OnLoad
+        bi.EndInit()
         glSeasonW.bdr_Referee.Width = glSeasonW.bdr_Referee.Height * bi.Width / bi.Height
 
         glSeasonW.bdr_Referee.Visibility = Visibility.Visible

@@ -46,8 +46,11 @@ Module Stadium_ShowTeam
                 End If
                 'help
                 Dim img As New Image
-                Dim bm As New BitmapImage(New Uri(glPath & "pictures\help.png"))
+                Dim bm As New BitmapImage()
+                bm.BeginInit()
+                bm.UriSource = New Uri(glPath & "pictures\help.png")
                 bm.CacheOption = BitmapCacheOption.OnLoad
+                bm.EndInit()
                 img.MaxHeight = glSeasonW.ActualHeight / 30
                 img.Margin = New Thickness(15, 0, 0, 0)
                 img.Source = bm

@@ -20,9 +20,12 @@ Partial Public Class w_Splash
         ' glPath must be set before any file path built from it is used.
         glPath = System.AppDomain.CurrentDomain.BaseDirectory
 
-        Dim bitmap As New BitmapImage(New Uri(glPath & "pictures\main.png"))
+        Dim bitmap As New BitmapImage()
+        bitmap.BeginInit()
+        bitmap.UriSource = New Uri(glPath & "pictures\main.png")
         ' OnLoad reads the whole image at load time instead of on demand.
         bitmap.CacheOption = BitmapCacheOption.OnLoad
+        bitmap.EndInit()
         Me.imgSplash.Source = bitmap
 
     End Sub
