@@ -327,7 +327,7 @@ Module Display_MainScreen
             Case 0
                 glSeasonW.dp_mainscreen.Visibility = Windows.Visibility.Visible
                 glSeasonW.dp_menu.Visibility = Windows.Visibility.Collapsed
-                If glUserOpt.SlideShow Then StartSlideShow()
+                If glUserOpt.SlideShow And Not glInternet.Connected Then StartSlideShow()
 
             Case 27
                 glSeasonW.dp_EncTeam.Visibility = Windows.Visibility.Visible

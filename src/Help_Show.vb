@@ -45,7 +45,7 @@ Module Help_Show
             Case 0 'main screen
                 glSeasonW.dp_mainscreen.Visibility = Visibility.Collapsed
                 ' The slide show stops while help covers the main screen. On close it restarts
-                ' only if glUserOpt.SlideShow is set.
+                ' only if glUserOpt.SlideShow is set and no internet connection is active.
                 StopSlideShow()
 
             Case 1, 19 'season tools
@@ -166,7 +166,7 @@ Module Help_Show
 
             Case 0 'main screen
                 glSeasonW.dp_mainscreen.Visibility = Visibility.Visible
-                If glUserOpt.SlideShow = True Then StartSlideShow()
+                If glUserOpt.SlideShow = True And Not glInternet.Connected Then StartSlideShow()
 
             Case 1, 19 'season tools
                 glSeasonW.dp_SeasonTools.Visibility = Visibility.Visible
