@@ -22,8 +22,9 @@ Module Display_MasterUpdate
         Dim mpath = glUserPath & "Master\"
         If glUserOpt.College = True Then mpath = glUserPath & "Master_C\"
 
-        ' Cleared first so a repeated call does not list masters twice.
+        ' Cleared first so a repeated call does not list masters twice or keep an earlier selection.
         mRestoreM.Clear()
+        mUpdate.Clear()
 
         'get Available masters
         Dim CurrentMaster = New DirectoryInfo(mpath)
