@@ -507,12 +507,14 @@ Module Display_Optimize
 
         For a = 1 To SeasLength
             With glTeamDB(a)
-                ' Only modes 1 and 3 clear the three adjustments. Mode 2 adds its corrections onto
+                ' Mode 1 clears the three adjustments and mode 3 clears only PlayAdj. Mode 2 adds its corrections onto
                 ' the current RCAdj and DefRCAdj and leaves PlayAdj as it is.
                 If sWhich <> 2 Then
                     .PlayAdj = 0
-                    .RCAdj = 0
-                    .DefRCAdj = 0
+                    If sWhich <> 3 Then
+                        .RCAdj = 0
+                        .DefRCAdj = 0
+                    End If
                 End If
                 sTTeam(a, 1) = .StatsO(15)
                 sTTeam(a, 2) = .StatsO(8)
