@@ -253,9 +253,9 @@ Module Display_Options
             ' SAPI is used late-bound through COM. Every member call below is resolved at run
             ' time, so a misspelled member only fails when executed.
             Dim oSpeechVoice As Object = CreateObject("SAPI.spvoice")
-            For i = 0 To oSpeechVoice.getvoices.count
-                ' Any voice that cannot be assigned or described is skipped without a message and
-                ' leaves no item in the list.
+            For i = 0 To oSpeechVoice.getvoices.count - 1
+                ' Any voice that cannot be assigned or described gets a plain numbered entry without
+                ' a message, so list positions stay equal to voice indexes.
                 Try
                     oSpeechVoice.voice = oSpeechVoice.getvoices.item(i)
                     cbi = New ComboBoxItem
@@ -271,6 +271,8 @@ Module Display_Options
                     If i = glUserOpt.Voice Then iVoice = i
                     cmb.Items.Add(cbi)
                 Catch ex As Exception
+                    If i = glUserOpt.Voice Then iVoice = i
+                    cmb.Items.Add(New ComboBoxItem With {.Content = "Voice " & Format(i)})
                 End Try
             Next
             ' The selection is set before the handler is attached. This keeps the initial
