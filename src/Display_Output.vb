@@ -34,7 +34,7 @@ Module Display_Output
         ' Index 0 is unused and the checkbox Tags index from 1. ReDim clears earlier ticks when
         ' the screen is rebuilt.
         ReDim mPrint(9)
-        Dim grd As Grid = AddGridStructureOption("Print Output", glSeasonW.stk_Output1, glSeasonW)
+        Dim grd As Grid = AddGridStructureOption("Print Output", glSeasonW.stk_Output2, glSeasonW)
         grd.ColumnDefinitions.Add(New ColumnDefinition)
         grd.ColumnDefinitions.Add(New ColumnDefinition)
         For iPage As Integer = 1 To 2
@@ -52,8 +52,9 @@ Module Display_Output
             tb2.VerticalAlignment = Windows.VerticalAlignment.Center
             tb2.TextAlignment = TextAlignment.Left
             Dim pagenames() As String = Split("Season Summary*Standings", "*")
-            ' Tourney and Playoff both label the second page "Schedule", replacing "Standings".
-            If glSeasonOpt.Tourney Then pagenames = Split("Season Summary*Schedule", "*") Else If glSeasonOpt.Playoff Then pagenames = Split("Season Summary*Schedule", "*")
+            ' Playoff seasons, tourneys included (a tourney also sets Playoff), label the second page
+            ' "Playoff Bracket", the page PrintOutput_Click prints for them, replacing "Standings".
+            If glSeasonOpt.Playoff Then pagenames = Split("Season Summary*Playoff Bracket", "*") Else If glSeasonOpt.Tourney Then pagenames = Split("Season Summary*Schedule", "*")
             tb2.Text = pagenames(iPage - 1)
             chk.Content = tb2
             chk.Tag = iPage
@@ -271,7 +272,7 @@ Module Display_Output
             tb2.TextAlignment = TextAlignment.Left
             Dim pagenames() As String = Split("Schedule*Team Summaries*Full Standings*Game Summaries*PBP*Team Statistics*Player Statistics*Best Performances*Summary by Conference", "*")
             tb2.Text = pagenames(iPage - 1)
-            If iPage = 2 And glSeasonOpt.Playoff Then tb2.Text = "Playoff Bracket"
+            If iPage = 1 And glSeasonOpt.Playoff And Not glSeasonOpt.Tourney Then tb2.Text = "Playoff Bracket"
             chk.Content = tb2
             chk.Tag = iPage
             ' Full Standings gets no checkbox in playoff mode. The standings step below also skips
@@ -470,10 +471,11 @@ Module Display_Output
                     glReport.Filter = glGlobal.Team
                 End If
                 glReport.Sort = glRepSSP(glReport.ID).Sort
+                ' glRepSSP starts with a blank entry, so the 10 player reports are IDs 1 to 10.
                 For i = 1 To 10
                     glReport.ID = i
                     glReport.Sort = glRepSSP(glReport.ID).Sort
-                    glGlobal.V9Msg.Text = "Generating Player Stats " & Format(i, "") & " of 11"
+                    glGlobal.V9Msg.Text = "Generating Player Stats " & Format(i, "") & " of 10"
                     DoEvents()
                     GetSSReport()
                     PlayerSortandShow()
