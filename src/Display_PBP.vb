@@ -1326,7 +1326,7 @@ Module Display_PBP
         If mPBP.TB Then
             wstring = wstring & fGetP(mPBP) & " punts " & Format(mPBP.Yards, "") & " yards to end zone, Touchback"
         Else
-            wstring = wstring & fGetP(mPBP) & " punts " & Format(mPBP.Yards, "") & " " & sYD
+            wstring = wstring & fGetP(mPBP) & " punts " & Format(mPBP.Yards, "") & " " & If(mPBP.Yards = 1, "yard", "yards")
             fSpot = mPBP.YardLine + mPBP.Yards
             wstring = wstring & fPBPYL(fSpot, " to ", False, mPBP)
             wstring = wstring & "."
@@ -1380,7 +1380,7 @@ Module Display_PBP
         If mPBP.TB Then
             wstring = wstring & fGetP(mPBP) & " quick kicks " & Format(mPBP.Yards, "") & " yards to end zone, Touchback"
         Else
-            wstring = wstring & fGetP(mPBP) & " quick kicks " & Format(mPBP.Yards, "") & " " & sYD
+            wstring = wstring & fGetP(mPBP) & " quick kicks " & Format(mPBP.Yards, "") & " " & If(mPBP.Yards = 1, "yard", "yards")
             fSpot = mPBP.YardLine + mPBP.Yards
             wstring = wstring & fPBPYL(fSpot, " to ", False, mPBP)
             wstring = wstring & "."
@@ -1484,7 +1484,7 @@ Module Display_PBP
         If Not (mPBP.TD Or mPBP.SAF) Then
             Dim yl As String
             If mPBP.OB And Not mPBP.FumbleOB Then
-                wstring = wstring & " pushed ob at "
+                wstring = wstring & " pushed ob"
                 yl = " at "
             Else
                 yl = " to "
