@@ -136,6 +136,7 @@ Module Display_Schedule
             image.MaxHeight = glSeasonW.ActualHeight / 25
             image.Source = bitImage
             image.Stretch = Stretch.Uniform
+            RemoveHandler image.MouseDown, AddressOf Help_Show.MainHelp_Click
             AddHandler image.MouseDown, AddressOf Help_Show.MainHelp_Click
 
         End If
