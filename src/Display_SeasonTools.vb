@@ -33,6 +33,7 @@ Module Display_SeasonTools
     Dim mRenameSeasonTo As String
     Dim mDeleteF As String
     Dim mStadium As Integer
+    Dim mDeleteFailed As Boolean
     Public Sub KilltestOptionsFile()
         KillFile(glUserPath & "options_test.txt")
     End Sub
@@ -353,8 +354,8 @@ Module Display_SeasonTools
     Public Sub V9Files_Clicked(sender As Object, e As RoutedEventArgs)
         e.Handled = True
         If fBlocked() Then Exit Sub
-        ' glSATV9Path is joined straight to subfolder names with no separator added, so it must
-        ' end with a backslash: a value ending in "V9\" gives "V9\Songs\".
+        ' glSATV9Path is joined straight to subfolder names with no separator added, so a missing
+        ' trailing backslash is added below: a value ending in "V9" gives "V9\Songs\".
         If glSATV9Path = "" Then
             RooMessage("Path Error", "You must enter a path to the Version 9 directory", "", message.dialogueOK, True)
             BrightScreen()
@@ -366,6 +367,7 @@ Module Display_SeasonTools
             BrightScreen()
             Exit Sub
         End If
+        If Right(glSATV9Path, 1) <> "\" Then glSATV9Path = glSATV9Path & "\"
         msg = New w_message
         With msg.bdr_message
             .Child = Nothing
@@ -719,7 +721,7 @@ Module Display_SeasonTools
     Public Sub Season_Copy(sender As Object, e As RoutedEventArgs)
         e.Handled = True
         If fBlocked() Then Exit Sub
-        If mCopySeasonTo = mCopySeason Then
+        If String.Equals(mCopySeasonTo, mCopySeason, StringComparison.OrdinalIgnoreCase) Then
             RooMessage("Season Copy", "Cannot copy to same name", "Please enter new name", 2, True)
             Exit Sub
         End If
@@ -759,6 +761,13 @@ Module Display_SeasonTools
         ' The target is cleared before copying so an overwritten season gets only the source's
         ' files, not a mix with whatever was left in the old folder.
         DeleteSeason(mCopySeasonTo)
+        If mDeleteFailed Then
+            GetSeasons()
+            ReShowSeasonTools()
+            msg.Close()
+            BrightScreen()
+            Exit Sub
+        End If
         sTO = glUserPath & fGetSeasonDir() & "\" & mCopySeasonTo
         sFROM = glUserPath & fGetSeasonDir() & "\" & mCopySeason
         DoEvents()
@@ -780,7 +789,7 @@ Module Display_SeasonTools
     Public Sub Season_Rename(sender As Object, e As RoutedEventArgs)
         e.Handled = True
         If fBlocked() Then Exit Sub
-        If mRenameSeasonTo = mRenameSeason Then
+        If String.Equals(mRenameSeasonTo, mRenameSeason, StringComparison.OrdinalIgnoreCase) Then
             RooMessage("Season Rename", "Cannot rename to same name", "Please enter new name", 2, True)
             Exit Sub
         End If
@@ -818,6 +827,13 @@ Module Display_SeasonTools
         ' the new name, which the user has just agreed to overwrite, is removed first, along with
         ' its HTML, CSV and Text folders.
         DeleteSeason(mRenameSeasonTo)
+        If mDeleteFailed Then
+            GetSeasons()
+            ReShowSeasonTools()
+            msg.Close()
+            BrightScreen()
+            Exit Sub
+        End If
         sTO = glUserPath & fGetSeasonDir() & "\" & mRenameSeasonTo
         sFROM = glUserPath & fGetSeasonDir() & "\" & mRenameSeason
         DoEvents()
@@ -855,6 +871,7 @@ Module Display_SeasonTools
     ''' </summary>
     Public Sub DeleteSeason(ByVal sOLD As String)
         Dim sTO As String
+        mDeleteFailed = False
         sTO = glUserPath & fGetSeasonDir() & "\" & sOLD
         DoEvents()
         ' Any exception stops the remaining deletions; folders already removed stay removed, and
@@ -880,6 +897,7 @@ Module Display_SeasonTools
                 dir.Delete(True)
             End If
         Catch
+            mDeleteFailed = True
             RooMessage("DELETION FAILED", "Unable to Delete the Season", "Please close SAT and manually delete the season.", message.dialogueOK, True)
         End Try
 
