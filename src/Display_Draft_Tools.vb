@@ -1343,15 +1343,15 @@ Public Module Display_Draft_Tools
         glTeamDB.Add(New c_TeamDB)
         glTeamDB(glTeamDB.Count - 1).PlayCalling = New c_PlayCalling
         With glTeamDB(1)
-            ' Colours are packed from the bytes B, G, R, 0 into an Int32. On a little-endian
-            ' machine that gives 0x00RRGGBB, e.g. R 255, G 128, B 0 gives 0xFF8000 (16744448).
-            ' Both colour sets start with the skin colours.
-            .FColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Fore.B, glSkin.Fore.G, glSkin.Fore.R, 0}, 0)
-            .BColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.B, glSkin.Back_D.G, glSkin.Back_D.R, 0}, 0)
-            .HColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.B, glSkin.Yellow.G, glSkin.Yellow.R, 0}, 0)
-            .FColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Fore.B, glSkin.Fore.G, glSkin.Fore.R, 0}, 0)
-            .BColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.B, glSkin.Back_D.G, glSkin.Back_D.R, 0}, 0)
-            .HColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.B, glSkin.Yellow.G, glSkin.Yellow.R, 0}, 0)
+            ' Colours are packed from the bytes R, G, B, 0 into an Int32. On a little-endian
+            ' machine that gives R + G*256 + B*65536 (0x00BBGGRR), the packing fRGB_R, fRGB_G and
+            ' fRGB_B read back. Both colour sets start with the skin colours.
+            .FColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Fore.R, glSkin.Fore.G, glSkin.Fore.B, 0}, 0)
+            .BColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.R, glSkin.Back_D.G, glSkin.Back_D.B, 0}, 0)
+            .HColour(0) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.R, glSkin.Yellow.G, glSkin.Yellow.B, 0}, 0)
+            .FColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Fore.R, glSkin.Fore.G, glSkin.Fore.B, 0}, 0)
+            .BColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.R, glSkin.Back_D.G, glSkin.Back_D.B, 0}, 0)
+            .HColour(1) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.R, glSkin.Yellow.G, glSkin.Yellow.B, 0}, 0)
             .Stadium = 1
         End With
         glUIDDB.Clear() : glScheduleNos.Clear() : glWeekDB.Clear()

@@ -120,8 +120,8 @@ Public Sub DisplayEditSchedule(ByVal iG As Integer)
         Dim MaxStadiumNum As Integer = glStadiumsPDB.Count - 1
         If glUserOpt.College Then MaxStadiumNum = glStadiumsCDB.Count - 1
         For iSt As Integer = 1 To MaxStadiumNum
-            cbxiTeam.FontSize = GetFontSize(14, False)
             cbxiTeam = New ComboBoxItem()
+            cbxiTeam.FontSize = GetFontSize(14, False)
             cbxiTeam.Margin = New Thickness(2, 2, 5, 2)
             cbxiTeam.Foreground = Brushes.Black
             cbxiTeam.Background = New SolidColorBrush(glSkin.Back_L)

@@ -262,8 +262,8 @@ Module Display_SeasonTools
         ' Sort position 0 is never listed; the list holds Count - 1 stadiums, positions 1 to t. A
         ' table with 31 entries lists 30.
         For count As Integer = 1 To t
-            mDataitem.FontSize = GetFontSize(14, False)
             mDataitem = New ComboBoxItem
+            mDataitem.FontSize = GetFontSize(14, False)
             mDataitem.Margin = New Thickness(2, 2, 5, 2)
             mDataitem.Foreground = Brushes.Black
             mDataitem.Background = New SolidColorBrush(glSkin.Back_L)

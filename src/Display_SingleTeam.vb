@@ -94,12 +94,12 @@ Module Display_SingleTeam
                       "you can click the template button and if a record is found, the colors, " & _
                       "short name and AKA will be automatically populated.", glGlobal.fBrush, iRows - 10, 0, "CIW", 14, 3, iRows - 9)
 
-            ' Packs the skin colour as bytes B,G,R,0 read little-endian, so the value is R + G*256
+            ' Packs the skin colour as bytes R,G,B,0 read little-endian, so the value is R + G*256
             ' + B*65536. Pure red gives 255 and pure blue gives 16711680. ST_Colors_Click packs
             ' picked colours the same way.
-            TC(0) = BitConverter.ToInt32(New Byte() {glSkin.Fore.B, glSkin.Fore.G, glSkin.Fore.R, 0}, 0)
-            TC(1) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.B, glSkin.Back_D.G, glSkin.Back_D.R, 0}, 0)
-            TC(2) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.B, glSkin.Yellow.G, glSkin.Yellow.R, 0}, 0)
+            TC(0) = BitConverter.ToInt32(New Byte() {glSkin.Fore.R, glSkin.Fore.G, glSkin.Fore.B, 0}, 0)
+            TC(1) = BitConverter.ToInt32(New Byte() {glSkin.Back_D.R, glSkin.Back_D.G, glSkin.Back_D.B, 0}, 0)
+            TC(2) = BitConverter.ToInt32(New Byte() {glSkin.Yellow.R, glSkin.Yellow.G, glSkin.Yellow.B, 0}, 0)
 
             mBorderColor = New Border
             mBorderColor.BorderBrush = New SolidColorBrush(GetSTColor(2))
@@ -132,8 +132,8 @@ Module Display_SingleTeam
             If glUserOpt.College Then iEnd = glStadiumsCDB.Count - 1
             ' Sort entry 0 is skipped, so the combo holds Count-1 stadiums, in sort order.
             For cbxNo = 1 To iEnd
-                cbxItem.FontSize = GetFontSize()
                 cbxItem = New ComboBoxItem
+                cbxItem.FontSize = GetFontSize()
                 cbxItem.Margin = New Thickness(2, 2, 5, 2)
                 cbxItem.Foreground = Brushes.Black
                 cbxItem.Background = New SolidColorBrush(glSkin.Back_L)

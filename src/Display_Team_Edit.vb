@@ -279,8 +279,8 @@ Module Display_Team_Edit
 
         For i = 1 To iLimit
 
-            cmbI.FontSize = GetFontSize(14, False)
             cmbI = New ComboBoxItem
+            cmbI.FontSize = GetFontSize(14, False)
             cmbI.Margin = New Thickness(2, 2, 5, 2)
             cmbI.Foreground = System.Windows.Media.Brushes.Black
             cmbI.Background = New SolidColorBrush(glSkin.Back_L)
