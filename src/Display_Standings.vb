@@ -127,6 +127,7 @@ Module Display_Standings
         ' A college table holds every division of iConf. A pro table holds only iDiv. The loop
         ' reuses the iDiv parameter as its counter.
         Dim iDiv1 As Integer = 1
+        Dim bFirstDiv As Boolean = True
         Dim iDivN As Integer = glDivDB.Count - 1
         If glUserOpt.College = False Then
             iDiv1 = iDiv
@@ -135,12 +136,13 @@ Module Display_Standings
 
         For iDiv = iDiv1 To iDivN
             If glDivDB(iDiv).Conf = iConf Then
-                ' Only the first division of the range writes its header into the current last
+                ' Only the first matching division writes its header into the current last
                 ' row. Every other matching division gets a new row first.
-                If iDiv <> iDiv1 Then
+                If Not bFirstDiv Then
                     AddGridRow(gdMain, glSeasonW.ActualHeight / 40)
                     rowMax += 1
                 End If
+                bFirstDiv = False
                 tStr = Trim(glDivDB(iDiv).Name)
                 AddGridTB(gdMain, tStr, New SolidColorBrush(glSkin.High), rowMax, 0, "LBM", 16, 1, 12, "", "", 0, 0F, 0F)
                 ' The twelve headings match the twelve grid columns. The first is a blank label
@@ -299,6 +301,7 @@ Module Display_Standings
         End If
 
         Dim iDiv1 As Integer = 1
+        Dim bFirstDiv As Boolean = True
         Dim iDivN As Integer = glDivDB.Count - 1
         If glUserOpt.College = False Then
             iDiv1 = iDiv
@@ -307,10 +310,11 @@ Module Display_Standings
 
         For iDiv = iDiv1 To iDivN
             If glDivDB(iDiv).Conf = iConf Then
-                If iDiv <> iDiv1 Then
+                If Not bFirstDiv Then
                     AddGridRow(gdMain, glSeasonW.ActualHeight / 40)
                     rowMax += 1
                 End If
+                bFirstDiv = False
                 tStr = Trim(glDivDB(iDiv).Name)
                 AddGridTB(gdMain, tStr, New SolidColorBrush(glSkin.High), rowMax, 0, "LBM", 16, 1, 12, "", "", 0, 0F, 0F)
                 tStr = "  *W*L*T*PCT*PF*PA*W*L*T*PCT*PF*PA"
