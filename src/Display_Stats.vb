@@ -327,7 +327,11 @@ Module Display_Stats
         glReport.Off = True
         glReport.Filter = mConfFilter
         glReport.Real = glGlobalOpt.ShowRealStats
-        glReport.Sort = glRepTO(glReport.ID).Sort
+        If glReport.Real Then
+            glReport.Sort = glRepTOReal(glReport.ID).Sort
+        Else
+            glReport.Sort = glRepTO(glReport.ID).Sort
+        End If
 
         GetReportTeamOff(False)
         ShowMainTeamReportO()
@@ -352,7 +356,11 @@ Module Display_Stats
         glReport.Off = False
         glReport.Filter = mConfFilter
         glReport.Real = glGlobalOpt.ShowRealStats
-        glReport.Sort = glRepTD(glReport.ID).Sort
+        If glReport.Real Then
+            glReport.Sort = glRepTDReal(glReport.ID).Sort
+        Else
+            glReport.Sort = glRepTD(glReport.ID).Sort
+        End If
 
         GetReportTeamDef(False)
         ShowMainTeamReportD()
