@@ -341,7 +341,7 @@ Module Display_TeamAV
                 ' For quarterbacks the column shows their share of team attempts in games. For
                 ' example, 300 of 400 attempts over 14 games gives 10.5, which Math.Round
                 ' takes to 10 (half to even).
-                If AVP(iP).Data(1) = 1 Then sPer = Format(Math.Round(.QB.ATTS / QBAtt * iTotalGames, 0), "")
+                If AVP(iP).Data(1) = 1 Then sPer = If(QBAtt = 0, "0", Format(Math.Round(.QB.ATTS / QBAtt * iTotalGames, 0), ""))
                 AddGridTB(Globals.glSeasonW.g_Team_AV, sPer, glGlobal.fBrush, iRowCount, 2, "C", iFH, 1, 1, "", "", 0, 0, 0)
 
                 For c = 1 To iTotalGames
