@@ -445,7 +445,7 @@ Partial Module Display_TeamRoster
                     End If
                 End If
 
-                AddGridTB(g, sout, New SolidColorBrush(glSkin.Fore), ii, r, sc, 16, 1, 1, ss, lc, iChks)
+                AddGridTB(g, sout, t, ii, r, sc, 16, 1, 1, ss, lc, iChks)
             Next
 
             p = Nothing
