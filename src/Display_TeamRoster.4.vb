@@ -242,10 +242,7 @@ Partial Module Display_TeamRoster
 					If fCol > 11 And fOutRun() Then rplmath = rplmath + 2
 					If fCol = 26 Then rplmath = 12
 					If fCol = 27 Then rplmath = 13
-					' fBrush is declared once per row, so when a reduced value switches it to the
-					' highlight colour, every later cell in the same row is drawn in that colour
-					' too.
-					If bRed Then fBrush = New SolidColorBrush(glSkin.high)
+					' Only the cell whose reduced value set bRed is drawn in the highlight colour.
 					' TeamFromGame always wins. The Drafting step that follows maps 0 to 0, so a
 					' game team gets no editable cells.
 					If glGlobal.TeamFromGame = True Then DeleteFormat = 0
@@ -259,7 +256,7 @@ Partial Module Display_TeamRoster
 							DeleteFormat = 0
 						End If
 					End If
-					AddGridTB(gr, sT, fBrush, rplcol, rplmath, sAlign, 16, 1, 1, sFmt, "", DeleteFormat)
+					AddGridTB(gr, sT, If(bRed, New SolidColorBrush(glSkin.high), fBrush), rplcol, rplmath, sAlign, 16, 1, 1, sFmt, "", DeleteFormat)
 				Next
 			End With
 		Next
@@ -386,7 +383,6 @@ Partial Module Display_TeamRoster
 							If .RB.OptionY > 0 Then pT = Chr(64 + .RB.OptionY)
 					End Select
 					Dim rplcol As Integer = RPlayer
-					If bRed Then fBrush = New SolidColorBrush(glSkin.high)
 					If glGlobal.TeamFromGame = True Then DeleteFormat = 0
 					If glGlobal.Drafting Then
 						If DeleteFormat = 3 Then
@@ -395,7 +391,7 @@ Partial Module Display_TeamRoster
 							DeleteFormat = 0
 						End If
 					End If
-					AddGridTB(gr, pT, fBrush, RPlayer, fCol, sAlign, 16, 1, 1, sT, "", DeleteFormat)
+					AddGridTB(gr, pT, If(bRed, New SolidColorBrush(glSkin.high), fBrush), RPlayer, fCol, sAlign, 16, 1, 1, sT, "", DeleteFormat)
 				Next
 			End With
 		Next
@@ -469,7 +465,6 @@ Partial Module Display_TeamRoster
 					End Select
 
 					Dim rplcol As Integer = RPlayer
-					If bRed Then fBrush = New SolidColorBrush(glSkin.high)
 					If glGlobal.Drafting Then
 						If DeleteFormat = 3 Then
 							DeleteFormat = 999
@@ -478,7 +473,7 @@ Partial Module Display_TeamRoster
 						End If
 					End If
 					If glGlobal.TeamFromGame = True Then DeleteFormat = 0
-					AddGridTB(gr, pT, fBrush, RPlayer, fCol, sAlign, 16, 1, 1, sT, "", DeleteFormat)
+					AddGridTB(gr, pT, If(bRed, New SolidColorBrush(glSkin.high), fBrush), RPlayer, fCol, sAlign, 16, 1, 1, sT, "", DeleteFormat)
 				Next
 			End With
 		Next

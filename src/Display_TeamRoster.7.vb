@@ -52,9 +52,8 @@ Partial Module Display_TeamRoster
                 sPicMark = "+"
             End If
 
-            ' Brush is set once per row and never reset between columns. Once a column sets
-            ' bColor, that column and every later column in the row are drawn in the highlight
-            ' colour.
+            ' Brush is set per column below, so only a column that sets bColor is drawn in the
+            ' highlight colour.
             Brush = New Media.SolidColorBrush(glSkin.Fore)
             If bInact Then Brush = New Media.SolidColorBrush(glSkin.Disable)
 
@@ -105,7 +104,12 @@ Partial Module Display_TeamRoster
                         If oP.PR.LGRD = 1 Then tText = tText & "db"
                 End Select
                 iCount = iRowCount
-                If bColor Then Brush = New Media.SolidColorBrush(glSkin.High)
+                If bColor Then
+                    Brush = New Media.SolidColorBrush(glSkin.High)
+                Else
+                    Brush = New Media.SolidColorBrush(glSkin.Fore)
+                    If bInact Then Brush = New Media.SolidColorBrush(glSkin.Disable)
+                End If
                 ' TeamFromGame clears the tag before the Drafting check runs. When both are set,
                 ' the name tag is already 0 and stays 0, so every cell ends up untagged.
                 If glGlobal.TeamFromGame Then sHigh = 0
@@ -234,7 +238,12 @@ Partial Module Display_TeamRoster
                         If oP.K.KO_Att > 0 Then tText = Format(oP.K.KOR)
                 End Select
                 iCount = iRowCount
-                If bColor Then Brush = New Media.SolidColorBrush(glSkin.High)
+                If bColor Then
+                    Brush = New Media.SolidColorBrush(glSkin.High)
+                Else
+                    Brush = New Media.SolidColorBrush(glSkin.Fore)
+                    If bInact Then Brush = New Media.SolidColorBrush(glSkin.Disable)
+                End If
                 If glGlobal.TeamFromGame Then sHigh = 0
                 If glGlobal.Drafting Then
                     If sHigh = 3 Then

@@ -236,14 +236,11 @@ Partial Module Display_TeamRoster
                     Case 9
                         If cp.P.Blk > 0 Then gText = Format(cp.P.Blk, "")
                 End Select
-                ' crectFill is shared by the whole row, so once it is highlighted the later
-                ' columns use it too.
-                If cLowLite Then crectFill = New SolidColorBrush(glSkin.High)
                 If glGlobal.TeamFromGame Then localuser = 0
                 ' Else binds to the inner If. When drafting, code 3 becomes 999 and every other
                 ' code becomes 0. Otherwise the code is left unchanged.
                 If glGlobal.Drafting Then If localuser = 3 Then localuser = 999 Else localuser = 0
-                AddGridTB(glg, gText, crectFill, row, New_Columns, cAlign, 16, 1, 1, cDo, "", localuser, 0, 0)
+                AddGridTB(glg, gText, If(cLowLite, New SolidColorBrush(glSkin.High), crectFill), row, New_Columns, cAlign, 16, 1, 1, cDo, "", localuser, 0, 0)
             Next
             cp = Nothing
         Next
