@@ -67,9 +67,9 @@ Partial Module Display_TeamRoster
                 Case 11 : D = Format(.DefFumbL, "#0.0")
                 Case 12 : D = Format(.Pen, "")
                 Case 13 : If glUserOpt.College = True Then D = Format(.SAGSOS, "#0.00") Else D = Format(.CGF, "#0.0")
-                Case 14 : If glUserOpt.College = True Then D = Format(.CGF, "#0.0") Else D = Format(.YPP, "#,##0")
-                Case 15 : If glUserOpt.College = True Then D = Format(.YPP, "#0.0") Else D = Format(.KOR, "#,##0")
-                Case 16 : If glUserOpt.College = True Then D = Format(.KOR, "#0.0") Else D = Format(.PR, "#,##0")
+                Case 14 : If glUserOpt.College = True Then D = Format(.CGF, "#0.0") Else D = Format(.YPP, "#0.0")
+                Case 15 : If glUserOpt.College = True Then D = Format(.YPP, "#0.0") Else D = Format(.KOR, "#0.0")
+                Case 16 : If glUserOpt.College = True Then D = Format(.KOR, "#0.0") Else D = Format(.PR, "#0.0")
                 Case 17 : If glUserOpt.College = True Then D = Format(.PR, "#0.0") Else D = Format(TotalPV, "#,##0")
                 Case 18 : If glUserOpt.College = True Then D = Format(TotalPV, "#,##0") Else D = ""
                 End Select

@@ -265,19 +265,19 @@ Module Print_Roster
                         If glUserOpt.College Then
                             Text = Format$(.CGF, "#0.0")
                         Else
-                            Text = Format$(.YPP, "#,##0")
+                            Text = Format$(.YPP, "#0.0")
                         End If
                     Case 15
                         If glUserOpt.College Then
                             Text = Format$(.YPP, "#0.0")
                         Else
-                            Text = Format$(.KOR, "#,##0")
+                            Text = Format$(.KOR, "#0.0")
                         End If
                     Case 16
                         If glUserOpt.College Then
                             Text = Format$(.KOR, "#0.0")
                         Else
-                            Text = Format$(.PR, "#,##0")
+                            Text = Format$(.PR, "#0.0")
                         End If
                     Case 17
                         If glUserOpt.College Then
