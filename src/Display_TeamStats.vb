@@ -178,15 +178,8 @@ Module Display_TeamStats
                                 tValue = glTeamDB(glGlobal.Team).StatsD(tArray)
                                 tValueA = glTeamDB(glGlobal.Team).StatsD(tArrayA)
                             End If
-
-                            If mText = "Gross Passing Yards" Then
-                                If n = 0 Then
-                                    tValue = glTStatsO(31, glGlobal.Team) + glTStatsO(42, glGlobal.Team)
-                                Else
-                                    tValue = glTStatsD(31, glGlobal.Team) + glTStatsD(42, glGlobal.Team)
-                                End If
-                                tValueA = 0
-                            End If
+                            ' The real layout's Gross Passing Yards line already points at the
+                            ' real gross yards (index 10), so it needs no sum.
                         End If
 
                         ' Index 119 is shown as minutes:seconds. For example, 1845 gives 30 and
