@@ -174,7 +174,7 @@ Module Display_Team_Comparison
                         If glUserOpt.College = True Then
                             zStr = Format(mTotal(t), "#0.00")
                         Else
-                            zStr = Format(mTotal(t), "#,000")
+                            zStr = Format(mTotal(t), "#,##0")
                         End If
                     Case 1, 2, 6, 13
                         zStr = Format(mTotal(t), "#0.0")
@@ -284,6 +284,7 @@ Module Display_Team_Comparison
 
         ' Only columns 1–17 are divided by EY. Columns 18–22 (W, L, T, PF, PA) stay as sums over
         ' the counted teams, and column 5 is never accumulated.
+        If freeTeam = 1 Then EY = EY - 1
         For x As Integer = 1 To 17
             mTotal(x) = mTotal(x) / EY
         Next
