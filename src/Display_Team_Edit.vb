@@ -29,11 +29,11 @@ Module Display_Team_Edit
 
 
         ' W, L and T are typed into offensive stat slots 37, 38 and 39 (see the first offensive
-        ' ShowStatTB row). Here they are copied into the record fields of glTeamDB(1) before
+        ' ShowStatTB row). Here they are copied into the record fields of the edited team before
         ' anything is written.
-        glTeamDB(1).win = glTeamDB(1).StatsO(37)
-        glTeamDB(1).Loss = glTeamDB(1).StatsO(38)
-        glTeamDB(1).Tie = glTeamDB(1).StatsO(39)
+        glTeamDB(glGlobal.Team).win = glTeamDB(glGlobal.Team).StatsO(37)
+        glTeamDB(glGlobal.Team).Loss = glTeamDB(glGlobal.Team).StatsO(38)
+        glTeamDB(glGlobal.Team).Tie = glTeamDB(glGlobal.Team).StatsO(39)
 
         ' The saved copy is the restore point that Team_Edit_Cancel reads back from the same temp
         ' file or team.s10. Only Team_Edit passes True. Every redraw from inside the editor passes
