@@ -212,7 +212,7 @@ Module Display_Team_FullEdit
 
         Dim iStadiumTeam As Integer = CInt(Val(CType(sender, FrameworkElement).Tag))
 
-        mStadium = 0
+        mStadium = glTeamDB(glGlobal.TeamSort(iStadiumTeam)).Stadium
         mStadiumteam = iStadiumTeam
 
         msg = New w_message
@@ -286,6 +286,8 @@ Module Display_Team_FullEdit
             Next
 
             CB.SelectedIndex = SelectedIndex
+            ' Change without a new pick applies the preselected stadium.
+            If CB.SelectedIndex >= 0 Then mStadium = CInt(CType(CB.SelectedItem, ComboBoxItem).Tag)
             ' Hooked up after SelectedIndex is set, so the preselection does not fire
             ' TEStadium_Change.
             AddHandler CB.SelectionChanged, AddressOf TEStadium_Change
