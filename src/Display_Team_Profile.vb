@@ -220,8 +220,11 @@ Module Display_Team_Profile
         Try
             If Picture <> "" Then
                 Dim P As New Controls.Image
-                Dim BT As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(Picture))
+                Dim BT As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
+                BT.BeginInit()
                 BT.CacheOption = Media.Imaging.BitmapCacheOption.OnLoad
+                BT.UriSource = New System.Uri(Picture)
+                BT.EndInit()
                 P.Source = BT
                 ' The photo is capped at a tenth of the window height as it is when the stack is
                 ' built.

@@ -596,8 +596,11 @@ Module Library_AllProjects
         'the image to be used
         Dim bi As New System.Windows.Controls.Image
         Try
-            Dim bi3 As New System.Windows.Media.Imaging.BitmapImage(New Uri(Pic))
+            Dim bi3 As New System.Windows.Media.Imaging.BitmapImage()
+            bi3.BeginInit()
             bi3.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+            bi3.UriSource = New Uri(Pic)
+            bi3.EndInit()
             bi.Source = bi3
             If iMaxHeight > 0 Then bi.MaxHeight = iMaxHeight
             If iHeight > 0 Then bi.Height = iHeight
