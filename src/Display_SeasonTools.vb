@@ -177,8 +177,8 @@ Module Display_SeasonTools
         mData.MinWidth = glSeasonW.ActualWidth / 10
         mAllFiles = ""
         For count As Integer = 0 To mSeasonsV9.Count - 1
-            mDataitem.FontSize = GetFontSize(16, False)
             mDataitem = New ComboBoxItem
+            mDataitem.FontSize = GetFontSize(16, False)
             mDataitem.Margin = New Thickness(2, 2, 5, 2)
             mDataitem.Foreground = Brushes.Black
             mDataitem.Background = New SolidColorBrush(glSkin.Back_L)

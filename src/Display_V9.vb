@@ -56,8 +56,8 @@ Module Display_V9
 			Dim cbi As New ComboBoxItem : cb.MinWidth = glSeasonW.ActualWidth / 10
 			mAllFiles = ""
 			For Each folder As DirectoryInfo In folders
-				cbi.FontSize = GetFontSize(16)
 				cbi = New ComboBoxItem
+				cbi.FontSize = GetFontSize(16)
 				cbi.Margin = New Thickness(2, 2, 5, 2) : cbi.Foreground = Brushes.Black
 				cbi.Background = New SolidColorBrush(glSkin.Back_L)
 				cbi.Content = folder.Name : cb.Tag &= folder.Name & "*"
@@ -123,7 +123,7 @@ Module Display_V9
 	Public Sub ActuallyConvertAll()
 		With msg
 			Dim aFinia() As String = Split(mAllFiles, "*")
-			For iConv As Integer = 0 To UBound(aFinia)
+			For iConv As Integer = 0 To UBound(aFinia) - 1
 				mConvert = aFinia(iConv)
 				.bdr_message.Child = Nothing
 				Dim bdr As New Grid : .bdr_message.Child = bdr
