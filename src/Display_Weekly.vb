@@ -340,7 +340,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 2
-                            If .PassP(iCol, 0) > 0 Then
+                            If .RushP(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.RushP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.RushP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .RushP(iCol, 0), , 100)
@@ -351,7 +351,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 3
-                            If .PassP(iCol, 0) > 0 Then
+                            If .RecP(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.RecP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.RecP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .RecP(iCol, 0), , 100)
@@ -362,7 +362,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 4
-                            If .PassP(iCol, 0) > 0 Then
+                            If .IntP(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.IntP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.IntP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .IntP(iCol, 0), , 100)
@@ -373,7 +373,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 5
-                            If .PassP(iCol, 0) > 0 Then
+                            If .SackP(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.SackP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.SackP(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .SackP(iCol, 0), , 100)
@@ -384,7 +384,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 6
-                            If .PassP(iCol, 0) > 0 Then
+                            If .Pts(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.Pts(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.Pts(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .Pts(iCol, 0), , 100)
@@ -395,7 +395,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 7
-                            If .PassP(iCol, 0) > 0 Then
+                            If .KR(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.KR(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.KR(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .KR(iCol, 0), , 100)
@@ -406,7 +406,7 @@ Module Display_Weekly
                                 End If
                             End If
                         Case 8
-                            If .PassP(iCol, 0) > 0 Then
+                            If .PR(iCol, 0) > 0 Then
                                 AddGridRow(grd, iHeight)
                                 AddGridTB(grd, fGetTeamP(.PR(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 0, "L", 16)
                                 AddGridTB(grd, fGetPlayerNameY(.PR(iCol, 0)), fbrush, grd.RowDefinitions.Count - 1, 1, "L", 16, , , .PR(iCol, 0), , 100)
