@@ -103,7 +103,7 @@ Module Draft_AI
                                 iBestYOF = iY
                                 iBestChoice = 1
                                 iBestPos = 0
-                                iBackupChoice = 1
+                                iBackupChoice = 0
                                 Exit For
                             End If
                         End If
@@ -185,7 +185,7 @@ Module Draft_AI
                                     iBestYOF = iY
                                     iBestChoice = 2
                                     iBestPos = 0
-                                    iBackupChoice = 2
+                                    iBackupChoice = 1
                                     Exit For
                                 End If
                             End If
@@ -607,7 +607,7 @@ Module Draft_AI
 
                     ' A punter who also kicks is scored by PV when the team has no one in slot 5
                     ' column 3. Otherwise he is scored by list value.
-                    If .P.BaseP_Att > 0 And glDraft.Teams(iTm).Players(5, 3) = 0 Then iW = iWX
+                    If .K.BaseFG_Att > 0 And glDraft.Teams(iTm).Players(5, 3) = 0 Then iW = iWX
 
                     iY = .DraftYear
                     If iW > iMin And .Team = 0 Then
