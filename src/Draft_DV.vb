@@ -43,9 +43,10 @@ Module Draft_DV
         Dim b As Integer, PlayDB As c_PlayersDB
         ReDim QBrat(0)
 
-        ' Each pass lowers the card-attempt threshold until at least one QB qualifies. A pass that
-        ' finds none adds nothing, so only the first pass that qualifies someone feeds the mean
-        ' and deviation.
+        ' Each pass lowers the card-attempt threshold until at least one QB qualifies or the floor
+        ' of 1 (pass 9) has been tried; with no QB in the sample the DVs are left unset. A pass
+        ' that finds none adds nothing, so only the first pass that qualifies someone feeds the
+        ' mean and deviation.
         Do
             game += 1
             For b = 1 To glPlayersDB.Count - 1
@@ -134,7 +135,10 @@ Module Draft_DV
                 End If
                 PlayDB = Nothing
             Next
-        Loop Until UBound(QBrat) > 0
+        Loop Until UBound(QBrat) > 0 Or game >= 9
+        If UBound(QBrat) = 0 Then
+            Exit Sub
+        End If
         ' UBound equals the sample count because slot 0 stays unused.
         DVP = ADVP / UBound(QBrat)
         STDP = STDEV_Ave(QBrat)
