@@ -136,7 +136,7 @@ Module AP_From_File
         Dim DivInConf(8, 2) As Integer
 
         'selecting first half of string for wildcard teams t, and second half for sim teams
-        Dim fs As New FileStream(glPath & "data\playoff\auto_playoffs.dat", FileMode.Open)
+        Dim fs As New FileStream(glPath & "data\playoff\auto_playoffs.dat", FileMode.Open, FileAccess.Read)
         Dim sr As New StreamReader(fs)
 
         'set up season creation to read team values from here.
@@ -231,7 +231,7 @@ Module AP_From_File
                 Case 16 : ID1 = 2
                 Case 32 : ID1 = 3
             End Select
-            fs = New FileStream(glPath & "data\playoff\AutoPlayoffWC.dat", FileMode.Open)
+            fs = New FileStream(glPath & "data\playoff\AutoPlayoffWC.dat", FileMode.Open, FileAccess.Read)
             sr = New StreamReader(fs)
             Dim sl = ""
             For x1 = 1 To ID1
@@ -318,7 +318,7 @@ Module AP_From_File
                 'standard names
                 'sub division champions and wc
 
-                fs = New FileStream(glPath + "data\playoff\AutoPlayoff1.dat", FileMode.Open)
+                fs = New FileStream(glPath + "data\playoff\AutoPlayoff1.dat", FileMode.Open, FileAccess.Read)
                 sr = New StreamReader(fs)
 
 
@@ -340,7 +340,7 @@ Module AP_From_File
 
 
             ElseIf glConfDB.Count - 1 = 2 Then
-                fs = New FileStream(glPath + "data\playoff\AutoPlayoff2.dat", FileMode.Open)
+                fs = New FileStream(glPath + "data\playoff\AutoPlayoff2.dat", FileMode.Open, FileAccess.Read)
                 sr = New StreamReader(fs)
 
 

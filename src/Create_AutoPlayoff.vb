@@ -11,7 +11,7 @@ Module Create_AutoPlayoff
     Public Sub PopulateAutoPlayoff()
         ' Opening with FileMode.Open throws if auto_playoffs.dat is missing, before any
         ' season-creation state is set.
-        Dim sr As New IO.FileStream(glPath & "data\playoff\auto_playoffs.dat", IO.FileMode.Open)
+        Dim sr As New IO.FileStream(glPath & "data\playoff\auto_playoffs.dat", IO.FileMode.Open, IO.FileAccess.Read)
         Dim r As New IO.StreamReader(sr)
         Dim switch() As String
 
@@ -495,7 +495,7 @@ Module Create_AutoPlayoff
 
 
             ' Divteams
-            Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoffWC.dat", IO.FileMode.Open)
+            Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoffWC.dat", IO.FileMode.Open, IO.FileAccess.Read)
             Dim r As New IO.StreamReader(sr)
 
             Dim t2 As String = ""
@@ -594,7 +594,7 @@ Module Create_AutoPlayoff
 
             If glConfDB.Count - 1 = 1 Then
                 ' divteams
-                Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoff1.dat", IO.FileMode.Open)
+                Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoff1.dat", IO.FileMode.Open, IO.FileAccess.Read)
                 Dim r As New IO.StreamReader(sr)
 
                 Dim t2 As String = ""
@@ -616,7 +616,7 @@ Module Create_AutoPlayoff
             End If
 
             If glConfDB.Count - 1 = 2 Then
-                Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoff2.dat", IO.FileMode.Open)
+                Dim sr As New IO.FileStream(glPath & "data\playoff\AutoPlayoff2.dat", IO.FileMode.Open, IO.FileAccess.Read)
                 Dim r As New IO.StreamReader(sr)
 
                 Dim t2 As String = ""

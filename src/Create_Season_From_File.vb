@@ -581,7 +581,7 @@ Module Create_Season_From_File
         mfile = "ColorsNewPro.dat"
 
         For i As Integer = 1 To glTeamDB.Count - 1
-            Dim maFile As New FileStream(glPath & "data\Updates\" & mfile, FileMode.Open)
+            Dim maFile As New FileStream(glPath & "data\Updates\" & mfile, FileMode.Open, FileAccess.Read)
             Dim ms As StreamReader
             Dim tFound As Boolean = False
             ms = New StreamReader(maFile)

@@ -222,7 +222,7 @@ Module Display_Optimize
 
                     ' The file is opened again for every game, and FileMode.Open throws if it is
                     ' absent.
-                    Dim fs As System.IO.FileStream = New System.IO.FileStream(d, System.IO.FileMode.Open)
+                    Dim fs As System.IO.FileStream = New System.IO.FileStream(d, System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     Dim sr As System.IO.StreamReader = New System.IO.StreamReader(fs)
                     Dim myStr() As String = Split("", ",")
                     For r = 1 To z * 12 + m

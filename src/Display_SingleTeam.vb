@@ -207,7 +207,7 @@ Module Display_SingleTeam
         If glUserOpt.College Then sFile = "ColorsNewCollege.dat"
 
         ' FileMode.Open throws if the colours file is missing.
-        Dim fs As New IO.FileStream(glPath & "data\Updates\" & sFile, IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glPath & "data\Updates\" & sFile, IO.FileMode.Open, IO.FileAccess.Read)
         Dim iFound As Boolean = False
 
         Dim sr As New IO.StreamReader(fs)

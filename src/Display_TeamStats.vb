@@ -120,7 +120,7 @@ Module Display_TeamStats
                 If k = 2 Then tFile = glPath & "data\Stats\TSRepTeamReal.dat"
 
                 ' FileMode.Open throws if the layout file does not exist.
-                Dim safs As New IO.FileStream(tFile, IO.FileMode.Open)
+                Dim safs As New IO.FileStream(tFile, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim Mrsr As New IO.StreamReader(safs)
                 Dim mC As Integer = 0
 

@@ -350,7 +350,7 @@ Module Display_Team_Edit
 
         If glUserOpt.College Then Name = "ColorsNewCollege.dat"
 
-        file = New FileStream(glPath & "data\Updates\" & Name, FileMode.Open)
+        file = New FileStream(glPath & "data\Updates\" & Name, FileMode.Open, FileAccess.Read)
 
         b = False
 
@@ -656,7 +656,7 @@ Module Display_Team_Edit
 
         If glUserOpt.College = False Then
 
-            file = New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open)
+            file = New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
 
             b = False
 
@@ -688,7 +688,7 @@ Module Display_Team_Edit
             Exit Sub
         End If
 
-        file = New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open)
+        file = New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
 
         b = False
 

@@ -77,7 +77,7 @@ Module Draft_DisplayPool
             ' A user Pool.txt, when present, replaces the shipped franchise list. Each line
             ' becomes one franchise.
             If IO.File.Exists(glUserPath & "data\Pool.txt") Then sPoolFile = glUserPath & "data\Pool.txt"
-            Dim fs As New IO.FileStream(sPoolFile, IO.FileMode.Open)
+            Dim fs As New IO.FileStream(sPoolFile, IO.FileMode.Open, IO.FileAccess.Read)
             Dim sr As New IO.StreamReader(fs)
             Do While Not sr.EndOfStream
                 mFranchiseF.Add(sr.ReadLine)
@@ -322,6 +322,9 @@ Module Draft_DisplayPool
         Dim lb As New ListBox
 
         Grid.SetColumn(stk, 0)
+        For k As Integer = glSeasonW.g_DraftPool.Children.Count - 1 To 0 Step -1
+            If Grid.GetColumn(glSeasonW.g_DraftPool.Children(k)) = 0 Then glSeasonW.g_DraftPool.Children.RemoveAt(k)
+        Next
         glSeasonW.g_DraftPool.Children.Add(stk)
         stk.Children.Add(lb)
         lb.Margin = New Thickness(GetThickness(8))
@@ -399,7 +402,7 @@ Module Draft_DisplayPool
                     ' underscores, or ss(2) is out of range.
                     Dim ss() As String = Split(Left(FInfo.Name, Len(FInfo.Name) - 4), "_")
                     ' Each key is kept once by searching the colon-separated string built so far.
-                    If InStr(sFranchise, ss(1) & "_" & ss(2)) = 0 Then
+                    If InStr(":" & sFranchise, ":" & ss(1) & "_" & ss(2) & ":") = 0 Then
                         sFranchise = sFranchise & ss(1) & "_" & ss(2) & ":"
                     End If
                 Next

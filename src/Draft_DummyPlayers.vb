@@ -8,7 +8,7 @@ Module Draft_DummyPlayers
 
   Public Sub AddDummyPlayers()
     ' FileMode.Open throws if the names file is missing, before any player is added.
-    Dim fs As New IO.FileStream(glPath & "data\names.dat", IO.FileMode.Open)
+    Dim fs As New IO.FileStream(glPath & "data\names.dat", IO.FileMode.Open, IO.FileAccess.Read)
     Dim sr As New IO.StreamReader(fs)
 
     While sr.EndOfStream = False

@@ -1136,7 +1136,7 @@ Module File_Load_Save
         Dim sTemp As String
         Dim arTemp() As String
         Dim i As Integer
-        fsIN = New FileStream(sPath, FileMode.Open)
+        fsIN = New FileStream(sPath, FileMode.Open, FileAccess.Read)
         sIN = New StreamReader(fsIN)
         Do Until sIN.EndOfStream = True
             sTemp = sIN.ReadLine
@@ -1575,7 +1575,7 @@ Module File_Load_Save
         Call LSBinary(glPlayersDB, sDir & "\player.s10", False)
     End Sub
     Public Sub Fix1977()
-        Dim fsIN As New FileStream(glPath & "1977_Conf.txt", FileMode.Open)
+        Dim fsIN As New FileStream(glPath & "1977_Conf.txt", FileMode.Open, FileAccess.Read)
         ' Conferences and divisions are rebuilt one-to-one, so division n belongs to conference n
         ' and shares its names.
         glConfDB.Clear()
@@ -1596,7 +1596,7 @@ Module File_Load_Save
         Loop
         srIN.Close()
         fsIN.Close()
-        fsIN = New FileStream(glPath & "1977_Teams.txt", FileMode.Open)
+        fsIN = New FileStream(glPath & "1977_Teams.txt", FileMode.Open, FileAccess.Read)
         srIN = New StreamReader(fsIN)
 
         Do Until srIN.EndOfStream
@@ -1739,7 +1739,7 @@ Module File_Load_Save
     Public Sub Fix2022()
         For i As Integer = 1 To glTeamDB.Count - 1
             glGlobal.Team = i
-            Dim fsIN As New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open)
+            Dim fsIN As New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
             Dim srIN As New StreamReader(fsIN)
             Dim fFound As Boolean = False
             Do Until srIN.EndOfStream = True Or fFound = True
@@ -1761,7 +1761,7 @@ Module File_Load_Save
     Public Sub Fix1967()
         For i As Integer = 1 To glTeamDB.Count - 1
             glGlobal.Team = i
-            Dim fsIN As New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open)
+            Dim fsIN As New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
             Dim srIN As New StreamReader(fsIN)
             Dim fFound As Boolean = False
             Do Until srIN.EndOfStream = True Or fFound = True

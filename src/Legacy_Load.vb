@@ -377,7 +377,7 @@ Friend Module Legacy_Load
 
         For i = 1 To glTeamDB.Count - 1
             ' The file is reopened for each team so every search starts at the top.
-            fs = New FileStream(glPath & "data\Updates\Pro_Colors.txt", FileMode.Open)
+            fs = New FileStream(glPath & "data\Updates\Pro_Colors.txt", FileMode.Open, FileAccess.Read)
             DB = New StreamReader(fs)
             f = False
             Do

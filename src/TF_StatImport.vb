@@ -126,9 +126,9 @@ Module TF_StatImport
             If glUserOpt.College = True Then
                 ' Lines are "Year,13 values". The first line for the season fills
                 ' Avg_Stats(0..12). If none matches, Avg_Stats keeps its previous values.
-                AvgFStream = New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open)
+                AvgFStream = New FileStream(glPath & "data\Ratings\College_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
             Else
-                AvgFStream = New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open)
+                AvgFStream = New FileStream(glPath & "data\Ratings\Pro_Season_Avgs.dat", FileMode.Open, FileAccess.Read)
             End If
             AvgSReader = New StreamReader(AvgFStream)
             Dim S As Boolean = False

@@ -44,7 +44,7 @@ Module Tournament_Schedule
         If glSeasonOpt.Draw > 2 Then draw = -1
         ' seeds.dat must have at least 128 lines with seven comma-separated values each; Val turns
         ' a non-numeric field into 0.
-        Dim fs2 As New System.IO.FileStream(glPath & "data\seeds.dat", System.IO.FileMode.Open)
+        Dim fs2 As New System.IO.FileStream(glPath & "data\seeds.dat", System.IO.FileMode.Open, System.IO.FileAccess.Read)
         Dim sr As New System.IO.StreamReader(fs2)
         For iLoop = 1 To 128
             splitline = Split(sr.ReadLine, ",")

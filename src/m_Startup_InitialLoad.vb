@@ -776,7 +776,7 @@ Module m_Startup_InitialLoad
         glRep.Clear()
         ' Each record is eight lines: Title, Header(0), Header(1), Stats, TStats, DP, Sort,
         ' Qualify. The line count must be a multiple of 8 or later records shift.
-        Fs0 = New FileStream(glPath + "data\Stats\PlayerRepDB.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\PlayerRepDB.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRep.Add(New c_Rep)
@@ -796,7 +796,7 @@ Module m_Startup_InitialLoad
         '================================================= Load GoForIt table
 
         ReDim glTables.GoForIt(0)
-        Fs0 = New FileStream(glPath & "data\Tables\AIGoForItNew.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\Tables\AIGoForItNew.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         i = 0
         While Not s0.EndOfStream
@@ -810,7 +810,7 @@ Module m_Startup_InitialLoad
 
 
         i = 0
-        Fs0 = New FileStream(glPath & "data\Encyclopedia\IndMinimum.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\Encyclopedia\IndMinimum.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             i = i + 1
@@ -828,7 +828,7 @@ Module m_Startup_InitialLoad
 
 
         i = 0
-        Fs0 = New FileStream(glPath & "data\Encyclopedia\IndTitles.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\Encyclopedia\IndTitles.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             i = i + 1
@@ -842,7 +842,7 @@ Module m_Startup_InitialLoad
         '================================================= Load TeamMinimum table
 
         i = 0
-        Fs0 = New FileStream(glPath & "data\Encyclopedia\TeamMinimum.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\Encyclopedia\TeamMinimum.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             i = i + 1
@@ -858,7 +858,7 @@ Module m_Startup_InitialLoad
 
 
         i = 0
-        Fs0 = New FileStream(glPath & "data\Encyclopedia\TeamTitles.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\Encyclopedia\TeamTitles.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             i = i + 1
@@ -875,7 +875,7 @@ Module m_Startup_InitialLoad
         glRepSSP.Clear()
         ' Unlike glRep, this list starts with a blank entry, so super-season records are 1-based.
         glRepSSP.Add(New c_Rep)
-        Fs0 = New FileStream(glPath + "data\Stats\SSPlayerRepDB.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\SSPlayerRepDB.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRepSSP.Add(New c_Rep)
@@ -891,7 +891,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath & "data\ScheduleFF.net", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\ScheduleFF.net", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         ' Exactly 1329 lines are read, into 0..1328. ReadLine returns Nothing past the end, so a
         ' short file leaves Nothing entries.
@@ -905,7 +905,7 @@ Module m_Startup_InitialLoad
 
         '=============== Load Profile table
 
-        Fs0 = New FileStream(glPath + "data\Tables\Profile.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Tables\Profile.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         i = 1
         Dim SArray1() As String
@@ -923,7 +923,7 @@ Module m_Startup_InitialLoad
 
         '=============== Load Stat Rep table
 
-        Fs0 = New FileStream(glPath + "data\Stats\TSRep.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TSRep.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         ' Fixed-count tables read exactly this many lines. Extra lines are ignored and the file
         ' must not be shorter.
@@ -935,7 +935,7 @@ Module m_Startup_InitialLoad
 
         '=============== Load Stat Rep Team table
 
-        Fs0 = New FileStream(glPath + "data\Stats\TSRepTeam.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TSRepTeam.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 34
             glTables.TSRepTeam(i) = s0.ReadLine
@@ -944,7 +944,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=============== Load Best Games table
 
-        Fs0 = New FileStream(glPath + "data\Stats\BestGames.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\BestGames.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 115
             glTables.BestGames(i) = s0.ReadLine
@@ -954,7 +954,7 @@ Module m_Startup_InitialLoad
 
         '=============== Load Best Team table
 
-        Fs0 = New FileStream(glPath + "data\Stats\BestTeams.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\BestTeams.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 24
             glTables.BestTeams(i) = s0.ReadLine
@@ -963,7 +963,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=============== Load Best Player table
 
-        Fs0 = New FileStream(glPath + "data\Stats\BestPlayers.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\BestPlayers.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 52
             glTables.BestPlayers(i) = s0.ReadLine
@@ -972,7 +972,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
         glRepReal.Clear()
-        Fs0 = New FileStream(glPath + "data\Stats\PlayerRepDBReal.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\PlayerRepDBReal.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRepReal.Add(New c_Rep)
@@ -990,7 +990,7 @@ Module m_Startup_InitialLoad
 
 
         glRepTO.Clear()
-        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBO.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBO.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             ' Team records are six lines: Title, Header(0), Header(1), Stats, DP, Sort. There is
@@ -1008,7 +1008,7 @@ Module m_Startup_InitialLoad
 
 
         glRepTOReal.Clear()
-        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBOReal.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBOReal.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRepTOReal.Add(New c_Rep)
@@ -1023,7 +1023,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
         glRepTDReal.Clear()
-        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBDReal.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBDReal.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRepTDReal.Add(New c_Rep)
@@ -1038,7 +1038,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
         glRepTD.Clear()
-        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBD.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\Stats\TeamRepDBD.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         While Not s0.EndOfStream
             glRepTD.Add(New c_Rep)
@@ -1053,7 +1053,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
 
-        Fs0 = New FileStream(glPath + "data\tables\Weather.txt", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\Weather.txt", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 49
             glTables_Weather(i) = s0.ReadLine
@@ -1061,7 +1061,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\tables\SOS.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\SOS.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 60
             glTables.SOSCollege(i) = s0.ReadLine
@@ -1069,7 +1069,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\tables\AIFormation.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\AIFormation.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 32
             glTables.AIFormation(i) = s0.ReadLine
@@ -1083,7 +1083,7 @@ Module m_Startup_InitialLoad
         DeSerializexml(glTables.AIRec, glPath & "Data\Tables\AIRec.xml")
 
 
-        Fs0 = New FileStream(glPath + "data\tables\OffPen.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\OffPen.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
 
         With glTables.OffPen
@@ -1107,7 +1107,7 @@ Module m_Startup_InitialLoad
         '============================================================================================================= Load HGF
         '==== Load goes for it tables
 
-        Fs0 = New FileStream(glPath & "data\tables\HGF.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath & "data\tables\HGF.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
 
         ' The first 50 lines fill HGFGFI from column 1, with value 0 going to column 1. The next
@@ -1125,7 +1125,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\tables\DefPen.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\DefPen.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
 
         With glTables.DefPen
@@ -1145,7 +1145,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\TBDiv.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\TBDiv.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         vl1 = 0
         ' Stored from index 1 upward. The line count is limited only by glTBDivN's bounds.
@@ -1156,7 +1156,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\TBWC.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\TBWC.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         vl1 = 0
         While Not s0.EndOfStream
@@ -1168,7 +1168,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load KOR Table
 
-        Fs0 = New FileStream(glPath + "data\tables\KORtable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\KORtable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 19
             glTables.KOR(i) = s0.ReadLine
@@ -1178,7 +1178,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=================================================Load Blitz Table
 
-        Fs0 = New FileStream(glPath + "data\tables\BlitzD.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\BlitzD.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 12
             glTables.Blitz(i) = s0.ReadLine
@@ -1188,7 +1188,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=================================================Load Punt Table
 
-        Fs0 = New FileStream(glPath + "data\tables\Punttable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\Punttable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 32
             glTables.Punt(i) = s0.ReadLine
@@ -1197,7 +1197,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\QBPassMatrix.txt", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\QBPassMatrix.txt", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For vl1 = 1 To 16
             Dim SArray() As String = Split(s0.ReadLine, ",")
@@ -1212,7 +1212,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load Scramble Table
 
-        Fs0 = New FileStream(glPath + "data\tables\Scrambletable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\Scrambletable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 11
             glTables.Scramble(i) = s0.ReadLine
@@ -1222,7 +1222,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load Sack Table
 
-        Fs0 = New FileStream(glPath + "data\tables\Sacktable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\Sacktable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 8
             glTables.Sack(i) = s0.ReadLine
@@ -1232,7 +1232,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load Pass Rush Table
 
-        Fs0 = New FileStream(glPath + "data\tables\PRtable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\PRtable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 18
             glTables.PR(i) = s0.ReadLine
@@ -1241,7 +1241,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
 
-        Fs0 = New FileStream(glPath + "data\tables\PYdsTable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\PYdsTable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 12
             glTables.PComp(i) = s0.ReadLine
@@ -1250,14 +1250,14 @@ Module m_Startup_InitialLoad
         Fs0.Close()
 
 
-        Fs0 = New FileStream(glPath + "data\tables\APDef.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\APDef.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 10
             glTables.APDef(i) = Val(s0.ReadLine)
         Next
         s0.Close()
         Fs0.Close()
-        Fs0 = New FileStream(glPath + "data\tables\SYTable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\SYTable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 21
             glTables.SY(i) = s0.ReadLine
@@ -1266,7 +1266,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=================================================Load EAR Table
 
-        Fs0 = New FileStream(glPath + "data\tables\EARTable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\EARTable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 14
             glTables.EAR(i) = s0.ReadLine
@@ -1276,7 +1276,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load Rush Table
 
-        Fs0 = New FileStream(glPath + "data\tables\RUNTable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\RUNTable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 34
             glTables.Rush(i) = s0.ReadLine
@@ -1287,7 +1287,7 @@ Module m_Startup_InitialLoad
 
         '=================================================Load Defense Table
 
-        Fs0 = New FileStream(glPath + "data\tables\DefenseTable.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\DefenseTable.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 11
             glTables.Def(i) = s0.ReadLine
@@ -1296,7 +1296,7 @@ Module m_Startup_InitialLoad
         s0.Close()
         Fs0.Close()
 
-        Fs0 = New FileStream(glPath + "data\tables\PassDAdj.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\PassDAdj.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For i = 1 To 10
             SArray1 = Split(s0.ReadLine, ",")
@@ -1310,7 +1310,7 @@ Module m_Startup_InitialLoad
         '=================================================== Load AIRP tables
 
 
-        Fs0 = New FileStream(glPath + "data\tables\AIRP.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\AIRP.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         For vl1 = 1 To 4
             For vl2 = 1 To 12
@@ -1322,7 +1322,7 @@ Module m_Startup_InitialLoad
 
         '=================================================== Load Kicking tables
 
-        Fs0 = New FileStream(glPath + "data\tables\KickingNew.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\tables\KickingNew.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         ' The first 4 lines are Kicker and the next 6 are KickerAvg.
         For vl1 = 1 To 4
@@ -1336,7 +1336,7 @@ Module m_Startup_InitialLoad
 
         '=================================================== Load Defensive Notes
 
-        Fs0 = New FileStream(glPath + "data\defense\DefNotes.txt", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\defense\DefNotes.txt", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
         ' 160 lines in 16 blocks of 10.
         For vl1 = 1 To 16
@@ -1349,7 +1349,7 @@ Module m_Startup_InitialLoad
         Fs0.Close()
         '=================================================== Load Defensive Mixes
 
-        Fs0 = New FileStream(glPath + "data\defense\defense.dat", FileMode.Open)
+        Fs0 = New FileStream(glPath + "data\defense\defense.dat", FileMode.Open, FileAccess.Read)
         s0 = New StreamReader(Fs0)
 
 
