@@ -506,13 +506,13 @@ Module Draft_Display_Main
                 'auto round
                 AIDraftPick()
                 MakePick(True)
-                ' Loop Until is tested only after the body, so at least one more pick is attempted
-                ' after the one above, even if that pick ended the round or the draft.
-                Do
+                ' Do Until is tested before the body, so no further pick is made once the pick
+                ' above ended the round or the draft.
+                Do Until glDraft.Pick = 1 Or glDraft.Over
                     ClearForAI()
                     AIDraftPick()
                     MakePick(True)
-                Loop Until glDraft.Pick = 1 Or glDraft.Over
+                Loop
 
                 ClearForHuman()
                 If Not glDraft.Over And glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Then
@@ -528,11 +528,11 @@ Module Draft_Display_Main
 
                 AIDraftPick()
                 MakePick(True)
-                Do
+                Do Until glDraft.Over
                     ClearForAI()
                     AIDraftPick()
                     MakePick(True)
-                Loop Until glDraft.Over
+                Loop
                 ClearForHuman()
             Case 2
                 ShowDraftOptions()
@@ -622,8 +622,9 @@ Module Draft_Display_Main
                 MakePick(False)
                 If glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Then
                     ' Runs AI picks until a human team, the start of the next round, or the end of
-                    ' the draft.
-                    Do
+                    ' the draft. The test comes first, so no AI pick follows a human pick that
+                    ' ended the round or the draft.
+                    Do Until glDraft.Pick = 1 Or Not glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Or glDraft.Over
                         ClearForAI()
 
                         AIDraftPick()
@@ -632,7 +633,7 @@ Module Draft_Display_Main
                         ' A pause so each AI pick stays visible before it is made.
                         If glDraft.DelayAI > 0 Then DelayNoGame(glDraft.DelayAI)
                         MakePick(True)
-                    Loop Until glDraft.Pick = 1 Or Not glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Or glDraft.Over
+                    Loop
 
                     ClearForHuman()
                     If Not glDraft.Over And glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Then
@@ -721,8 +722,8 @@ Module Draft_Display_Main
         ' Changes which positions/people to view
         Dim iP As Integer = Val(DirectCast(sender, FrameworkElement).Tag)
 
-        mPosSel(iP).BorderBrush = glGlobal.hbrush
         mPosSel(mFilter).BorderBrush = glGlobal.fBrush
+        mPosSel(iP).BorderBrush = glGlobal.hbrush
         ' mFilter must be updated before GetDraftFilter, which reads it.
         mFilter = iP
 
@@ -1064,6 +1065,7 @@ Module Draft_Display_Main
         mBackup.Visibility = Windows.Visibility.Hidden
         ' Reset on every pick; the checkbox is offered again below only for a human team's QB
         ' pick.
+        mBackup.IsChecked = False
         glDraft.BackupQB = False
         'last pick
         ' Name
