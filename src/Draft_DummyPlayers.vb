@@ -200,7 +200,7 @@ Module Draft_DummyPlayers
       For I = 1 To glPlayersDB.Count - 1
         ' Each matching player adds the season's games less his InjRat, so the tally is in
         ' player-games, not heads.
-        If glPlayersDB(I).Team = t Then tRB += fGetPVGames(False) - glPlayersDB.Item(I).InjRat
+        If glPlayersDB(I).Team = t And glPlayersDB.Item(I).RB.Pos > 1 Then tRB += fGetPVGames(False) - glPlayersDB.Item(I).InjRat
       Next
 
       If tRB < fGetPVGames(False) * tPer Then
