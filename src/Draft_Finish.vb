@@ -54,7 +54,7 @@ Module Draft_Finish
                 .OffFumb = glSeasonOpt.Fumb_Base
                 ' A zero base falls back to 40.
                 If .OffFumb = 0 Then .OffFumb = 40
-                glSeasonOpt.Fumb_Base = 40
+                If glSeasonOpt.Fumb_Base = 0 Then glSeasonOpt.Fumb_Base = 40
                 .FumbleAdj = 0
                 .CGF = 0
                 .DefFumb = 0
