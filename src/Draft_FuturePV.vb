@@ -399,7 +399,7 @@ Module Draft_FuturePV
                                             .QB.Sack = CSng(Math.Round(((.QB.Sack * .QB.ATTS) + (mPlayers(h).QB.Sack * mPlayers(h).QB.ATTS)) / dV1, 0))
                                             .QBRB.Sneak = CInt(Math.Round(((.QBRB.Sneak * .QB.ATTS) + (mPlayers(h).QBRB.Sneak * mPlayers(h).QB.ATTS)) / dV1, 0))
                                             .QB.RZP = CSng(Math.Round(((.QB.RZP * .QB.ATTS) + (mPlayers(h).QB.RZP * mPlayers(h).QB.ATTS)) / dV1, 0))
-                                            If dD > 0 Then .QBRB.Runs = CSng(Math.Round(((.QBRB.Runs * .RB.RPG) + (mPlayers(h).QBRB.Runs * mPlayers(h).RB.RPG)) / dD, 0))
+                                            If dD > 0 Then .QBRB.Runs = CSng(Math.Round(((.QBRB.Runs * dV2) + (mPlayers(h).QBRB.Runs * dN2)) / dD, 0))
                                             ' ATTS is overwritten only after all the means,
                                             ' because they need the attempt counts from before the
                                             ' merge.
