@@ -85,6 +85,10 @@ Public Module Display_Draft_Tools
         stk.Orientation = Orientation.Horizontal
         stk.HorizontalAlignment = Windows.HorizontalAlignment.Center
 
+        ' Takes out the Close panel an earlier visit left in column 2, so only one stays.
+        For k As Integer = glSeasonW.g_SeasonTools_Header.Children.Count - 1 To 0 Step -1
+            If Grid.GetColumn(glSeasonW.g_SeasonTools_Header.Children(k)) = 2 Then glSeasonW.g_SeasonTools_Header.Children.RemoveAt(k)
+        Next
         glSeasonW.g_SeasonTools_Header.Children.Add(stk)
         stk.Children.Add(AddButton("Close", "0", 21, 0, 0, True, False, False, False, 1, 0, glSeasonW.ActualWidth / 20))
 

@@ -203,6 +203,10 @@ Module Display_Enc_Setup
         Grid.SetColumn(myStack, 2)
         myStack.Orientation = Orientation.Horizontal
         myStack.HorizontalAlignment = HorizontalAlignment.Center
+        ' Takes out the Close panel an earlier visit left in column 2, so only one stays.
+        For k As Integer = glSeasonW.g_SeasonTools_Header.Children.Count - 1 To 0 Step -1
+            If Grid.GetColumn(glSeasonW.g_SeasonTools_Header.Children(k)) = 2 Then glSeasonW.g_SeasonTools_Header.Children.RemoveAt(k)
+        Next
         glSeasonW.g_SeasonTools_Header.Children.Add(myStack)
 
         myStack.Children.Add(AddButton("Close", "0", 21, , , , , , , , , CInt(glSeasonW.ActualWidth / 20)))

@@ -80,6 +80,10 @@ Module Display_SeasonTools
         Grid.SetColumn(g_Close, 2)
         g_Close.Orientation = Orientation.Horizontal
         g_Close.HorizontalAlignment = HorizontalAlignment.Center
+        ' Takes out the Close panel an earlier visit left in column 2, so only one stays.
+        For k As Integer = glSeasonW.g_SeasonTools_Header.Children.Count - 1 To 0 Step -1
+            If Grid.GetColumn(glSeasonW.g_SeasonTools_Header.Children(k)) = 2 Then glSeasonW.g_SeasonTools_Header.Children.RemoveAt(k)
+        Next
         glSeasonW.g_SeasonTools_Header.Children.Add(g_Close)
         g_Close.Children.Add(AddButton("Close", "0", title.SATClose, 0, 0, True, False, False, False, 1, 0, glSeasonW.ActualWidth / 20, 1, False, False, False, False, 1, ""))
 

@@ -11,6 +11,7 @@ Module Draft_Review
     Private mStart As Integer = 0
     Private mStop As Integer = 0
     Private mRound As Integer
+    Private mCloseSP As StackPanel
     ''' <summary>
     ''' Returns the highest DraftRound among players and defenses, skipping index 0. It is 0 when no
     ''' record has a round above 0.
@@ -53,7 +54,9 @@ Module Draft_Review
         SetHeader(glSeasonW.bdrDraftReview, True, glSeasonW.imgDraftReviewLogo)
         glSeasonW.imgDraftReviewLogo.Tag = "180207"
         glSeasonW.imgDraftReviewLogo.Cursor = Cursors.Hand
+        If mCloseSP IsNot Nothing Then glSeasonW.g_DraftReview_Header.Children.Remove(mCloseSP)
         Dim SP As New StackPanel
+        mCloseSP = SP
         Grid.SetColumn(SP, 2)
         If glGlobal.Drafting Then
             SP.Orientation = Orientation.Horizontal
