@@ -166,11 +166,11 @@ Module Draft_RollSeason
         Next
     End Function
     Function fFindTeam(sTN As String, sTNN As String) As Integer
-        ' Only the current team's name and nickname are trimmed, and the match is case-sensitive.
-        ' sTN and sTNN are compared exactly as passed.
+        ' Both sides are trimmed before they are compared: the current team's name and nickname,
+        ' and sTN and sTNN as passed. The match is case-sensitive.
         For T As Integer = 1 To glTeamDB.Count - 1
-            If Trim(glTeamDB(T).Name) = sTN Then
-                If Trim(glTeamDB(T).Nickname) = sTNN Then
+            If Trim(glTeamDB(T).Name) = Trim(sTN) Then
+                If Trim(glTeamDB(T).Nickname) = Trim(sTNN) Then
                     fFindTeam = T
                     Exit Function
                 End If
