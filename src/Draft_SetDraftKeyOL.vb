@@ -199,7 +199,7 @@ Module Draft_SetDraftKeyOL
                Rating = TDef.PROff
             End If
             If Rating > Keys(6, 1) Then
-               If Keys(6, 0) > 0 Then glDefDBNew(Keys(6, 0)).Def.KeyOff = False
+               If Keys(7, 0) > 0 Then glDefDBNew(Keys(7, 0)).Def.KeyOff = False
                Keys(7, 0) = Keys(6, 0) : Keys(7, 1) = Keys(6, 1)
                Keys(6, 0) = TempPos(A) : Keys(6, 1) = Rating
                glDefDBNew(TempPos(A)).Def.KeyOff = True
