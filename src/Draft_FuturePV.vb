@@ -434,6 +434,7 @@ Module Draft_FuturePV
                                             ' gives 3.04 / 16 * 100 = 19, which falls in the Case
                                             ' Else bracket and sets WH to 1.
                                             .RB.RPG = CInt(Math.Round((dD / 16) * 100, 0))
+                                            .RB.RPGAdd = 0 : .RB.RPGS = 0
                                             'SET WEAKNESS.
                                             Select Case .RB.RPG
                                                 Case 0 To 2 : .RB.WH = 4

@@ -350,7 +350,7 @@ Module Draft_Setup
                                                 .QB.RZP = Math.Round((.QB.RZP * .QB.ATTS + glPlayersDB(k).QB.RZP * glPlayersDB(k).QB.ATTS) / qbATTS, 0)
                                                 If rbTotalRPG > 0 Then
 
-                                                    .QBRB.Runs = Math.Round((.QBRB.Runs * .RB.RPG + glPlayersDB(k).QBRB.Runs * glPlayersDB(k).RB.RPG) / rbTotalRPG, 0)
+                                                    .QBRB.Runs = Math.Round((.QBRB.Runs * rb1RPG + glPlayersDB(k).QBRB.Runs * rb2RPG) / rbTotalRPG, 0)
                                                 End If
 
 
@@ -392,6 +392,8 @@ Module Draft_Setup
                                             ' 0.96 + 0.64 = 1.6 gives 1.6 / 16 * 100 = 10, which
                                             ' falls in the 9 to 14 band, so WH becomes 2.
                                             .RB.RPG = CInt(Math.Round(rbTotalRPG / 16 * 100, 0))
+                                            .RB.RPGAdd = 0
+                                            .RB.RPGS = 0
                                             Select Case .RB.RPG
                                                 Case 0 To 2
                                                     .RB.WH = 4
