@@ -122,10 +122,12 @@ Module Draft_TeamRatings
         ' CLng rounds half to even. For example, a total of 25 over 2 teams subtracts 12 from each
         ' team, which brings the league sack average to about 0.
         ftatAdjN = CLng(ftatTot / CLng(glTeamDB.Count - 1))
-        For ftaTeam As Int32 = 1 To glTeamDB.Count - 1
-            glTeamDB.Item(ftaTeam).Sack -= ftatAdjN
-            glTeamDB.Item(ftaTeam).AllS_DefSack = -ftatAdjN
-        Next ftaTeam
+        If (ftatInt > 0) Then
+            For ftaTeam As Int32 = 1 To glTeamDB.Count - 1
+                glTeamDB.Item(ftaTeam).Sack -= ftatAdjN
+                glTeamDB.Item(ftaTeam).AllS_DefSack = -ftatAdjN
+            Next ftaTeam
+        End If
         ftatInt = 0
         For ftaTeam As Int32 = 1 To glTeamDB.Count - 1
             ' This finds the highest QB HUR plus team OffPR among quarterbacks with BaseATT above
