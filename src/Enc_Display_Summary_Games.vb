@@ -166,6 +166,7 @@ Module Display_Enc_Summary_Games
         AddGridTB(grd, sStatName(iW - 1), glGlobal.hbrush, 0, 0, "CB", 16, 1, 2, "", "", 0, 0, 0)
 
         Dim es As Integer = glGlobal.EncSummaryShowing
+        If iFID > 0 Then es = glGlobal.EncTeamShowing
 
         Dim eTR As New c_EncTR
 
