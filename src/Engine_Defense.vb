@@ -576,7 +576,7 @@ Module Engine_Defense
                 If stat.PickedRB = True Then
                     rat = stat.RB.Rat
                     RecalcRB(myRB, glGame(glGlobal.RTSGame).Poss, rat, tGR)
-                    If fIsFatigued(glGame(glGlobal.RTSGame).Poss, x) Then
+                    If fIsFatigued(glGame(glGlobal.RTSGame).Poss, myRB) Then
                         rat = rat - 5
                     Else
                         redP = stat.RedPlays
@@ -967,7 +967,7 @@ Module Engine_Defense
                             rbRuns = .RB.RPG
                             runRat = .RB.Rat
                             Dim tGR As Integer = .RB.LGR
-                            RecalcRB(x, glGame(glGlobal.RTSGame).Poss, runRat, tGR)
+                            RecalcRB(RunType(n), glGame(glGlobal.RTSGame).Poss, runRat, tGR)
                             If fIsFatigued(glGame(glGlobal.RTSGame).Poss, RunType(n)) Then
                                 runRat -= 5
                             Else
@@ -1943,7 +1943,7 @@ Module Engine_Defense
                                         If fRand(100, 0) <= 20 Then .Defense.D2DB = True
                                 End Select
                             Case Else
-                                Select Case dType
+                                Select Case mType
                                     Case 1 To 3
                                         If fRand(100, 0) <= 40 Then .Defense.D2DB = True
                                     Case 4
@@ -2633,7 +2633,7 @@ Module Engine_Defense
                                     If xWR = Runner And dTot = 3 And SmR5 = 1 And Not glGame(glGlobal.RTSGame).Defense.DDefense = 3 Then
                                         NRDC(Runner) = 0
                                     End If
-                                    Col += .DCNew + n
+                                    Col += NRDC(Runner)
                                     If NRDC(Runner) > Bestdc Then
                                         Nextbestdc = Bestdc
                                         Bestdc = NRDC(Runner)
