@@ -80,7 +80,8 @@ Module Engine_FinishGame
                 glScheduleDB(GameNo).t(0) = TeamWin
                 glScheduleDB(GameNo).t(1) = Other
             ElseIf glTeamDB(Other).Seed > glTeamDB(TeamWin).Seed Then
-                glScheduleDB(GameNo).t(d) = TeamWin
+                glScheduleDB(GameNo).t(1) = TeamWin
+                glScheduleDB(GameNo).t(0) = Other
             Else
                 glScheduleDB(GameNo).t(1) = TeamWin
                 glScheduleDB(GameNo).t(0) = Other
@@ -92,6 +93,7 @@ Module Engine_FinishGame
             If glSeasonOpt.Playoff_Stadium <> 0 Then
                 glScheduleDB(GameNo).Stadium = Math.Abs(glSeasonOpt.Playoff_Stadium)
                 If glScheduleDB(GameNo).t(1) > 0 Then
+                    glScheduleDB(GameNo).Neutral = False
                     If glTeamDB(glScheduleDB(GameNo).t(1)).Stadium <> Math.Abs(glSeasonOpt.Playoff_Stadium) Then glScheduleDB(GameNo).Neutral = True
                 End If
             Else
@@ -103,7 +105,10 @@ Module Engine_FinishGame
         Else
             If glSeasonOpt.Playoff_Stadium < 0 Then
                 glScheduleDB(GameNo).Stadium = -glSeasonOpt.Playoff_Stadium
-                If glTeamDB(glScheduleDB(GameNo).t(1)).Stadium <> Math.Abs(glSeasonOpt.Playoff_Stadium) Then glScheduleDB(GameNo).Neutral = True
+                If glScheduleDB(GameNo).t(1) > 0 Then
+                    glScheduleDB(GameNo).Neutral = False
+                    If glTeamDB(glScheduleDB(GameNo).t(1)).Stadium <> Math.Abs(glSeasonOpt.Playoff_Stadium) Then glScheduleDB(GameNo).Neutral = True
+                End If
             Else
                 If glScheduleDB(GameNo).t(1) > 0 Then
                     glScheduleDB(GameNo).Stadium = glTeamDB(glScheduleDB(GameNo).t(1)).Stadium
