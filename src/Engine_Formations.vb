@@ -104,7 +104,7 @@ Module Engine_Formations
                         WRPick = .WR(.Poss, A)
 
                         If RecPick = WRPick Then
-                            If .Players(.Poss).Players(WRPick).Rec.Pos = Types.WR Then
+                            If .Players(.Poss).Players(WRPick).Rec.Pos <> Types.TE Then
                                 If .Players(.Poss).Players(WRPick).PickedRec Then
                                     .Formation(.Poss, 3) -= 1
                                     .Players(.Poss).Players(WRPick).PickedRec = False
@@ -253,6 +253,11 @@ Module Engine_Formations
                         If .Players(.Poss).Players(WRPick).PickedRB Then
                             .Formation(.Poss, 1) -= 1
                             .Players(.Poss).Players(WRPick).PickedRB = False
+
+                            If .RBBlock = WRPick Then
+                                .RBBlock = 0
+
+                            End If
 
                             If A = 1 Then
                                 .RB(.Poss, 1) = .RB(.Poss, 2)
