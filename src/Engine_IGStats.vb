@@ -17,7 +17,7 @@ Module Engine_IGStats
                 Else
                     ShowComm("Stats\WinScore", "NeedFGToTie", "", False, False)
                 End If
-            ElseIf d >= -4 AndAlso Not d > 0 - (.TDValue - 1) Then
+            ElseIf d >= 0 - (.TDValue - 1) AndAlso Not d > -4 Then
                 ShowComm("Stats\WinScore", "NeedTDToWin", "", False, False)
             ElseIf d = 0 - .TDValue Then
                 ShowComm("Stats\WinScore", "NeedTDToTie", "", False, False)
@@ -160,8 +160,8 @@ Module Engine_IGStats
                 playerID = .Players(.OldPoss).Players(.Play.Player).StatID
 
                 WhichA("Receiving", "1000Rec", Format(glGA(glGlobal.RTSGame).GAStats(playerID).Data(78), ""), .Players(.OldPoss).Players(.Play.Player).UID, .OldPoss, "REC*YDS*TD", "078079081", "1,000 Yards Receiving", True)
+                .Play.ShowStats.Catches = False
             End If
-            .Play.ShowStats.Catches = False
 
             If .Play.ShowStats.YR100 Then
                 playerID = .Players(.OldPoss).Players(.Play.Player).StatID
@@ -242,7 +242,7 @@ Module Engine_IGStats
             If .Play.ShowStats.QBTD Then
                 iStat = .Players(.OldPoss).Players(.Play.VeryOriginalQB).StatID
 
-                WhichA("Passing", "QBTD", Format(glGA(glGlobal.RTSGame).GAStats(iStat).Data(6), ""), .Players(.OldPoss).Players(.Play.VeryOriginalQB).UID, .OldPoss, "ATT*YDS*TD", "010011013", Format(glGA(glGlobal.RTSGame).GAStats(iStat).Data(6), "") & " Touchdowns")
+                WhichA("Passing", "QBTD", Format(glGA(glGlobal.RTSGame).GAStats(iStat).Data(6), ""), .Players(.OldPoss).Players(.Play.VeryOriginalQB).UID, .OldPoss, "ATT*CMP*YDS*TD", "002003004006", Format(glGA(glGlobal.RTSGame).GAStats(iStat).Data(6), "") & " Touchdowns")
 
             End If
 
