@@ -632,6 +632,9 @@ TryTE:
                             ShowComm("UP\Injury", "InjRB", "", False, False)
                             ShowComm("UP\Injury", "InjFullGame", "", False, False)
                             g.Players(g.OldPoss).Players(sP).MustBeInjured = 0
+                            g.Players(g.OldPoss).Players(sP).InjNew_Inj = True
+                            g.Players(g.OldPoss).Players(sP).InjNew_During = True
+                            g.Players(g.OldPoss).Players(sP).InjTemp = -5
                             SetInjury(sWhich, sP, g.Players(g.OldPoss).Players(sP).UID, -5, g.OldPoss)
                             g.InjuryTeam = g.OldPoss
 
