@@ -87,9 +87,9 @@ Module Engine_Injury_Return
         Dim g As c_Game = glGame(glGlobal.RTSGame)
         ' Each duty goes back only if iP was its original holder.
         If g.OPunt(iT) = iP Then g.Punt(iT) = iP
-        If g.OKOKick(iT) = iP Then g.OKOKick(iT) = iP
-        If g.OKick(iT) = iP Then g.OKick(iT) = iP
-        If g.OPATKick(iT) = iP Then g.OPATKick(iT) = iP
+        If g.OKOKick(iT) = iP Then g.KOKick(iT) = iP
+        If g.OKick(iT) = iP Then g.Kick(iT) = iP
+        If g.OPATKick(iT) = iP Then g.PATKick(iT) = iP
         ' The QB duty is handed back only when AIOff is set for the team.
         If g.Teams(iT).AIOff Then
             If g.OQB(iT) = iP Then g.QB(iT) = iP
