@@ -691,8 +691,8 @@ Module Engine_KOReturn
                                 glGame(glGlobal.RTSGame).Play.KORec(2) = YR
                                 If glGame(glGlobal.RTSGame).Play.KOReceiver = 0 Then
                                     glGame(glGlobal.RTSGame).Play.KOReceiver = YR
-                                    Exit For
                                 End If
+                                Exit For
                             End If
                         End If
                     End With
