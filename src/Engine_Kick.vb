@@ -168,9 +168,9 @@ Module Engine_Kick
 
         'Minimum rating
         S = tempRange - tempLength
-        ' Floor on the final rating: 2 when S is 4 or more than 5, 3 when S is 3, otherwise 4. It
+        ' Floor on the final rating: 2 when S is 4 or more, 3 when S is 3, otherwise 4. It
         ' is applied after the cap of 100.
-        If S > 5 Then
+        If S > 4 Then
             MinRange = 2
         ElseIf S = 4 Then
             MinRange = 2
