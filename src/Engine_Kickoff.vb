@@ -250,9 +250,9 @@ Module Engine_Kickoff
             Yard = .YardLine
 
             TBMax = 98
-            If glUserOpt.College And glSeasonRules.BaseYear > 2013 Then TBMax = 99
-
             If glUserOpt.College Then TBMax = 95
+
+            If glUserOpt.College And glSeasonRules.BaseYear > 2013 Then TBMax = 99
 
             ' A college kicker with no kickoff attempts yet, kicking from KOYL 3, gets a touchback
             ' window 10 smaller and kicks 6 yards shorter.
