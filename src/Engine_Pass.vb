@@ -1104,6 +1104,7 @@ Module Engine_Pass
 
                     Dim intAllowed As Boolean
 
+                    int100 = False
                     If intNum > 100 And dice1 = 100 Then
                         Select Case intNum
                             Case 101
@@ -1130,7 +1131,6 @@ Module Engine_Pass
                             Debug.Print("INT100")
                         End If
                     End If
-                    int100 = False
 
                     intAllowed = True
 
