@@ -696,7 +696,7 @@ SkipDef:
                             sDoubDS = 1
                             sLine = sLine + 1
                         End If
-                        glGlobal.DiceLines(4) = glGlobal.DiceLines(4) & " +" & Format((Val(Mid("112233", sAdjPRR, 1))) + sDoubDS) & " (DC)"
+                        glGlobal.DiceLines(4) = glGlobal.DiceLines(4) & " +" & Format((Val(Mid("112234", sAdjPRR, 1))) + sDoubDS) & " (DC)"
                         sAnyNonDefNote = True
                     End If
 
