@@ -361,9 +361,9 @@ Module Engine_Pass_Interception
         ' On a conversion attempt, a short return is lifted half the time to 5 plus fRand(9, 1).
         If Game.Play.ReturnYds < 10 And Game.Play.NeedXP And fRand(2, 1) = 1 Then Game.Play.ReturnYds = 5 + fRand(9, 1)
 
-        ' These two clamps keep the end spot between 1 and 100 before it is applied.
+        ' These two clamps keep the end spot between 0 and 100 before it is applied.
         If (Game.Play.ReturnYds + Game.YardLine) > 99 Then Game.Play.ReturnYds = 100 - Game.YardLine
-        If Game.YardLine + Game.Play.ReturnYds < 1 Then Game.Play.ReturnYds = -Game.YardLine + 1
+        If Game.YardLine + Game.Play.ReturnYds < 0 Then Game.Play.ReturnYds = -Game.YardLine
         ' A penalty can attach only to a return of 10 yards or more. Otherwise, flags coded 11,
         ' 12, 15 and 16 are wiped completely.
         If Game.Play.ReturnYds >= 10 And Game.YardLine > 0 Then
@@ -605,7 +605,7 @@ Module Engine_Pass_Interception
         If Game.Play.ReturnYds > 10 Then
             If Game.Dice(2) = 0 Then
                 If Not Game.Play.SAF And Not Game.Play.TD And Not Game.Play.OB Then
-                    glGA(glGlobal.RTSGame).GAPBP(Game.PBPNo).FumblePlayer = Game.Players(1 - Game.Poss).Players(Game.Play.PlayerInt).UID
+                    glGA(glGlobal.RTSGame).GAPBP(Game.PBPNo).FumblePlayer = Game.Players(Game.Poss).Players(Game.Play.PlayerInt).UID
                     FumbleIt(False, False, False, False, False, False, False)
                 End If
             End If
