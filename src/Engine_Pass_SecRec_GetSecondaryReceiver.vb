@@ -338,8 +338,8 @@ Partial Module Engine_Pass_SecRec
                         If .Defense.DC(2) = .Teams(.Poss).PassMatrix(bHold2, 6) Then tHold(bHold2) = CInt(tHold(bHold2) / 4)
 
                         'Can't throw to the primary receiver
-                        If .Play.ThisPlay = 3 Then
-                            ' Here the primary receiver is zeroed whenever the current play type
+                        If bCPR = 3 Then
+                            ' Here the primary receiver is zeroed whenever the primary play type
                             ' matches his row type, with or without a hurry.
                             If bCPL = .Teams(.Poss).PassMatrix(bHold2, 6) Then tHold(bHold2) = 0
 
@@ -353,7 +353,7 @@ Partial Module Engine_Pass_SecRec
                         If Not .Players(.Poss).Players(.Teams(.Poss).PassMatrix(bHold2, 6)).PickedRB Then tHold(bHold2) = 0
 
                         'Can't throw to the primary receiver
-                        If .Play.ThisPlay = 4 Then
+                        If bCPR = 4 Then
                             If bCPL = .Teams(.Poss).PassMatrix(bHold2, 6) Then tHold(bHold2) = 0
                         End If
                     End If
