@@ -1506,6 +1506,7 @@ PenWasDoAway:
         mRet = False
         mSOFH = False
         mLOD = False
+        mShowRetSpot = False
 
         With glGame(glGlobal.RTSGame)
             ' FormerSpot is where the return began, seen from the receiving side by the 100 -
@@ -1712,7 +1713,7 @@ PenWasDoAway:
                 End If
             End If
 
-            If AlreadyDone = True And .Play.HoldSaf = False Then
+            If mShowRetSpot = True And .Play.HoldSaf = False Then
                 If .Poss = .OldPoss Then
                     If glUserOpt.College = True Then
                         ShowComm("Penalty\Penalty", "RetSpot", fGetYLPEN((.Play.OriginalYardLine + .Play.SOF)))
@@ -2402,7 +2403,7 @@ SkipOut:
 
             ' After halving, the ball is still held between the 1 and the 99.
             If .YardLine + sToGo > 99 Then sToGo = 99 - .YardLine
-            If .YardLine + sToGo < 1 Then sToGo = .YardLine - 1
+            If .YardLine + sToGo < 1 Then sToGo = 1 - .YardLine
 
             ' A holding safety drives the ball to 0 here. The floor below then puts YardLine back
             ' at 1, while AddPenStats still scores the safety.
