@@ -158,7 +158,7 @@ Module Engine_Playcall
                         Case "Pace+"
                             bOn = (.Pace(.Poss) = 1)
                         Case "Pace-"
-                            bOn = (.Pace(.Poss) = 0)
+                            bOn = (.Pace(.Poss) = -1)
                         Case "Pass-In"
                             bOn = Not (.Outside)
                         Case "Pass-Out"
@@ -628,9 +628,8 @@ Module Engine_Playcall
                             If .P.Rating > iMaxSkill Then
                                 iMaxID = i
                                 iMaxSkill = .P.Rating
-                                ' Exit For takes the first eligible player rated above the
-                                ' quarterback, not the highest rated.
-                                Exit For
+                                ' The highest rated eligible player above the quarterback is
+                                ' kept.
                             End If
                         End If
                     End If
