@@ -108,7 +108,7 @@ Module Engine_Punt_Pooch
 
                 IRN("Blocked Punt Pen")
 
-                If PenCheck Then GetPenalty(4)
+                If PenCheck Or glUserOpt.Test_PenKick Then GetPenalty(4)
 
                 ' A penalty that wipes out the play leaves before any yardage or possession
                 ' change.
@@ -119,8 +119,8 @@ Module Engine_Punt_Pooch
             Else
                 IRN("Punt Pen")
 
-                If .Dice(2) = 1 Or glUserOpt.Test_PenKick Then PenCheck = True
                 PenCheck = False
+                If .Dice(2) = 1 Or glUserOpt.Test_PenKick Then PenCheck = True
 
                 If PenCheck Then
                     GetPenalty(4)
@@ -279,7 +279,7 @@ Module Engine_Punt_Pooch
 
                     .Play.ReturnYds = .Play.ReturnYds + rAdd
                     If glGlobal.DiceLines(4) <> "" Then glGlobal.DiceLines(4) = glGlobal.DiceLines(4) & ", "
-                    glGlobal.DiceLines(4) = "Roll Add= " & Format(rAdd)
+                    glGlobal.DiceLines(4) = glGlobal.DiceLines(4) & "Roll Add= " & Format(rAdd)
                 End If
 
                 If glSeasonOpt.Weather Then
