@@ -187,7 +187,7 @@ Module Engine_QBNumbers
                 nPV2 = .Players(sT).Players(.Teams(sT).QBNos(1)).QB.ATTS
                 ' This is the current QB's percent of the two QBs' combined ATTS. For example, 300
                 ' and 200 give 60. At 50 or more, a -2 is eased to -1.
-                nDiff = 100 * nPV / (nPV + nPV2)
+                If nPV + nPV2 > 0 Then nDiff = 100 * nPV / (nPV + nPV2) Else nDiff = 0
 
                 If nDiff >= 50 Then
                     If .TTDAdj(sT) = -2 Then .TTDAdj(sT) = -1
