@@ -1080,6 +1080,7 @@ Module Engine_Run
                     ' The rating column stops at 38. Each excess is turned into one row in the
                     ' runner's favour (iAdj + 1).
                     If iX > 38 Then
+                        iOver39 = CInt(iX)
                         iX = 38
                         glGlobal.DiceLines(2) = glGlobal.DiceLines(2) & " -1 (39+)"
                         sShowLine = True
