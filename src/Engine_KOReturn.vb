@@ -388,7 +388,7 @@ Module Engine_KOReturn
                     If Not .UP = 5 And Not .UP = 3 And Not .UP = 6 Then
                         ' And binds tighter than Or here, so UP 8 always calls FumbleIt whatever
                         ' the other conditions.
-                        If Not .Play.TD And Not .Play.OB And Ro1 = 0 And Not .Play.OSKR And Not .Play.SquibRec Or .UP = 8 Then
+                        If Not .Play.TD And Not .Play.SAF And Not .Play.OB And Ro1 = 0 And Not .Play.OSKR And Not .Play.SquibRec Or .UP = 8 Then
                             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID
                             .Play.SpecialTeam = True
                             If .UP = 8 Then
@@ -573,7 +573,7 @@ Module Engine_KOReturn
             End If
 
             If Not .UP = 5 And Not .UP = 3 Then
-                If Not .Play.TD And Not .Play.OB And Ro1 = 0 And Not .Play.OSKR And Not .Play.SquibRec Or .UP = 8 Then
+                If Not .Play.TD And Not .Play.SAF And Not .Play.OB And Ro1 = 0 And Not .Play.OSKR And Not .Play.SquibRec Or .UP = 8 Then
                     glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = glGA(glGlobal.RTSGame).GAPBP(.PBPNo).ReturnedBy
                     If .UP = 8 Then
                         Call FumbleIt(True, False, False, True, False, False, False)

@@ -852,7 +852,7 @@ skipprr:
             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Play = 2
             GetTackle(False)
             If glGA(glGlobal.RTSGame).GAPBP(.PBPNo).HailMary = False Then
-                If .Play.TD = False Then
+                If .Play.TD = False And .Play.SAF = False Then
                     If .Play.OB = False Then
                         If .Play.NeedXP = False Then
                             ' A real fumble needs all of the following: not a Hail Mary, no score,

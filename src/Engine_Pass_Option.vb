@@ -583,7 +583,7 @@ Module Engine_Pass_Option
 
             ' A fumble is possible only on an in-bounds, non-scoring play that is not a try. It
             ' needs Dice(2) = 0 and a units digit of 1 to 5, so 23 fumbles while 20 or 27 do not.
-            If .Play.TD = False And .Play.OB = False And .Play.NeedXP = False Then
+            If .Play.TD = False And .Play.SAF = False And .Play.OB = False And .Play.NeedXP = False Then
                 If .Dice(2) = 0 Then
                     If (.Dice(1) Mod 10 > 0 And .Dice(1) Mod 10 < 6) Then
                         glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID

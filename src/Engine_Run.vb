@@ -1720,7 +1720,7 @@ Module Engine_Run
                     ' The fumble check needs a run that slipped, scored, went out of bounds or was
                     ' a conversion to have done none of these, and a fumble die set earlier. QB
                     ' runs (GAPBP Play 17) use a different FumbleIt flag from back runs.
-                    If .Play.Weather_RushSlip = 0 And (.Play.TD = False And .Play.NeedXP = False And .Play.OB = False And sFumbleChk = True) Then
+                    If .Play.Weather_RushSlip = 0 And (.Play.TD = False And .Play.SAF = False And .Play.NeedXP = False And .Play.OB = False And sFumbleChk = True) Then
                         glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Player
                         If glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Play <> 17 Then
                             FumbleIt(False, False, False, False, False, True, False)

@@ -302,7 +302,7 @@ Module Engine_Run_EA
                 GetTackle()
 
                 ' A real fumble needs the bDelayPen roll and a plain tackle in the field of play.
-                If .Play.Weather_RushSlip = 0 And Not .Play.TD And Not .Play.NeedXP And Not .Play.OB And bDelayPen Then
+                If .Play.Weather_RushSlip = 0 And Not .Play.TD And Not .Play.SAF And Not .Play.NeedXP And Not .Play.OB And bDelayPen Then
                     glGA(glGlobal.RTSGame).GAPBP(.PBPNo).FumblePlayer = .Players(.Poss).Players(.Play.Player).UID
                     .Play.NoShowFumble = True
 
