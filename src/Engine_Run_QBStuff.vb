@@ -303,6 +303,8 @@ Module Engine_Run_QBStuff
 
             .YardLine = .YardLine + .Play.ReturnYds
 
+            If .YardLine < 1 Then .Play.SAF = True : glGA(glGlobal.RTSGame).GAPBP(.PBPNo).SAF = True
+
             .Play.PlayType = 10
 
             If Not .Play.FlagDown Then Call FinishPlay()
