@@ -495,8 +495,8 @@ Public Function GetForcedTO() As Boolean
                                             Dim No As Integer = .ClutchDiff
                                             If .TimeOuts(.Poss) > 0 Then
                                                 IRN("Off Forced TO")
-                                                If No > 4 Then No = 3
-                                                If No < 4 Then No = -3
+                                                If No > 3 Then No = 3
+                                                If No < -3 Then No = -3
                                                 If .ClutchTeam = .Poss Then
                                                     i += No * 10
                                                 Else
@@ -548,8 +548,8 @@ Public Function GetForcedTO() As Boolean
                                                 IRN("Def Forced TO")
                                                 i = glTiming.ForcedTODef
                                                 No = .ClutchDiff
-                                                If No > 4 Then No = 3
-                                                If No < 4 Then No = -3
+                                                If No > 3 Then No = 3
+                                                If No < -3 Then No = -3
                                                 If .ClutchTeam = 1 - .Poss Then
                                                     i += No * 20
                                                 Else
