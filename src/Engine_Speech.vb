@@ -211,6 +211,6 @@ Module Engine_Speech
         ' nothing.
         If SpeechText = "" Then Return
         SpeechText = glPath & "sounds\referee\" & SpeechText & ".mp3"
-        If SpeechText <> "" Then PlayStream(SpeechText)
+        If System.IO.File.Exists(SpeechText) Then PlayStream(SpeechText)
     End Sub
 End Module
