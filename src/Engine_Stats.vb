@@ -354,7 +354,7 @@ Module Engine_Stats
             If sPY + Ga.GAStats(sAudibleP).Data(4) >= 3000 And sPY + oldpassyds < 3000 Then g.Play.ShowStats.YPass3000 = True
             If sPY + Ga.GAStats(sAudibleP).Data(4) >= 4000 And sPY + oldpassyds < 4000 Then g.Play.ShowStats.YPass4000 = True
 
-            If Ga.GAStats(sAudibleP).Data(6) And (g.Play.PassTD > 3) Then g.Play.ShowStats.QBTD = True
+            If Ga.GAStats(sAudibleP).Data(6) > 3 And g.Play.PassTD Then g.Play.ShowStats.QBTD = True
 
             ' sPD is the receiver's game yards before this catch. Example: sPD 95 plus a 10-yard
             ' catch gives 105, which sets YRec100.
@@ -454,10 +454,10 @@ Module Engine_Stats
 
         Next
 
-        If Ga.GAStats(Wrstatid).Data(79) >= 100 And OldPassYds < 100 Then g.Play.ShowStats.YR100 = True
-        If Ga.GAStats(Wrstatid).Data(79) >= 200 And OldPassYds < 200 Then g.Play.ShowStats.YR200 = True
+        If Ga.GAStats(WR).Data(79) >= 100 And OldPassYds < 100 Then g.Play.ShowStats.YR100 = True
+        If Ga.GAStats(WR).Data(79) >= 200 And OldPassYds < 200 Then g.Play.ShowStats.YR200 = True
 
-        If Ga.GAStats(Wrstatid).Data(79) > 2 And g.Play.RushTD Then g.Play.ShowStats.RBTD = True
+        If Ga.GAStats(WR).Data(79) > 2 And g.Play.RushTD Then g.Play.ShowStats.RBTD = True
 
 
         If g.Play.RushTD Then
@@ -1497,8 +1497,8 @@ Module Engine_Stats
                     ' sPDTD keeps the TD off the returner.
                     If Not glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumblePlayerRec = glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumblePlayer Then
                         If g.Play.FumbleYardsAdjust <> 0 Then g.Play.FumbleYardsAdjust = g.Play.FumbleYardsAdjust
-                        sYdsBack = g.Play.ReturnYds - g.Play.FumbleYardsAdjust
-                        OldPDYds = glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumbleYds + g.Play.FumbleYardsAdjust
+                        sYdsBack = g.Play.ReturnYds + g.Play.FumbleYardsAdjust
+                        OldPDYds = glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumbleYds - g.Play.FumbleYardsAdjust
                         If OldPDYds <> 0 Or glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumbleTD Then
                             If Not glGA(glGlobal.RTSGame).GAPBP(g.PBPNo).FumbleLost Then
                                 UpdateKORStatsFumble()
