@@ -537,9 +537,9 @@ Module Engine_Scoreline
 
         iNoOfDrives = -1
 
-        ' The live scoreboard is only updated for a game other than glRTS.ThisGame, which is
-        ' compared one-based against RTSGame + 1, and only with the RTSScore option on.
-        If glRTS.InProgress And glRTS.ThisGame <> glGlobal.RTSGame + 1 And glUserOpt.RTSScore Then
+        ' The live scoreboard is only updated for a game other than glRTS.ThisGame, which
+        ' indexes games from 0 like RTSGame, and only with the RTSScore option on.
+        If glRTS.InProgress And glRTS.ThisGame <> glGlobal.RTSGame And glUserOpt.RTSScore Then
             If glRTS.RTSScores.Count > 0 Then
                 ' A run of scores from the same game reuses its last entry, overwriting it. A new
                 ' entry is added only when the game changes.

@@ -86,7 +86,7 @@ Module Engine_Timing
 
         If Highlight Then
             If glRTS.InProgress Then
-                If glRTS.ThisGame <> glGlobal.RTSGame + 1 Then
+                If glRTS.ThisGame <> glGlobal.RTSGame Then
                     If glUserOpt.RTSRZ Then
                         glRTS.RTSScores.Add(New c_RTSScores)
                         With glRTS.RTSScores(glRTS.RTSScores.Count - 1)
