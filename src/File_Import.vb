@@ -32,7 +32,7 @@ Module File_Import
                         ' The stadium follows the new team only if it still equals the replaced
                         ' team's stadium, so a stadium set apart is kept.
                         If glTeamDB(glScheduleDB(i).t(1)).Stadium = glScheduleDB(i).Stadium Then
-                            glScheduleDB(i).Stadium = glGA(glGlobal.RTSGame).TeamID(1)
+                            glScheduleDB(i).Stadium = glTeamDB(glGA(glGlobal.RTSGame).TeamID(1)).Stadium
                         End If
                         ' Set after the stadium check, which must read the team being replaced.
                         glScheduleDB(i).t(1) = glGA(glGlobal.RTSGame).TeamID(1)
