@@ -1077,13 +1077,11 @@ Module File_Load_Save
             If pDef2.RealStatsS(2) + pDef2.RealStatsS(12) + pDef2.RealStatsS(17) + pDef2.RealStatsS(22) + pDef2.RealStatsS(28) + pDef2.RealStatsS(33) + pDef2.RealStatsS(43) > 0 Then
                 Dim fDef As Boolean = False
                 For z As Integer = 1 To glPlayersDB.Count - 1
-                    If i <> z Then
-                        If pDef2.Team = glPlayersDB(z).Team And _
-                            pDef2.cName = glPlayersDB(z).cName And _
-                            pDef2.sName = glPlayersDB(z).sName Then
-                            fDef = True
-                            Exit For
-                        End If
+                    If pDef2.Team = glPlayersDB(z).Team And _
+                        pDef2.cName = glPlayersDB(z).cName And _
+                        pDef2.sName = glPlayersDB(z).sName Then
+                        fDef = True
+                        Exit For
                     End If
                 Next
                 If fDef = False Then
@@ -1874,11 +1872,11 @@ Module File_Load_Save
         glScheduleDB(glGA(RTS).id).InProgress = True
         ' Viewing is switched off only for the write and then restored, so a saved game never
         ' carries the viewing state.
-        Dim bView As Boolean = glGame(glGlobal.RTSGame).Viewing
-        glGame(glGlobal.RTSGame).Viewing = False
+        Dim bView As Boolean = glGame(RTS).Viewing
+        glGame(RTS).Viewing = False
         Call SerializeBinary(glGA(RTS), glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\SaveGame\" & Right$("0000" & Format$(sID), 4) & "_GA.sav")
         Call SerializeBinary(glGame(RTS), glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\SaveGame\" & Right$("0000" & Format$(sID), 4) & "_Game.sav")
-        glGame(glGlobal.RTSGame).Viewing = bView
+        glGame(RTS).Viewing = bView
         DoEvents()
     End Sub
     Public Sub KillSG(ByVal sID As Integer)
