@@ -61,10 +61,12 @@ Module File_Stadiums
         Dim tCount2 As Integer
         Dim tSaveData As Boolean
 
-        ' Without the backup file the collection stays empty. The loops below need at least teams
+        ' Without the backup file there is nothing to restore. The loops below need at least teams
         ' plus games plus one entries, read in the same order they were written.
         If File.Exists(glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\Stadium_Backup.s10") Then
             DeSerializeBinary(tStadiums, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\Stadium_Backup.s10")
+        Else
+            Exit Sub
         End If
 
         ' tCount2 walks the backup from position 0 while the team loop starts at 1. The schedule
