@@ -112,7 +112,7 @@ Module Game_AdjustDefenses
         If Y2 < 1932 Then Y2 = 1932
         If Y2 > 2015 Then Y2 = 2015
         'Open text file and import data.  
-        Dim stfile As New FileStream(lPath, FileMode.Open)
+        Dim stfile As New FileStream(lPath, FileMode.Open, FileAccess.Read)
         Dim strdreader As New StreamReader(stfile)
         NOLoop = True
         Do Until strdreader.EndOfStream = True Or NOLoop = False
