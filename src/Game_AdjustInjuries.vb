@@ -275,7 +275,7 @@ Module Game_AdjustInjuries
                                 If .Rec.CPG < 1 Then .Rec.CPG = 1
 
 
-                                If .InjRat > 0 Then
+                                If cpgTot > 0 Then
                                     l = Math.Round((.Rec.CPG / pA) * 100, 0)
 
                                     Select Case l
