@@ -99,7 +99,7 @@ Module Game_Formations
             ilLoop = 0
             Do
                 ilLoop += 1
-                If iRB < 3 Then
+                If iRB < 3 And (iRB + C.Formation(C11U, 2) + C.Formation(C11U, 3)) < 5 Then
                     RetNo = fFindRB(C11U, 0)
                     If RetNo > 0 Then
                         AddRB(RetNo)
