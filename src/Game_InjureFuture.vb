@@ -46,7 +46,7 @@ Module Game_InjureFuture
                         If .Def.OffPos = 12 Then iCovered += (iGames - .InjRat)
                         iRequired = 2
                     ElseIf iW = 3 Then
-                        If .Def.OffPos > 11 And .Def.OffPos < 15 Then
+                        If .Def.OffPos > 12 And .Def.OffPos < 15 Then
                             iCovered += (iGames - .InjRat)
                         End If
                         If .Def.OffPos = 12 Then iCovered += (iGames - .InjRat)
@@ -334,13 +334,13 @@ Module Game_InjureFuture
             fOKToInjure = False
         ElseIf ilCount(11) < 2 And ilPic(11) = True And iOK(11) > 0 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(3, sTeam)) Then
             fOKToInjure = False
-        ElseIf ilCount(15) < 8 And ilPic(15) = True And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(4, sTeam)) Then
+        ElseIf ilCount(15) < 8 And ilPic(15) = True And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(5, sTeam)) Then
             fOKToInjure = False
         ElseIf ilCount(12) < 6 And ilPic(12) = True And iOK(12) > 4 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(4, sTeam)) Then
             fOKToInjure = False
-        ElseIf ilCount(13) < 6 And ilPic(13) = True And iOK(13) > 4 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(5, sTeam)) Then
+        ElseIf ilCount(13) < 6 And ilPic(13) = True And iOK(13) > 4 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(6, sTeam)) Then
             fOKToInjure = False
-        ElseIf ilCount(14) < 6 And ilPic(14) = True And iOK(14) > 4 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(6, sTeam)) Then
+        ElseIf ilCount(14) < 6 And ilPic(14) = True And iOK(14) > 4 And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(7, sTeam)) Then
             fOKToInjure = False
         ElseIf ilCount(16) < 15 And ilPic(16) = True And Not (glTeamDB(sTeam).Draft = True And Not fCoveredDraft(7, sTeam)) Then
             fOKToInjure = False
