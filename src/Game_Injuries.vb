@@ -18,8 +18,8 @@ Module Game_Injuries
             Else
                 glGA(glGlobal.RTSGame).GAPBP(.PBPNo).InjuryType = sType
             End If
-            ' A length above zero overrides the line above; sType 2 with a length stores 5.
-            If sLength > 0 Then glGA(glGlobal.RTSGame).GAPBP(.PBPNo).InjuryType = sType + 3
+            ' A length above zero adds three to the type stored above; sType 2 with a length stores 5.
+            If sLength > 0 Then glGA(glGlobal.RTSGame).GAPBP(.PBPNo).InjuryType += 3
             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).InjuryNumber = sUID
 
             InjurePlayer(sP, sT)
