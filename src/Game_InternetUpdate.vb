@@ -25,10 +25,12 @@ Module Game_InternetUpdate
         CloseHTMLFile()
         Dim fileContents() As Byte = File.ReadAllBytes(mFileN)
 
-        Dim requestStream As System.IO.Stream = request.GetRequestStream()
-        requestStream.Write(fileContents, 0, fileContents.Length)
-        requestStream.Close()
-        requestStream.Dispose()
+        Using requestStream As System.IO.Stream = request.GetRequestStream()
+            requestStream.Write(fileContents, 0, fileContents.Length)
+            requestStream.Close()
+        End Using
+        Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
+        End Using
 
         RooMessage("Connected", "", "", 2, True)
 
@@ -47,10 +49,12 @@ Module Game_InternetUpdate
 
         Dim fileContents() As Byte = File.ReadAllBytes(mFileN)
 
-        Dim requestStream As System.IO.Stream = request.GetRequestStream()
-        requestStream.Write(fileContents, 0, fileContents.Length)
-        requestStream.Close()
-        requestStream.Dispose()
+        Using requestStream As System.IO.Stream = request.GetRequestStream()
+            requestStream.Write(fileContents, 0, fileContents.Length)
+            requestStream.Close()
+        End Using
+        Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
+        End Using
 
     End Sub
 
