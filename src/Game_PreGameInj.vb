@@ -77,7 +77,7 @@ Module Game_PreGameInj
                     End If
 
                 End If
-                If iMaxGame > .Games Then
+                If iMaxGame > .Games And .Games > 0 Then
                     GetInjAdj = Math.Round((GetInjAdj * iMaxGame) / .Games, 0)
                     If GetInjAdj = 0 Then
                         GetInjAdj = 1
@@ -903,7 +903,7 @@ Module Game_PreGameInj
                                                     If mNoinj > 0 Then
 
 
-                                                        For ig As Integer = mThisGame To mGameDate
+                                                        For ig As Integer = mThisGame To mThisGame + mNoinj - 1
                                                             If fOKToInjure(.UID, .Team, ig) = False Then
                                                                 mNoinj = 1 + ig - mThisGame - 1
                                                                 Exit For
