@@ -496,7 +496,7 @@ Module Game_Profiles
             SR = 0.0F
             For cW = 1 To .Teams(sT).KRNos.Count - 1
                 With .Players(sT).Players(.Teams(sT).KRNos(cW))
-                    If .InjNew_Inj = False Then
+                    If .InjNew_Inj = False AndAlso WRTotalC > 0 Then
                         ' Rating and touchdowns are averaged over healthy returners, weighted by
                         ' attempts.
                         SR1 = SR1 + (.KR.Rat * .KR.KR_Att) / WRTotalC
@@ -556,7 +556,7 @@ Module Game_Profiles
             SR = 0.0F
             For cW = 1 To .Teams(sT).PRNos.Count - 1
                 With .Players(sT).Players(.Teams(sT).PRNos(cW))
-                    If .InjNew_Inj = False Then
+                    If .InjNew_Inj = False AndAlso WRTotalC > 0 Then
                         SR1 = SR1 + (.PR.Rat * .PR.PR_Att) / WRTotalC
                         SR = SR + (.PR.TD * .PR.PR_Att) / WRTotalC
                     End If
