@@ -317,9 +317,10 @@ Module Game_Run
                     .QB.Sack = .QB.Sack + glOptions.Hur_SackAdj
                     ' A HUR below 85 raises Sack. For example, HUR 75 adds 2.
                     .QB.Sack = .QB.Sack + (85 - .QB.HUR) / 5
-                    ' Keeps Sack plus the opponent's Sack rating within 2 to 98.
-                    If .QB.Sack + tH1 < 2 Then .QB.Sack = 2
-                    If .QB.Sack + tH1 > 98 Then .QB.Sack = 98
+                    ' Keeps Sack less the opponent's Sack rating (the sack line Engine_Pass reads)
+                    ' within 2 to 98.
+                    If .QB.Sack - tH1 < 2 Then .QB.Sack = 2 + tH1
+                    If .QB.Sack - tH1 > 98 Then .QB.Sack = 98 + tH1
 
                 End With
             Next
