@@ -469,7 +469,7 @@ Module Game_ToGame
             If fPreferHelmets() Or glUserOpt.HelmetsOnScoreboard Then
                 ' A helmet counts as present only when its image has a UriSource; an empty helmet
                 ' path leaves a blank image without one, so the logo below is drawn instead.
-                If glGlobal.TeamHelmet(t).UriSource IsNot Nothing Then
+                If glGlobal.TeamHelmet(t) IsNot Nothing AndAlso glGlobal.TeamHelmet(t).UriSource IsNot Nothing Then
                     helmetsOnScoreboard = True
                     Dim img As New WPF.Controls.Image
                     img.VerticalAlignment = WPF.VerticalAlignment.Top
@@ -505,7 +505,7 @@ Module Game_ToGame
             End If
 
             'Logo
-            If glGlobal.TeamLogo(t).UriSource IsNot Nothing And Not helmetsOnScoreboard Then
+            If glGlobal.TeamLogo(t) IsNot Nothing AndAlso glGlobal.TeamLogo(t).UriSource IsNot Nothing AndAlso Not helmetsOnScoreboard Then
                 Dim img As New WPF.Controls.Image
                 img.VerticalAlignment = WPF.VerticalAlignment.Top
                 img.Source = glGlobal.TeamLogo(t)
