@@ -44,7 +44,7 @@ Module General_Keyboard
                         ' Wraps the other way. Position 1 moves to Count - 1, which is 32 when
                         ' Count is 33.
                         lAt = lAt - 1
-                        If lAt = 0 Then
+                        If lAt < 1 Then
                             lAt = glTeamDB.Count - 1
                         End If
                         glGlobal.Team = glGlobal.TeamSort(lAt)
