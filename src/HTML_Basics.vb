@@ -120,7 +120,7 @@ Module HTML_Basics
 
         ' Returns "" when the team page has not been written yet, so callers get no link to a
         ' missing file.
-        If System.IO.File.Exists(glPath & fGetHTMLDir() & LCase(glGlobal.Year) & "\" & sLink & ".html") Then
+        If System.IO.File.Exists(glUserPath & fGetHTMLDir() & LCase(glGlobal.Year) & "\" & sLink & ".html") Then
             sLink = sLink & ".html"
         Else
             sLink = ""
