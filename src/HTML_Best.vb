@@ -20,15 +20,6 @@ Module HTML_Best
 
         Dim sNumT As Integer
 
-        ' This count must match the one in SortTeamsDB, because the bottom value is read at
-        ' position sNumT of glSortNo.
-        If (glUserOpt.College = True And glSeasonOpt.FreeTeams > 0) Then
-            sNumT = glSeasonOpt.FreeTeams
-        Else
-            ' Teams are used from index 1, so slot 0 is not counted.
-            sNumT = glTeamDB.Count - 1
-        End If
-
         ShowBestTHeader(sOff)
 
         t = 1
@@ -42,14 +33,17 @@ Module HTML_Best
 
             ' Refills glSortNo for this stat; every read of glSortNo below depends on it.
             SortTeamsDB(sTeamID, sOff)                                  'sort glSortNo
+            ' The bottom of the sort is its last entry, which is below the team count when fewer
+            ' teams were sorted; the walk up from the bottom starts there.
+            sNumT = UBound(glSortNo)
 
             sTeamF = ""
             sTeamS = ""
             If sOff = True Then
-                ' glSortNo(1) is the top of the sort and glSortNo(sNumT) is the bottom. These two
+                ' glSortNo(1) is the top of the sort and glSortNo(UBound(glSortNo)) is the bottom. These two
                 ' values fill the first and second value columns.
                 sFirst = glTStatsO(sTeamID, glSortNo(1))
-                sSecond = glTStatsO(sTeamID, glSortNo(sNumT))
+                sSecond = glTStatsO(sTeamID, glSortNo(UBound(glSortNo)))
 
                 q = UBound(glSortNo)
                 If q > 3 Then q = 3
@@ -87,7 +81,7 @@ Module HTML_Best
 
             Else
                 sFirst = glTStatsD(sTeamID, glSortNo(1))
-                sSecond = glTStatsD(sTeamID, glSortNo(sNumT))
+                sSecond = glTStatsD(sTeamID, glSortNo(UBound(glSortNo)))
 
                 q = UBound(glSortNo)
                 If q > 3 Then q = 3
@@ -113,7 +107,7 @@ Module HTML_Best
                         End If
                     End If
                 Next f
-                If UBound(glSortNo) > 3 Then
+                If UBound(glSortNo) >= sNumT - 3 And sNumT - 3 > 0 Then
                     If glTStatsD(sTeamID, glSortNo(sNumT - 3)) = sSecond Then sTeamS = "4 or more teams"
                 End If
             End If
@@ -321,6 +315,7 @@ Module HTML_Best
                 HTMLPrint("<td align=right><B>" & sVal & "</B></td>")
                 HTMLTextL(sName)
                 HTMLTRE()
+                sColor = sColor + 1
 
 
             End If
@@ -515,7 +510,7 @@ Module HTML_Best
                     glGlobal.RTSGame = 0
                     If .Game > 0 And fLoad_GA(.Game, True, 0) = True Then
                         w1 = fGetGame(.Game, True, False)
-                        w2 = fGetGame(.Game, True, False)
+                        w2 = fGetGame(.Game, True, True)
 
                         Select Case iRep
                             Case 1, 2, 3
@@ -705,8 +700,8 @@ Module HTML_Best
                                         If glGA(glGlobal.RTSGame).GAStats(sF).Data(36) = 0 Then
                                             sGame = ""
                                         Else
-                                            ' This column and the -10 column are scaled by 100,
-                                            ' and the other ratios are not. So 3 of 4 shows 75.0
+                                            ' This column is scaled by 100, and the other
+                                            ' ratios are not. So 3 of 4 shows 75.0
                                             ' here but 0.8 in the -5 column.
                                             sGame = Format(glGA(glGlobal.RTSGame).GAStats(sF).Data(37) / glGA(glGlobal.RTSGame).GAStats(sF).Data(36) * 100, "##0.0")    'rush pct
                                         End If
@@ -714,7 +709,7 @@ Module HTML_Best
                                         If glGA(glGlobal.RTSGame).GAStats(sF).Data(48) = 0 Then
                                             sGame = ""
                                         Else
-                                            sGame = Format(glGA(glGlobal.RTSGame).GAStats(sF).Data(49) / glGA(glGlobal.RTSGame).GAStats(sF).Data(48) * 100, "##0.0")    'avg rush yds
+                                            sGame = Format(glGA(glGlobal.RTSGame).GAStats(sF).Data(49) / glGA(glGlobal.RTSGame).GAStats(sF).Data(48), "##0.0")    'avg rush yds
                                         End If
                                     Case -11
                                         If glGA(glGlobal.RTSGame).GAStats(sF).Data(68) = 0 Then
