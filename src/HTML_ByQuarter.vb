@@ -2,22 +2,23 @@ Module HTML_ByQuarter
 
     Public Sub HTMLByQuarter()
 
-        ' SetHTSTats runs outside the Try, so its errors reach the caller, while errors in writing
-        ' the page are dropped and skip CloseHTMlGameFile.
+        ' SetHTSTats runs outside the Try, so its errors reach the caller, and errors in writing
+        ' the page also reach the caller after CloseHTMlGameFile runs.
         Call SetHTSTats()
 
-        Try
+        Call OpenHTMLGameFile("_half")
 
-            Call OpenHTMLGameFile("_half")
+        Try
 
             Call HTMLMatchScoringSummaryDB(True)
             Call HTMLMatchDriveChartsDB()
             Call HTMLMatchTeamStatsDB()
             Call HTMLIndOffense()
 
-            Call CloseHTMlGameFile()
-
         Catch
+            Throw
+        Finally
+            Call CloseHTMlGameFile()
         End Try
 
 
