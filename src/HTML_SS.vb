@@ -180,6 +180,7 @@ Module HTML_SS
         If sW = 1 Then
             If glSeasonOpt.Playoff Then
                 HTMLSSPOFix(glGlobal.Team)
+                HTMLPrint("</table>")
             Else
                 HTMLSSSchedule(False) 'Schedule & Results
             End If
@@ -1284,7 +1285,7 @@ Module HTML_SS
 
                     'Start Rank
                     HTMLPrint("<td align=center>" & "#" & Format(s, "") & "</td>")
-                    If glSeasonOpt.Year1 = True Then
+                    If glSeasonOpt.Year1 = True Or glTeamDB(.id).Draft = True Then
                         sFilename = LCase(Trim(glTeamDB(.id).Name)) & "_" & LCase(Trim(glTeamDB(.id).Nickname))
                     Else
                         sFilename = fGetYear(glTeamDB(.id).Year, -1) & "_" & LCase(Trim(glTeamDB(.id).Name)) & "_" & LCase(Trim(glTeamDB(.id).Nickname))
@@ -1398,7 +1399,7 @@ Module HTML_SS
         If glScheduleDB(sFixtureNo).t(0) > 0 Then
             With glTeamDB(glScheduleDB(sFixtureNo).t(0))
 
-                If glSeasonOpt.Year1 = True Then
+                If glSeasonOpt.Year1 = True Or .Draft = True Then
                     sT = LCase(Trim(.Name)) & "_" & LCase(Trim(.Nickname))
                 Else
                     sT = fGetYear(.Year, -1) & "_" & LCase(Trim(.Name)) & "_" & LCase(Trim(.Nickname))
@@ -1436,10 +1437,11 @@ Module HTML_SS
         Else
             HTMLPrint("<td>at</td>")
         End If
+        sT = ""
         If glScheduleDB(sFixtureNo).t(1) > 0 Then
             With glTeamDB(glScheduleDB(sFixtureNo).t(1))
 
-                If glSeasonOpt.Year1 = True Then
+                If glSeasonOpt.Year1 = True Or .Draft = True Then
                     sT = LCase(Trim(.Name)) & "_" & LCase(Trim(.Nickname))
                 Else
                     sT = fGetYear(.Year, -1) & "_" & LCase(Trim(.Name)) & "_" & LCase(Trim(.Nickname))
