@@ -187,6 +187,7 @@ Module HTML_Schedule
                 sAny = glScheduleDB(i).Night
             End If
         Next
+        Call HTMLTABLEE()
 
 
     End Sub
@@ -436,11 +437,12 @@ Module HTML_Schedule
                                     If ts(c) <> "" Then
                                         If Left(ts(c), 1) = "*" Then
                                             ts(c) = Replace(ts(c), "*", "")
+                                            Call HTMLPrint("<td align=left><B>" & ts(c) & "</B></td>")
 
                                         Else
 
+                                            Call HTMLTextL(ts(c))
                                         End If
-                                        Call HTMLTextL(ts(c))
                                     Else
                                         Call HTMLBlankR(1)
                                     End If
