@@ -542,9 +542,8 @@ Module Help_Show
             ' The range spans the whole document, so Load replaces all existing content instead of
             ' appending to it.
             Dim textRange As TextRange = New TextRange(glSeasonW.rtbhelpmain.Document.ContentStart, glSeasonW.rtbhelpmain.Document.ContentEnd)
-            ' OpenOrCreate cannot create an empty file here, because the Exists check above has
-            ' already passed.
-            Dim fileStream As FileStream = New FileStream(glPath & "Help\" & sDoc & ".rtf", System.IO.FileMode.OpenOrCreate)
+            ' Open expects the file to exist, which the Exists check above has already confirmed.
+            Dim fileStream As FileStream = New FileStream(glPath & "Help\" & sDoc & ".rtf", System.IO.FileMode.Open, System.IO.FileAccess.Read)
             textRange.Load(fileStream, DataFormats.Rtf)
             fileStream.Close()
 
