@@ -198,13 +198,6 @@ Module Internet_Data
                     glInternet.WaitingFor = 0
                 End If
             End If
-            If k(0) = "KOR" Then
-                'Notification following kick
-                glGame(glGlobal.RTSGame).Play.KORec(1) = Val(Left(k(1), 2))
-                glGame(glGlobal.RTSGame).Play.KORec(2) = Val(Mid(k(1), 3, 2))
-                glGame(glGlobal.RTSGame).Play.KOReceiver = Val(Right(k(1), 2))
-                ShowTeam(glGame(glGlobal.RTSGame).Poss, False, False) 'Show the kickoff team
-            End If
 
             If k(0) = "OFFP" Then
                 glInternet.Offense = k(1)
