@@ -248,6 +248,7 @@ Module Internet_Disconnect
     ''' </summary>
     Public Sub ConnLost(Optional bDeliberate As Boolean = False)
         Mouse.OverrideCursor = Nothing
+        Dim bWasClient As Boolean = glInternet.AmIClient
         If glInternet.AmIServer = True Then
             RooMessage("INTERNET DISCONNECTION", "Unable to contact Coach " & glInternet.ClientsName, "", 2, True)
             glInternet = New c_Internet
@@ -278,7 +279,7 @@ Module Internet_Disconnect
             SetUpMainScreen()
         End If
         ClearInternetGameStuff()
-        If glInternet.AmIClient = True Then _TheClient.Dispose()
+        If bWasClient = True Then _TheClient.Dispose()
         _ServerOrClient.Dispose()
         DisposeAll(_ServerOrClient)
 
