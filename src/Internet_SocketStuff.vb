@@ -262,7 +262,7 @@ Public Class Client
         Dim lDone As Long = 0
         Do While lDone < Count
             Dim lBefore As Long = Target.Position
-            ' Never a whole buffer, so each CopyTo makes one Read and keeps what arrived.
+            ' At most one buffer per CopyTo, which reads until that much arrived or the link closed.
             mReader.CopyTo(Target, CInt(Math.Min(Count - lDone, BufSize - 1)))
             If Target.Position = lBefore Then Throw New IO.EndOfStreamException
             lDone += Target.Position - lBefore
@@ -353,9 +353,12 @@ Public Class StreamHelper
     ''' <summary> Reads all bytes of a stream, up to given number of bytes, and converts them to string using inner encoding. </summary>
     Public Function ReadToString(ByVal ByteCount As Integer) As String
         Me.TargetReadSum = ByteCount
+        Dim Dec As Text.Decoder = Me.Encoding.GetDecoder()
         With New Text.StringBuilder
             While Me.Read()
-                .Append(Me.Encoding.GetString(Me.Buffer, 0, Me.Portion))
+                Dim Chars(Dec.GetCharCount(Me.Buffer, 0, Me.Portion) - 1) As Char
+                Dec.GetChars(Me.Buffer, 0, Me.Portion, Chars, 0)
+                .Append(Chars)
             End While
             Return .ToString
         End With
@@ -363,16 +366,16 @@ Public Class StreamHelper
 
     ''' <summary> Reads inner buffer data from stream. Don't call this manually! </summary>
     Private Function Read() As Boolean
-        ' The first call starts a sequence. Later calls end it once the previous read returned
-        ' less than a full buffer, and reset state for the next use.
+        ' The first call starts a sequence. Later calls end it once the target is reached or the
+        ' stream has ended, and reset state for the next use.
         If Me.ReadSum < 0 Then
             Me.ReadSum = 0
         Else
-            If Me.Portion < Me.Buffer.Length Then Me.TargetReadSum = -1 : Me.ReadSum = -1 : Return 0
             If Me.TargetReadSum < 0 Then Throw New Exception(Me.GetType.Name & ": TargetReadSum not initialized")
+            If Me.Portion = 0 OrElse Me.ReadSum >= Me.TargetReadSum Then Me.TargetReadSum = -1 : Me.ReadSum = -1 : Return 0
         End If
         ' Asks only for what remains of the target. For example, a target of 10000 with an
-        ' 8192-byte buffer reads 8192, then 1808; that short read ends the loop.
+        ' 8192-byte buffer reads 8192, then 1808; reaching the target ends the loop.
         Me.Portion = Me.Stream.Read(Me.Buffer, 0, Math.Min(Me.TargetReadSum - Me.ReadSum, Me.Buffer.Length))
         Me.ReadSum += Me.Portion
         Return 1
@@ -398,7 +401,12 @@ Public Class StreamHelper
 
     ''' <summary> Reads 4 bytes from stream, converts them to Integer and returns it. </summary>
     Public Function ReadInteger() As Integer
-        Me.Stream.Read(Me.Buffer, 0, 4)
+        Dim Got As Integer = 0
+        While Got < 4
+            Dim n As Integer = Me.Stream.Read(Me.Buffer, Got, 4 - Got)
+            If n = 0 Then Throw New IO.EndOfStreamException()
+            Got += n
+        End While
         Dim Values(0) As Integer
         ' BlockCopy uses the machine's byte order. The Integer overload of Write uses the same
         ' order, so both ends must share it.
