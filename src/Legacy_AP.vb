@@ -54,12 +54,13 @@ Module Display_AllStar
         msg.ShowDialog()
     End Sub
     ''' <summary>
-    ''' Both the adjust and the Cancel button land here, so every click rebuilds the team ratings
-    ''' from the Def* values and clears the AllS_ fields. Only tag 1 changes the mode.
+    ''' Both the adjust and the Cancel button land here. Cancel only closes the dialog; tag 1 rebuilds
+    ''' the team ratings from the Def* values, clears the AllS_ fields and changes the mode.
     ''' </summary>
     Public Sub AllStar_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
         e.Handled = True
         msg.Close()
+        If Val(CType(sender, FrameworkElement).Tag) <> 1 Then BrightScreen() : Exit Sub
         For iT As Integer = 1 To glTeamDB.Count - 1
             ' For example, DefRun 45 gives (60-45)/5 = 3.0, DefPC 48 gives (60-48)/3 = 4.0 and
             ' DefLPC 21 gives (30-21)/3 = 3.0.
