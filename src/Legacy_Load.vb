@@ -1382,7 +1382,7 @@ Friend Module Legacy_Load
             glPlayersDB(p).Age = DB.ReadInt16
             glPlayersDB(p).GIn = DB.ReadInt16
             glPlayersDB(p).GOut = DB.ReadInt16
-            glPlayersDB(p).KR.AIRating = CBool(DB.ReadInt16())
+            glPlayersDB(p).PR.AIRating = CBool(DB.ReadInt16())
             For i = 0 To 20
                 glPlayersDB(p).Injured(i) = DB.ReadInt16
             Next i
