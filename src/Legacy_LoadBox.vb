@@ -16,7 +16,7 @@ Module Legacy_LoadBox
             ' The label is updated on the first file and every tenth. Refresh repaints at once,
             ' because this loop does not let the form process paint messages until it ends.
             If x Mod 10 = 0 Or x = 1 Then
-                glGlobal.V9Msg.Text = "Converting Box " & Format(x, "") & " of " & Format(UBound(Files, 1) - 1, "")
+                glGlobal.V9Msg.Text = "Converting Box " & Format(x, "") & " of " & Format(UBound(Files, 1) + 1, "")
                 glGlobal.V9Msg.Refresh()
             End If
             ' Only the file name is passed. ConvertBoxScore rebuilds the folder from the same
