@@ -191,8 +191,11 @@ Module Library_AllProjects
             Finally
                 If Not bError Then
                     bOK = True
-                    mySerialize.Serialize(output, sObj)
-                    output.Close()
+                    Try
+                        mySerialize.Serialize(output, sObj)
+                    Finally
+                        output.Close()
+                    End Try
                 End If
             End Try
             DoEvents()
@@ -230,8 +233,11 @@ Module Library_AllProjects
                         Dim settings As New System.Xml.XmlReaderSettings
                         settings.DtdProcessing = System.Xml.DtdProcessing.Prohibit
                         settings.XmlResolver = Nothing
-                        sObj = myDeserialize.Deserialize(System.Xml.XmlReader.Create(stream, settings))
-                        stream.Close()
+                        Try
+                            sObj = myDeserialize.Deserialize(System.Xml.XmlReader.Create(stream, settings))
+                        Finally
+                            stream.Close()
+                        End Try
                     End If
                 End Try
                 DoEvents()

@@ -72,6 +72,20 @@ Public Class SeasonFilesTests
     End Sub
 
     ''' <summary>
+    ''' A corrupt xml file fails to load without keeping the file open, so the season can write
+    ''' it again.
+    ''' </summary>
+    <Fact> Public Sub ACorruptXmlFileIsReleasedWhenItFailsToLoad()
+        Dim sDir As String = NewDir()
+        Dim sFile As String = IO.Path.Combine(sDir, "rules.xml")
+        IO.File.WriteAllText(sFile, "<c_SeasonRulesDB><FGYL>")
+        Dim rules As Object = New c_SeasonRulesDB
+        Assert.ThrowsAny(Of Exception)(Sub() LSxml(rules, sFile, True))
+        IO.File.Open(sFile, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
+        IO.Directory.Delete(sDir, True)
+    End Sub
+
+    ''' <summary>
     ''' A file that is not there loads nothing: what is in memory stays (a season without
     ''' rules.xml keeps its defaults).
     ''' </summary>
