@@ -6,8 +6,11 @@ Module Library_Graphics
 
         Dim uriSource As New Uri(sPic)
 
-        Dim image As New System.Windows.Media.Imaging.BitmapImage(uriSource)
+        Dim image As New System.Windows.Media.Imaging.BitmapImage()
+        image.BeginInit()
+        image.UriSource = uriSource
         image.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+        image.EndInit()
 
         Dim bg As New System.Windows.Media.ImageBrush(image)
         O.Background = bg
@@ -263,12 +266,12 @@ Module Library_Graphics
                 If Math.Abs(glScheduleDB(sG).Stadium) <= glStadiumsCDB.Count - 1 Then
                     ' The path is Team joined directly to Years, with no separator or extension
                     ' added. It is dropped if the file does not exist.
-                    fGetStadiumFile = glGraphicsPath & "pictures\fields\" & glStadiumsCDB(glScheduleDB(sG).Stadium).Team & glStadiumsCDB(glScheduleDB(sG).Stadium).Years
+                    fGetStadiumFile = glGraphicsPath & "pictures\fields\" & glStadiumsCDB(Math.Abs(glScheduleDB(sG).Stadium)).Team & glStadiumsCDB(Math.Abs(glScheduleDB(sG).Stadium)).Years
                     If IO.File.Exists(fGetStadiumFile) = False Then fGetStadiumFile = ""
                 End If
             Else
                 If Math.Abs(glScheduleDB(sG).Stadium) <= glStadiumsPDB.Count - 1 Then
-                    fGetStadiumFile = glGraphicsPath & "pictures\fields\" & glStadiumsPDB(glScheduleDB(sG).Stadium).Team & glStadiumsPDB(glScheduleDB(sG).Stadium).Years
+                    fGetStadiumFile = glGraphicsPath & "pictures\fields\" & glStadiumsPDB(Math.Abs(glScheduleDB(sG).Stadium)).Team & glStadiumsPDB(Math.Abs(glScheduleDB(sG).Stadium)).Years
                     If IO.File.Exists(fGetStadiumFile) = False Then fGetStadiumFile = ""
                 End If
             End If
@@ -353,8 +356,11 @@ Module Library_Graphics
         ' With no logo found, the image keeps its current Source.
         If sPic <> "" Then
             Dim uriSource As New Uri(sPic)
-            Dim logo As New System.Windows.Media.Imaging.BitmapImage(uriSource)
+            Dim logo As New System.Windows.Media.Imaging.BitmapImage()
+            logo.BeginInit()
+            logo.UriSource = uriSource
             logo.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+            logo.EndInit()
 
             image.Source = logo
         End If
