@@ -404,7 +404,7 @@ Module Library_SAT
         If glSeasonOpt.Playoff = True And glSeasonOpt.Tourney = False Then
             For Z = 1 To glScheduleDB.Count - 1
                 If glScheduleDB(glScheduleNos(Z)).t(0) > 0 Or glScheduleDB(glScheduleNos(Z)).t(1) > 0 Then
-                    sWeek = glScheduleDB(Z).Week
+                    sWeek = glScheduleDB(glScheduleNos(Z)).Week
                     Exit For
                 End If
             Next Z
