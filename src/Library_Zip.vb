@@ -58,10 +58,6 @@ Module Library_Zip
         ' iError is advanced only after each step completes, so the catch below names the step
         ' that actually failed.
         Try
-            'remove existing year 
-            DeleteDirectory(glUserPath + fGetSeasonDir() + "\" + sSeason)
-            iError = 1
-
             'restore backup of file over current files
             'get source
             Dim sSource As String = glUserPath + "backup"
@@ -74,6 +70,14 @@ Module Library_Zip
             End If
 
             sSource &= "\" + sSeason + ".saz"
+            If Not ZipFile.IsZipFile(sSource, True) Then
+                RooMessage("Error restoring season" + vbCr + sSeason, "Unable to unzip backup file", "", 2, False)
+                Return
+            End If
+
+            'remove existing year 
+            DeleteDirectory(glUserPath + fGetSeasonDir() + "\" + sSeason)
+            iError = 1
             UnZipFile(sSource, glUserPath + fGetSeasonDir() + "\" + sSeason)
 
             glGlobal.Year = sSeason
@@ -83,6 +87,7 @@ Module Library_Zip
             glGlobal.Year = ""
 
         Catch ex As Exception
+            glGlobal.Year = ""
             Dim sError As String = ""
             Select Case iError
                 Case 0
@@ -115,21 +120,22 @@ Module Library_Zip
             ' If the folder could not be created, this returns without extracting or reporting
             ' anything.
             If Not IO.Directory.Exists(sDir) Then Return
+            AddHandler zip.ExtractProgress, AddressOf zip_RestoreProgress
             Do
 
                 bOK = True
                 Try
 
-                    AddHandler zip.ExtractProgress, AddressOf zip_RestoreProgress
                     zip.ExtractAll(sDir, Ionic.Zip.ExtractExistingFileAction.InvokeExtractProgressEvent)
                 Catch ex As Exception
-                    bOK = False 'but the calling routine doesn't know
+                    bOK = False 'the calling routine is told after the last attempt
                     bCnt += 1
                 End Try
             Loop Until bCnt = 50 Or bOK
 
             If bOK = False Then
                 MsgBox("Cannot Unzip File" + vbCr + sFile)
+                Throw New IO.IOException("Cannot Unzip File " + sFile)
             End If
 
         End Using
