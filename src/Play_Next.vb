@@ -111,12 +111,14 @@ Module Play_Next
 
     ''' <summary>
     ''' Replaces the current game and GA with fresh objects and reloads both teams, discarding what
-    ''' fPlayNext loaded.
+    ''' fPlayNext loaded except its in-game injury count.
     ''' </summary>
     Public Sub SetUpInternetGame()
         'INTERNET WORKS
+        Dim iInj As Integer = glGame(glGlobal.RTSGame).NoInGameInj
         glGame(glGlobal.RTSGame) = New c_Game  'Fresh box score
         With glGame(glGlobal.RTSGame)
+            .NoInGameInj = iInj
             .Teams(0) = New c_GameTeams
             .Teams(1) = New c_GameTeams
             .Preview(0) = New c_Preview
@@ -168,12 +170,15 @@ Module Play_Next
         Dim first_el() As Integer
         Dim SWAPPED As Boolean
         Dim Swap As Integer
+        ' The in-game injury count fPlayNext drew is kept in every fresh game below.
+        Dim iInj As Integer = glGame(glGlobal.RTSGame).NoInGameInj
         glGlobal.Preview = True
         ' Runs x + 1 times. Runs 1 to x are previews. The last pass turns Preview off before
         ' loading teams and only sets up the real game, so its box score is the one left in place.
         For i As Integer = 1 To x + 1
             glGame(glGlobal.RTSGame) = New c_Game  'Fresh box score
             With glGame(glGlobal.RTSGame)
+                .NoInGameInj = iInj
                 .Teams(0) = New c_GameTeams
                 .Teams(1) = New c_GameTeams
                 .Preview(0) = New c_Preview
