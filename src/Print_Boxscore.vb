@@ -260,7 +260,7 @@ Module Print_Boxscore
             ElseIf bTemp.Timeout = -3 Then
                 mTeamName = mTeamName & " INJURY TIMEOUT"
             ElseIf bTemp.Timeout < 0 Then
-                mTeamName = mTeamName & " INJURY TIMEOUT " & fGetYearName(glGA(glGlobal.RTSGame).TeamID(bTemp.Timeout - 1))
+                mTeamName = mTeamName & " INJURY TIMEOUT " & fGetYearName(glGA(glGlobal.RTSGame).TeamID(-bTemp.Timeout - 1))
             End If
             PrintText(e, mTeamName, mLMargin + mPBPCol(5), mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
         End If
@@ -1117,6 +1117,14 @@ Module Print_Boxscore
         Dim mWT As String = ""
         Dim mSurface As Integer
         Dim mDome As Boolean
+
+        If glUserOpt.College Then
+            mSurface = glStadiumsCDB(glScheduleDB(glGA(glGlobal.RTSGame).id).Stadium).Surface
+            mDome = glStadiumsCDB(glScheduleDB(glGA(glGlobal.RTSGame).id).Stadium).Dome
+        Else
+            mSurface = glStadiumsPDB(glScheduleDB(glGA(glGlobal.RTSGame).id).Stadium).Surface
+            mDome = glStadiumsPDB(glScheduleDB(glGA(glGlobal.RTSGame).id).Stadium).Dome
+        End If
 
         If glSeasonOpt.Weather Then
             Dim mtWT As c_Weather = glScheduleDB(glGA(glGlobal.RTSGame).id).Weather
