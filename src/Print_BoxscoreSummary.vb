@@ -285,6 +285,8 @@ Module Print_BoxscoreSummary
 
                 'Score Line Info
                 ft = 0
+                peri(0) = fGetYearNameS(.TeamID(0)) & " "
+                peri(1) = fGetYearNameS(.TeamID(1)) & " "
                 ' Entry 0 of GAScoreline is skipped. If it is the only entry, no scoring plays or
                 ' headings print.
                 For scr = 1 To (.GAScoreline.Count - 1)
