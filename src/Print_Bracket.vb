@@ -3,8 +3,8 @@ Imports System.Drawing.Printing
 Module Print_Bracket
 
 ''' <summary>
-''' Prints the season's games by round on a single page. BeginPrint picks the printer and PrintPage
-''' sets up the page geometry for the module routines.
+''' Prints the season's games by round, continuing on further pages when they do not fit.
+''' BeginPrint picks the printer and PrintPage sets up the page geometry for the module routines.
 ''' </summary>
 Public Class c_PrintBracket
     Inherits PrintDocument
@@ -13,6 +13,7 @@ Public Class c_PrintBracket
         ' Runs before any page is drawn, so the printer picked in the print dialog applies to this
         ' job.
         PrinterSettings.PrinterName = glUserOpt.DefaultPrinter
+        mNextGame = 1
     End Sub
 
     Private Sub PrintBracket_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles Me.PrintPage
@@ -68,8 +69,8 @@ Public Class c_PrintBracket
 
         fPrintBracket(e)
 
-        ' Everything is drawn on this one page, and no further page is requested.
-        e.HasMorePages = False
+        ' A further page is requested when fPrintBracket ran out of rows.
+        e.HasMorePages = mMorePages
     End Sub
 
 End Class
@@ -87,6 +88,8 @@ Private mThisRow As Integer, mLMargin As Integer, mTMargin As Integer
 Private mWeek As Integer = 1
 Private mStartConf As Integer = 0
 Private mStartDiv As Integer = 0
+Private mNextGame As Integer = 1
+Private mMorePages As Boolean = False
 
 ''' <summary>
 ''' Prints the title, then each scheduled game under its round heading, in two columns across the
@@ -103,8 +106,9 @@ Sub fPrintBracket(ByRef e As PrintPageEventArgs)
     mThisRow = mThisRow + 2
     Col = 0
     lastweek = 0
-    ' Items run from index 1 to Count - 1, so index 0 is never printed.
-    For i = 1 To glScheduleDB.Count - 1
+    mMorePages = False
+    ' Items run from mNextGame (1 on the first page) to Count - 1, so index 0 is never printed.
+    For i = mNextGame To glScheduleDB.Count - 1
         s1 = "" : s2 = "" : vs_at = "at" : Score = "" : Winner = 0
         t = glScheduleDB.Item(i)
         ' A game with neither team set is skipped. A missing side prints as blank.
@@ -120,15 +124,28 @@ Sub fPrintBracket(ByRef e As PrintPageEventArgs)
                 Score = t.SBQ(0, 0) & " - " & t.SBQ(0, 1)
                 If t.OT = True Then Score = Score & " (OT)"
             End If
+            ' Moves to the right column, or to a new page, when the next rows would pass row 76.
+            Dim Need As Integer = 1
+            If t.Week <> lastweek Then Need = 3
+            If mThisRow + Need > 76 Then
+                If Col = 0 Then
+                    Col = 1
+                    mThisRow = 2
+                Else
+                    mNextGame = i
+                    mMorePages = True
+                    Exit Sub
+                End If
+            End If
             ' A heading prints only when the week changes, so the schedule must be ordered by week
             ' or a round heading repeats.
             If t.Week = lastweek Then
                 'ok
             Else
                 lastweek = t.Week
-                ' The switch to the right column happens only once, at the start of week 2, and
-                ' only if the left column is past row 50. The right column restarts at row 2,
-                ' under the title.
+                ' Besides the switch when the left column is full, the right column is taken at
+                ' the start of week 2 if the left column is past row 50. The right column
+                ' restarts at row 2, under the title.
                 If Col = 0 And t.Week = 2 Then
                     If mThisRow > 50 Then
                         Col = 1
@@ -154,6 +171,7 @@ Sub fPrintBracket(ByRef e As PrintPageEventArgs)
             mThisRow = mThisRow + 1
         End If
     Next
+    mNextGame = 1
 End Sub
 
 ''' <summary>
