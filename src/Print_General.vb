@@ -60,6 +60,7 @@ Sub PrintText(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text 
     e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
     e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
     e.Graphics.DrawString(Text, font, Brushes.Black, X1, Y1)
+    font.Dispose()
 End Sub
 
 Sub PrintTextC(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text As String, ByVal X1 As Single, ByVal Y1 As Single, ByVal bBold As Boolean, ByVal bItalic As Boolean, ByVal bUnderline As Boolean, ByVal FS As Integer, ByVal RowH As Single)
@@ -78,6 +79,7 @@ Sub PrintTextC(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text
     e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
     e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
     e.Graphics.DrawString(Text, font, Brushes.Black, X1, Y1)
+    font.Dispose()
 End Sub
 
 Sub PrintTextR(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text As String, ByVal X1 As Single, ByVal Y1 As Single, ByVal bBold As Boolean, ByVal bItalic As Boolean, ByVal bUnderline As Boolean, ByVal FS As Integer, ByVal RowH As Single)
@@ -96,6 +98,7 @@ Sub PrintTextR(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text
     e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
     e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
     e.Graphics.DrawString(Text, font, Brushes.Black, X1, Y1)
+    font.Dispose()
 End Sub
 
 End Module
