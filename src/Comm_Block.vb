@@ -64,9 +64,9 @@ Module Comm_Block
                             End If
 
                             ' A marker is called only if the return starts short of it and ends
-                            ' beyond it, or, for the goal line, reaches it. Example: RetYL 25 and
-                            ' ReturnYds 30 end at 55, giving the 30, 40 and midfield calls. The
-                            ' loop then exits at the 60.
+                            ' beyond it. Example: RetYL 25 and ReturnYds 30 end at 55, giving the
+                            ' 30, 40 and midfield calls. The loop then exits at the 60.
+                            ' The goal line is also called when the return reaches it.
                             If .Play.RetYL < Over + 10 Then
                                 If (.Play.RetYL + .Play.ReturnYds) > Over + 10 Or (Over = 90 And (.Play.RetYL + .Play.ReturnYds) >= 100) Then
                                     ' SafToDef is raised only for these calls and cleared right

@@ -227,10 +227,10 @@ Module Comm_KOReturn
                     Call ShowComm("Kick\KOReturn", "Long", sMisc)
                     ' Markers are I + 10, so 20 to 100, and I = 40 is midfield. A marker is called
                     ' when it lies strictly between the spot less LateralYds and the spot plus
-                    ' LateralYds, with no rounding; the goal line is also called when the far end
-                    ' reaches it. RetYL 20, ReturnYds 35 and LateralYds 10 give 45 to 65, so
-                    ' midfield and Into 40 are called. The first marker past the near end that the
-                    ' far end does not pass stops the walk.
+                    ' LateralYds, with no rounding. RetYL 20, ReturnYds 35 and LateralYds 10 give
+                    ' 45 to 65, so midfield and Into 40 are called. The first marker past the near
+                    ' end that the far end does not pass stops the walk.
+                    ' The goal line is also called when the far end reaches it.
                     For I = 10 To 90 Step 10
                         If fRand(3) = 1 Then Call ThrowFlagOnField()
                         If .Play.RetYL + .Play.ReturnYds - .Play.LateralYds < I + 10 Then

@@ -31,8 +31,9 @@ Module Comm_Return
                         End If
                         ' Here YardLine is the end spot and YardLine - LateralYds the start. Step
                         ' newYL calls line newYL + 10 when the start is behind it and the end
-                        ' strictly past it, or for the goal line reaches it. Example: end 65 after
-                        ' 30 yards, start 35, gives Over 40, midfield and Into 40, then stops at 70.
+                        ' strictly past it. Example: end 65 after 30 yards, start 35, gives Over
+                        ' 40, midfield and Into 40, then stops at 70.
+                        ' The goal line is also called when the end reaches it.
                         If (.YardLine - glGA(glGlobal.RTSGame).GAPBP(.PBPNo).LateralYds) < (newYL + 10) Then
                             If .YardLine > newYL + 10 Or (newYL = 90 And .YardLine >= 100) Then
                                 .Play.SafToDef = True

@@ -655,7 +655,7 @@ Module Database_PV
         'Purpose:   Calculate and set PV values for all OL and C players in the db
         '           based on games played
 
-        Dim J, IR, Games, BaseGames As Integer
+        Dim J, IR, Games As Integer
         Dim RBlock, Rec As Integer
         Dim fudge1, Inter, [Catch] As Single
 
@@ -668,7 +668,7 @@ Module Database_PV
         Else
             Games = glSeasonOpt.PVGames
         End If
-        BaseGames = Games
+        Dim BaseGames As Integer = Games
 
         For J = 1 To glDefDB.Count - 1
             With glDefDB(J)

@@ -357,14 +357,8 @@ Module Display_Bracket
             If ssg.t(it) > 0 Then
                 Dim sLogo As String = Library_Graphics.fGetTeamLogo(ssg.t(it), False)
                 If sLogo <> "" Then
-                    Dim lg As New BitmapImage()
-                    lg.BeginInit()
-                    lg.UriSource = New Uri(sLogo)
-                    lg.CacheOption = BitmapCacheOption.OnLoad
-                    lg.EndInit()
-
                     Dim il As New Image()
-                    il.Source = lg
+                    AddLogo(ssg.t(it), il)
                     il.HorizontalAlignment = Windows.HorizontalAlignment.Center
                     il.VerticalAlignment = Windows.VerticalAlignment.Center
                     il.MaxHeight = rowH * 2
@@ -479,14 +473,8 @@ Module Display_Bracket
                     If iR < 3 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage()
-                            lg.BeginInit()
-                            lg.UriSource = New Uri(sLogo)
-                            lg.CacheOption = BitmapCacheOption.OnLoad
-                            lg.EndInit()
-
                             Dim il As New Image()
-                            il.Source = lg
+                            AddLogo(glScheduleDB(iG).t(it), il)
                             il.Margin = New Thickness(GetThickness(14), 0, GetThickness(14), 0)
                             il.VerticalAlignment = Windows.VerticalAlignment.Center
                             sp.Children.Add(il)
@@ -495,14 +483,8 @@ Module Display_Bracket
                     ElseIf iR = 3 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage()
-                            lg.BeginInit()
-                            lg.UriSource = New Uri(sLogo)
-                            lg.CacheOption = BitmapCacheOption.OnLoad
-                            lg.EndInit()
-
                             Dim il As New Image()
-                            il.Source = lg
+                            AddLogo(glScheduleDB(iG).t(it), il)
                             il.HorizontalAlignment = Windows.HorizontalAlignment.Center
                             il.VerticalAlignment = Windows.VerticalAlignment.Center
                             il.MaxHeight = rowH * 2
@@ -514,14 +496,8 @@ Module Display_Bracket
                     ElseIf iR = 4 Then
                         Dim sLogo As String = Library_Graphics.fGetTeamLogo(glScheduleDB(iG).t(it), False)
                         If sLogo <> "" Then
-                            Dim lg As New BitmapImage()
-                            lg.BeginInit()
-                            lg.UriSource = New Uri(sLogo)
-                            lg.CacheOption = BitmapCacheOption.OnLoad
-                            lg.EndInit()
-
                             Dim il As New Image()
-                            il.Source = lg
+                            AddLogo(glScheduleDB(iG).t(it), il)
                             il.HorizontalAlignment = Windows.HorizontalAlignment.Center
                             il.VerticalAlignment = Windows.VerticalAlignment.Center
                             il.MaxHeight = rowH * 3

@@ -9,10 +9,10 @@ Module Display_EditPlayoff
     Private mButtonSel As Object = 0
     Private mTeamButton(16) As Border
     ''' <summary>
-    ''' Editing is refused while any game is in progress, when no unplayed game is left, or when the
-    ''' next unplayed week is week 1. Otherwise it is allowed only if no game of that week is archived
-    ''' yet, so a partly played round cannot change. iArc is indexed by week, so weeks must stay
-    ''' within 0 to 10.
+    ''' Editing is refused while any game is in progress or when the next unplayed week is week 1.
+    ''' Otherwise it is allowed only if no game of that week is archived yet, so a partly played
+    ''' round cannot change. iArc is indexed by week, so weeks must stay within 0 to 10.
+    ''' It is also refused when no unplayed game is left.
     ''' </summary>
     Public Function fCanEditPO() As Boolean
 

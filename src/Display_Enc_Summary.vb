@@ -443,12 +443,8 @@ Module Display_Enc_Summary
         bdr.Padding = New Thickness(GetThickness(5))
 
         Dim sX() As String
-        Dim sLeaders As String = FindEncPlayerSummaryStats(iW, bYear)
-        If sLeaders = "" Then
-            sX = New String() {}
-        Else
-            sX = Split(sLeaders, ":")
-        End If
+        sX = Split(FindEncPlayerSummaryStats(iW, bYear), ":")
+        If sX(0) = "" Then sX = New String() {}
         ' One header row plus four rows per leader: name, value, team, year. For example, 2 tied
         ' leaders need 9 rows. The photo spans the first three of each block.
         SetGrid(grdMain, 1 + (4 * (UBound(sX) + 1)), 2, 0, "12")

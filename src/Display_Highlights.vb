@@ -709,16 +709,8 @@ Module Display_Highlights
         Dim sKey As String = Library_Graphics.fGetTeamLogo(Team, False)
         ' An empty key means no image file is available, and the cell is left empty.
         If sKey <> "" Then 'check if back exist
-            Dim source = New Uri(sKey)
-            Dim bg As New System.Windows.Media.Imaging.BitmapImage()
-            ' OnLoad reads the whole file when the image loads, so the file is not held open
-            ' afterwards.
-            bg.BeginInit()
-            bg.UriSource = source
-            bg.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
-            bg.EndInit()
             Dim i2 As New System.Windows.Controls.Image
-            i2.Source = bg
+            AddLogo(Team, i2)
             i2.Margin = New System.Windows.Thickness(GetThickness(4))
             i2.VerticalAlignment = VerticalAlignment.Center
             ' The image goes in the last column, or column 0 when bLeft is set. The photo and the

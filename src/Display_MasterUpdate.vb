@@ -22,7 +22,7 @@ Module Display_MasterUpdate
         Dim mpath = glUserPath & "Master\"
         If glUserOpt.College = True Then mpath = glUserPath & "Master_C\"
 
-        ' Cleared first so a repeated call does not list masters twice or keep an earlier selection.
+        ' Cleared first so a repeated call does not list masters twice.
         mRestoreM.Clear()
         mUpdate.Clear()
 

@@ -471,7 +471,6 @@ Module Display_Output
                     glReport.Filter = glGlobal.Team
                 End If
                 glReport.Sort = glRepSSP(glReport.ID).Sort
-                ' glRepSSP starts with a blank entry, so the 10 player reports are IDs 1 to 10.
                 For i = 1 To 10
                     glReport.ID = i
                     glReport.Sort = glRepSSP(glReport.ID).Sort

@@ -104,12 +104,6 @@ Partial Module Display_TeamRoster
                         If oP.PR.LGRD = 1 Then tText = tText & "db"
                 End Select
                 iCount = iRowCount
-                If bColor Then
-                    Brush = New Media.SolidColorBrush(glSkin.High)
-                Else
-                    Brush = New Media.SolidColorBrush(glSkin.Fore)
-                    If bInact Then Brush = New Media.SolidColorBrush(glSkin.Disable)
-                End If
                 ' TeamFromGame clears the tag before the Drafting check runs. When both are set,
                 ' the name tag is already 0 and stays 0, so every cell ends up untagged.
                 If glGlobal.TeamFromGame Then sHigh = 0
@@ -122,7 +116,7 @@ Partial Module Display_TeamRoster
                         sHigh = 0
                     End If
                 End If
-                AddGridTB(tGrid, tText, Brush, iRowCount, iColCount, tImage, , , , tDepth, , sHigh)
+                AddGridTB(tGrid, tText, If(bColor, New Media.SolidColorBrush(glSkin.High), Brush), iRowCount, iColCount, tImage, , , , tDepth, , sHigh)
             Next 'cOL
             oP = Nothing
         Next 'icount
@@ -238,12 +232,6 @@ Partial Module Display_TeamRoster
                         If oP.K.KO_Att > 0 Then tText = Format(oP.K.KOR)
                 End Select
                 iCount = iRowCount
-                If bColor Then
-                    Brush = New Media.SolidColorBrush(glSkin.High)
-                Else
-                    Brush = New Media.SolidColorBrush(glSkin.Fore)
-                    If bInact Then Brush = New Media.SolidColorBrush(glSkin.Disable)
-                End If
                 If glGlobal.TeamFromGame Then sHigh = 0
                 If glGlobal.Drafting Then
                     If sHigh = 3 Then
@@ -252,7 +240,7 @@ Partial Module Display_TeamRoster
                         sHigh = 0
                     End If
                 End If
-                AddGridTB(tGrid, tText, Brush, iRowCount, iColCount, tImage, , , , tDepth, , sHigh)
+                AddGridTB(tGrid, tText, If(bColor, New Media.SolidColorBrush(glSkin.High), Brush), iRowCount, iColCount, tImage, , , , tDepth, , sHigh)
             Next 'cOL
             oP = Nothing
         Next 'icount

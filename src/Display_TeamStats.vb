@@ -178,8 +178,6 @@ Module Display_TeamStats
                                 tValue = glTeamDB(glGlobal.Team).StatsD(tArray)
                                 tValueA = glTeamDB(glGlobal.Team).StatsD(tArrayA)
                             End If
-                            ' The real layout's Gross Passing Yards line already points at the
-                            ' real gross yards (index 10), so it needs no sum.
                         End If
 
                         ' Index 119 is shown as minutes:seconds. For example, 1845 gives 30 and

@@ -212,7 +212,7 @@ Module Display_Team_FullEdit
 
         Dim iStadiumTeam As Integer = CInt(Val(CType(sender, FrameworkElement).Tag))
 
-        mStadium = glTeamDB(glGlobal.TeamSort(iStadiumTeam)).Stadium
+        mStadium = 0
         mStadiumteam = iStadiumTeam
 
         msg = New w_message

@@ -136,9 +136,7 @@ Module Draft_DV
                 PlayDB = Nothing
             Next
         Loop Until UBound(QBrat) > 0 Or game >= 9
-        If UBound(QBrat) = 0 Then
-            Exit Sub
-        End If
+        If UBound(QBrat) = 0 Then Exit Sub
         ' UBound equals the sample count because slot 0 stays unused.
         DVP = ADVP / UBound(QBrat)
         STDP = STDEV_Ave(QBrat)

@@ -362,12 +362,7 @@ Module Draft_Display_Main
         If sImage = "" Then
             mLogo.Visibility = Windows.Visibility.Hidden
         Else
-            biImage = New BitmapImage()
-            biImage.BeginInit()
-            biImage.UriSource = New Uri(sImage)
-            biImage.CacheOption = BitmapCacheOption.OnLoad
-            biImage.EndInit()
-            mLogo.Source = biImage
+            AddLogo(glDraft.Order(glDraft.Pick), mLogo)
             mLogo.Visibility = Windows.Visibility.Visible
         End If
 
@@ -1105,12 +1100,7 @@ Module Draft_Display_Main
         If sLogo = "" Then
             mLogo.Visibility = Windows.Visibility.Hidden
         Else
-            Dim biImage As New BitmapImage()
-            biImage.BeginInit()
-            biImage.UriSource = New Uri(sLogo)
-            biImage.CacheOption = BitmapCacheOption.OnLoad
-            biImage.EndInit()
-            mLogo.Source = biImage
+            AddLogo(glDraft.Order(glDraft.Pick), mLogo)
             mLogo.Visibility = Windows.Visibility.Visible
         End If
 

@@ -254,10 +254,7 @@ Module Engine_Formations
                             .Formation(.Poss, 1) -= 1
                             .Players(.Poss).Players(WRPick).PickedRB = False
 
-                            If .RBBlock = WRPick Then
-                                .RBBlock = 0
-
-                            End If
+                            If .RBBlock = WRPick Then .RBBlock = 0
 
                             If A = 1 Then
                                 .RB(.Poss, 1) = .RB(.Poss, 2)

@@ -29,8 +29,7 @@ Module Game_InternetUpdate
             requestStream.Write(fileContents, 0, fileContents.Length)
             requestStream.Close()
         End Using
-        Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
-        End Using
+        request.GetResponse().Close()
 
         RooMessage("Connected", "", "", 2, True)
 
@@ -53,8 +52,7 @@ Module Game_InternetUpdate
             requestStream.Write(fileContents, 0, fileContents.Length)
             requestStream.Close()
         End Using
-        Using response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
-        End Using
+        request.GetResponse().Close()
 
     End Sub
 

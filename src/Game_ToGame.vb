@@ -35,7 +35,6 @@ Module Game_ToGame
             ' UriSource for logos and helmets and IsNothing for uniforms.
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamLogo(t) = New WPF.Media.Imaging.BitmapImage()
                     glGlobal.TeamLogo(t).BeginInit()
                     glGlobal.TeamLogo(t).UriSource = New Uri(sPic)
                     glGlobal.TeamLogo(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
@@ -49,7 +48,6 @@ Module Game_ToGame
             glGlobal.TeamCoach(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamCoach(t) = New WPF.Media.Imaging.BitmapImage()
                     glGlobal.TeamCoach(t).BeginInit()
                     glGlobal.TeamCoach(t).UriSource = New Uri(sPic)
                     glGlobal.TeamCoach(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
@@ -69,7 +67,6 @@ Module Game_ToGame
             glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
                     glGlobal.TeamUniform(t).BeginInit()
                     glGlobal.TeamUniform(t).UriSource = New Uri(sPic)
                     glGlobal.TeamUniform(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
@@ -83,7 +80,6 @@ Module Game_ToGame
             glGlobal.TeamHelmet(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamHelmet(t) = New WPF.Media.Imaging.BitmapImage()
                     glGlobal.TeamHelmet(t).BeginInit()
                     glGlobal.TeamHelmet(t).UriSource = New Uri(sPic)
                     glGlobal.TeamHelmet(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad
@@ -281,7 +277,6 @@ Module Game_ToGame
             glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
             If sPic <> "" Then
                 If IO.File.Exists(sPic) = True Then
-                    glGlobal.TeamUniform(t) = New WPF.Media.Imaging.BitmapImage()
                     glGlobal.TeamUniform(t).BeginInit()
                     glGlobal.TeamUniform(t).UriSource = New Uri(sPic)
                     glGlobal.TeamUniform(t).CacheOption = WPF.Media.Imaging.BitmapCacheOption.OnLoad

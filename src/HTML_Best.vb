@@ -40,10 +40,10 @@ Module HTML_Best
             sTeamF = ""
             sTeamS = ""
             If sOff = True Then
-                ' glSortNo(1) is the top of the sort and glSortNo(UBound(glSortNo)) is the bottom. These two
+                ' glSortNo(1) is the top of the sort and glSortNo(sNumT) is the bottom. These two
                 ' values fill the first and second value columns.
                 sFirst = glTStatsO(sTeamID, glSortNo(1))
-                sSecond = glTStatsO(sTeamID, glSortNo(UBound(glSortNo)))
+                sSecond = glTStatsO(sTeamID, glSortNo(sNumT))
 
                 q = UBound(glSortNo)
                 If q > 3 Then q = 3
@@ -81,7 +81,7 @@ Module HTML_Best
 
             Else
                 sFirst = glTStatsD(sTeamID, glSortNo(1))
-                sSecond = glTStatsD(sTeamID, glSortNo(UBound(glSortNo)))
+                sSecond = glTStatsD(sTeamID, glSortNo(sNumT))
 
                 q = UBound(glSortNo)
                 If q > 3 Then q = 3
@@ -107,7 +107,7 @@ Module HTML_Best
                         End If
                     End If
                 Next f
-                If UBound(glSortNo) >= sNumT - 3 And sNumT - 3 > 0 Then
+                If UBound(glSortNo) > 3 Then
                     If glTStatsD(sTeamID, glSortNo(sNumT - 3)) = sSecond Then sTeamS = "4 or more teams"
                 End If
             End If

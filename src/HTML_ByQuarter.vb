@@ -15,8 +15,6 @@ Module HTML_ByQuarter
             Call HTMLMatchTeamStatsDB()
             Call HTMLIndOffense()
 
-        Catch
-            Throw
         Finally
             Call CloseHTMlGameFile()
         End Try

@@ -134,7 +134,6 @@ Module Library_Zip
             Loop Until bCnt = 50 Or bOK
 
             If bOK = False Then
-                MsgBox("Cannot Unzip File" + vbCr + sFile)
                 Throw New IO.IOException("Cannot Unzip File " + sFile)
             End If
 

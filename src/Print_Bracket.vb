@@ -171,7 +171,6 @@ Sub fPrintBracket(ByRef e As PrintPageEventArgs)
             mThisRow = mThisRow + 1
         End If
     Next
-    mNextGame = 1
 End Sub
 
 ''' <summary>
