@@ -910,7 +910,7 @@ Module Print_Roster
             Else
                 Dim lp4 As Integer = 0
                 For lp As Integer = 5 To 11
-                    GetRosterPlayers(lp)
+                    GetRosterDef(lp)
                     lp4 += UBound(glSortNo)
                 Next lp
                 ' Same 50-row floor as page one, applied to the player count gathered just above.
