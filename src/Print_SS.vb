@@ -636,8 +636,8 @@ Module Print_SS
                                     PrintStat = Mid$("WLT", RC, 1)
                                     PrintStat = PrintStat & " " & Format$(AA, "") & "-" & Format$(BB, "")
                                     If .OT Then PrintStat = PrintStat & " OT"
+                                    PrintText(e, PrintStat, mLMargin + mPrintWidth * 0.18, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
                                 End If
-                                PrintText(e, PrintStat, mLMargin + mPrintWidth * 0.18, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
                             Else
                                 If .t(0) > 0 Then PrintText(e, fGetYearName(.t(0)), mLMargin, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)
                                 If N = 5 Then
