@@ -124,7 +124,7 @@ Module Print_Standings
 
         headers = Split(txt, "*")
         For i = 0 To UBound(headers)
-            If i < 6 Or txt = "W*L*T*PCT*PF*PA*W*L*T*PCT*PF*PA" Then
+            If i < 6 Or txt = "W*L*T*PCT*PF*PA*W*L*T*PF*PA" Then
                 PrintTextR(e, headers(i), mLMargin + colW + col1W * (i + 1), mTMargin + mRowH * mThisRow, True, False, False, mFont, mRowH)
             Else
                 PrintTextC(e, headers(i), mLMargin + colW + col1W * (i + 1), mTMargin + mRowH * mThisRow, True, False, False, mFont, mRowH)
@@ -198,6 +198,7 @@ Module Print_Standings
 
         Private Sub PrintStandings_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles Me.BeginPrint
             Me.PrinterSettings.PrinterName = glUserOpt.DefaultPrinter
+            mStartConf = 0
         End Sub
 
         Private Sub PrintStandings_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles Me.PrintPage
