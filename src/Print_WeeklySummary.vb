@@ -58,7 +58,7 @@ Module Print_WeeklySummary
         ' fGetYearNameS for the text in parentheses.
         If glWeekDB(mWeek).MVP.MVPO.Data(0) > 0 Then
             PrintTextC(e, "Offense", mLMargin + (mPrintWidth * 0.12), mTMargin + (mRowH * mThisRow), True, False, False, mFont, mRowH)
-            mThisRow += 2
+            mThisRow += 1
             sNow = glUIDDB(glWeekDB(mWeek).MVP.MVPO.Data(0)).cName & " " & glUIDDB(glWeekDB(mWeek).MVP.MVPO.Data(0)).sName
             sNow &= " (" & Library_SAT.fGetYearNameS(CInt(glWeekDB(mWeek).MVP.MVPO.Data(1))) & ")"
             PrintTextC(e, sNow, mLMargin + (mPrintWidth * 0.12), mTMargin + (mRowH * mThisRow), True, False, False, mFont, mRowH)
@@ -126,12 +126,14 @@ Module Print_WeeklySummary
         ' After Exit For, iGm is the index of the 16th printed game. After a full loop it equals
         ' glScheduleDB.Count, so this test fails and the week is finished.
         If iGm < glScheduleDB.Count - 1 Then
-            ' Another page is requested only when the very next schedule entry is an archived game
-            ' of the same week. mStartGame then makes the next PrintPage resume at that entry.
-            If glScheduleDB(iGm + 1).Week = mWeek And glScheduleDB(iGm + 1).Archived = True Then
-                mStartGame = iGm + 1
-                Return False
-            End If
+            ' Another page is requested when any later schedule entry is an archived game of the
+            ' same week. mStartGame then makes the next PrintPage resume after the 16th game.
+            For iNext As Integer = iGm + 1 To glScheduleDB.Count - 1
+                If glScheduleDB(iNext).Week = mWeek And glScheduleDB(iNext).Archived = True Then
+                    mStartGame = iGm + 1
+                    Return False
+                End If
+            Next
         End If
 
         ' Resetting to 0 makes the next print job start again at entry 1, through the check in
