@@ -56,7 +56,7 @@ Module RTS_ShowScores
                 bd.Child = GD1
 
 
-                s = ""
+                s = Trim(glScheduleDB(glGA(g).id).Name)
                 Dim SD1 As New c_StadiumDB
                 If glUserOpt.College Then
                     SD1 = glStadiumsCDB(glScheduleDB(glGA(g).id).Stadium)
