@@ -186,7 +186,7 @@ Module Set_QB_Starts
                     If Game(QBCount) = SbStop1 Then StrLen = QBCount
                 Next
 
-                tString = Mid(fParamQuery, StrStart, StrLen)
+                tString = Mid(fParamQuery, StrStart, StrLen - StrStart + 1)
 
                 Do While iGames(iNum2) <> 0
                     If iGames(iNum2) = 1 Then
@@ -234,7 +234,7 @@ Module Set_QB_Starts
                 If Game(QBCount) = SbStart Then StrStart = QBCount
                 If Game(QBCount) = SbStop1 Then StrLen = QBCount
             Next
-            tString = Mid(fParamQuery, StrStart, StrLen)
+            tString = Mid(fParamQuery, StrStart, StrLen - StrStart + 1)
             Do While iGames(2) <> 0
                 If iGames(2) = 1 Then
                     If InStr(tString, "1") <> 0 Then
@@ -283,7 +283,7 @@ Module Set_QB_Starts
                                         GetStr = fRand(Len(tString), 0)
                                     Loop While Mid(tString, GetStr, 1) <> "1"
                                     Mid(tString, GetStr, 1) = "2"
-                                    iGames(2) = iGames(2) - 2
+                                    iGames(2) = iGames(2) - 1
                                 Else
                                     iGames(2) = iGames(2) - 2
                                 End If
