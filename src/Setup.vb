@@ -423,7 +423,7 @@ Module Setup
                                     End If
                                 Next
                             ' DefPos 22 to 24 takes DB slot 1, then the last slot. DefPos 25 to 27
-                            ' takes slot 2, then 3 and 4 when the formation is wide enough.
+                            ' takes slot 2, then 3 or 4 when the formation is wide enough.
                             Case 22 To 24
                                 If glGame(glGlobal.RTSGame).Teams(iT).DBStarters(1) = 0 Then
                                     glGame(glGlobal.RTSGame).Teams(iT).DBStarters(1) = n
@@ -436,7 +436,7 @@ Module Setup
                                     glGame(glGlobal.RTSGame).Teams(iT).DBStarters(2) = n
                                 Else
                                     If glGame(glGlobal.RTSGame).Teams(iT).DBStarters(3) = 0 And DBLine > 3 Then _
-                                            glGame(glGlobal.RTSGame).Teams(iT).DBStarters(3) = n
+                                            glGame(glGlobal.RTSGame).Teams(iT).DBStarters(3) = n Else _
                                     If glGame(glGlobal.RTSGame).Teams(iT).DBStarters(4) = 0 And DBLine > 4 Then _
                                             glGame(glGlobal.RTSGame).Teams(iT).DBStarters(4) = n
                                 End If
@@ -619,7 +619,6 @@ Module Setup
                             mD += 1
                             mArr(mD, 0) = mNo
                             mArr(mD, 1) = 1
-                            Exit For
                         End If
                     End If
                 End If
@@ -628,7 +627,6 @@ Module Setup
                         mD += 1
                         mArr(mD, 0) = mNo
                         mArr(mD, 1) = 1
-                        Exit For
                     End If
                 End If
             End With
@@ -688,6 +686,7 @@ Module Setup
                         mVal = .RBNos(n)
                         .RBNos(n) = .RBNos(n + 1)
                         .RBNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -696,12 +695,13 @@ Module Setup
                 For n = 1 To .RecNos.Count - 2
                     Dim mV1 As Integer, mV2 As Integer
                     mV1 = (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n)).Rec.CPGS) * 100 + glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n)).Rec.CPG + (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n)).Rec.CPGAdd)
-                    mV2 = (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n + 1)).Rec.CPGS) * 100 + glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n + 1)).Rec.CPG + (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n)).Rec.CPGAdd)
+                    mV2 = (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n + 1)).Rec.CPGS) * 100 + glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n + 1)).Rec.CPG + (1 - glGame(glGlobal.RTSGame).Players(iT).Players(.RecNos(n + 1)).Rec.CPGAdd)
 
                     If mV2 > mV1 Then
                         mVal = .RecNos(n)
                         .RecNos(n) = .RecNos(n + 1)
                         .RecNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -717,6 +717,7 @@ Module Setup
                         mVal = .KickNos(n)
                         .KickNos(n) = .KickNos(n + 1)
                         .KickNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -730,6 +731,7 @@ Module Setup
                         mVal = .PuntNos(n)
                         .PuntNos(n) = .PuntNos(n + 1)
                         .PuntNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -745,6 +747,7 @@ Module Setup
                         mVal = .KRNos(n)
                         .KRNos(n) = .KRNos(n + 1)
                         .KRNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -758,6 +761,7 @@ Module Setup
                         mVal = .PRNos(n)
                         .PRNos(n) = .PRNos(n + 1)
                         .PRNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -767,12 +771,13 @@ Module Setup
                 For n = 1 To .DefNos.Count - 2
                     Dim mV1 As Integer = -glGame(glGlobal.RTSGame).Players(iT).Players(.DefNos(n)).Def.OffPos
                     If mV1 = 0 Then mV1 = glGame(glGlobal.RTSGame).Players(iT).Players(.DefNos(n)).Def.DefPos * -1
-                    Dim mV2 As Integer = glGame(glGlobal.RTSGame).Players(iT).Players(.DefNos(n + 1)).Def.OffPos
+                    Dim mV2 As Integer = -glGame(glGlobal.RTSGame).Players(iT).Players(.DefNos(n + 1)).Def.OffPos
                     If mV2 = 0 Then mV2 = -glGame(glGlobal.RTSGame).Players(iT).Players(.DefNos(n + 1)).Def.DefPos
                     If mV2 > mV1 Then
                         mVal = .DefNos(n)
                         .DefNos(n) = .DefNos(n + 1)
                         .DefNos(n + 1) = mVal
+                        mDone = False
                     End If
                 Next
             Loop Until mDone = True
@@ -1779,7 +1784,6 @@ Module Setup
                     .Def.Star(1) = glDefDB(ID).Def.Star(1)
                     .Def.Starter(1) = glDefDB(ID).Def.Starter(1)
                     If .Def.Starter(1) And (.Def.DefPos > 14) And (.Def.DefPos < 18) Then glGame(glGlobal.RTSGame).Teams(iWhich).DLFormation += 1
-                    If .Def.Starter(1) And (.Def.DefPos > 14) And (.Def.DefPos < 18) Then glGame(glGlobal.RTSGame).Teams(iWhich).DLFormation += 1
                     If .Def.Starter(1) And (.Def.DefPos > 17) And (.Def.DefPos < 21) Then glGame(glGlobal.RTSGame).Teams(iWhich).LBFormation += 1
                     If .Def.Starter(1) And (.Def.DefPos > 20) Then glGame(glGlobal.RTSGame).Teams(iWhich).DBFormation += 1
 
@@ -2168,7 +2172,7 @@ Module Setup
 
                         mRem = System.Math.Round((mTot2 * 4 / mTot) * 10, 0)
 
-                        mFr = Int(mRem / 10) : mMon = System.Math.Round(mRem - (mFr * 20), 0)
+                        mFr = Int(mRem / 10) : mMon = System.Math.Round(mRem - (mFr * 10), 0)
 
                         j = fRand(10, 0)
                         If j <= mMon Then mFr += 1
@@ -2204,7 +2208,7 @@ Module Setup
 
                         mRem = System.Math.Round((mTot2 * 4 / mTot) * 10, 0)
 
-                        mFr = Int(mRem / 10) : mMon = System.Math.Round(mRem - (mFr * 20), 0)
+                        mFr = Int(mRem / 10) : mMon = System.Math.Round(mRem - (mFr * 10), 0)
 
                         j = fRand(10, 0)
                         If j <= mMon Then mFr += 1
@@ -2295,7 +2299,7 @@ Module Setup
                         End If
 
                     Next
-                    If .QB(sT) = 0 Then .QB(sT) = glGame(glGlobal.RTSGame).Teams(sT).QBNos(1) : HobbleQB(1, sT)
+                    If .QB(sT) = 0 Then .QB(sT) = glGame(glGlobal.RTSGame).Teams(sT).QBNos(1) : HobbleQB(.QB(sT), sT)
                 ElseIf fOverrideInj() = True And glTeamDB(.Teams(sT).ID).StartingQB(0) = 0 Then
                     For i = 1 To .Teams(sT).QBNos.Count - 1
                         If .Players(sT).Players(.Teams(sT).QBNos(i)).InjNew_Inj = False Then
@@ -2360,7 +2364,7 @@ Module Setup
                         End If
                         For i = 1 To .Teams(sT).QBNos.Count - 1
                             If mInj(i) > 0 Then
-                                With .Players(sT).Players(mInj(i))
+                                With .Players(sT).Players(.Teams(sT).QBNos(mInj(i)))
                                     mMonAtts += fAdjustAttVNew(.QB.ATTS, .GIn, .GOut, sT, .Games, False, .Team, .OnRoster, False)
                                 End With
                             End If
@@ -2370,10 +2374,10 @@ Module Setup
 
                         For i = 1 To .Teams(sT).QBNos.Count - 1
                             If mInj(i) > 0 Then
-                                With .Players(sT).Players(mInj(i))
+                                With .Players(sT).Players(.Teams(sT).QBNos(mInj(i)))
                                     mMon += fAdjustAttVNew(.QB.ATTS, .GIn, .GOut, sT, .Games, False, .Team, .OnRoster, False)
                                     If mTot <= mMon Then
-                                        glGame(glGlobal.RTSGame).QB(sT) = mInj(i)
+                                        glGame(glGlobal.RTSGame).QB(sT) = glGame(glGlobal.RTSGame).Teams(sT).QBNos(mInj(i))
                                         Exit For
                                     End If
                                 End With
