@@ -376,6 +376,7 @@ Module Stadium_Defense
                     ' Blitz ALL never offers Extra DB.
                     If .DDefense = 10 Then
                         mDef(18).Visibility = Visibility.Collapsed 'Xtra DB
+                        .D2DB = False
                     Else
                         mDef(18).Visibility = Visibility.Visible 'Xtra DB
                     End If
