@@ -59,17 +59,16 @@ Module Stadium_Game_Preview
             ' A SATLineGames value of 0 would divide by zero in the spread, so it is treated as 1.
             If rate = 0 Then rate = 1
 
-            ' Floor rounds toward negative infinity, so the line is not symmetric between the
-            ' teams. With rate 1, a 3.5 point edge for team 0 gives 3, but the same edge for team
-            ' 1 gives -4. Example: preview scores 27 and 20 with rate 2 give Floor(3.5) = 3, so
-            ' team 0 is the favorite at -3.0.
-            Dim spread As Single = Math.Floor((.PreviewScore(0) - .PreviewScore(1)) / rate)
+            ' The size of the line is rounded down after the sign is removed, so the same edge
+            ' gives the same line for either team. Example: preview scores 27 and 20 with rate 2
+            ' give Floor(3.5) = 3, so team 0 is the favorite at -3.0.
+            Dim spread As Single = (.PreviewScore(0) - .PreviewScore(1)) / rate
             Dim iFav As Integer = 0
             ' The sign of the raw spread picks the favorite's team index, and the spread is then
             ' forced negative. The line always shows as the points the favorite gives, and a zero
             ' spread keeps team 0 as favorite.
             If spread < 0 Then iFav = 1
-            spread = -Math.Abs(spread)
+            spread = -Math.Floor(Math.Abs(spread))
             Dim title As String = "Closing SAT Line"
             If glGlobal.PreviewGame = True Then
                 ' The first unarchived schedule entry after slot 0 is taken as the next game. The
@@ -450,6 +449,7 @@ Module Stadium_Game_Preview
                             ' Unplayed games list the opponent with no score or result.
                             If .Archived = True Then
                                 sc1 = .SBQ(0, 0) & "-" & .SBQ(0, 1)
+                                If .OT = True Then sc1 &= " (OT)"
                                 If .SBQ(0, 0) > .SBQ(0, 1) Then sResult = "W" Else sResult = "L"
                             End If
                         End If
