@@ -30,8 +30,8 @@ Module Stadium_LastPBP
             StraightComm(Desc, 0, 1)
             Desc = ""
             With glGA(glGlobal.RTSGame).GAScoreline(NumScoreline)
-                If InStr(LCase(Desc), "safety") = 0 And InStr(LCase(Desc), "blocked") = 0 And InStr(LCase(Desc), "return") = 0 Then
-                    If .Plays > 0 Or InStr(Desc, "Kickoff Return") <> 0 Then
+                If InStr(LCase(.Desc), "safety") = 0 And InStr(LCase(.Desc), "blocked") = 0 And InStr(LCase(.Desc), "return") = 0 Then
+                    If .Plays > 0 Or InStr(.Desc, "Kickoff Return") <> 0 Then
                         'attach "Plays"
                         If .Plays > 0 Then Desc = Format(.Plays, "") & " plays, " & Format(.Yds, "") & " yards, "
                         ' College games past the fourth quarter get no drive time.
