@@ -248,6 +248,7 @@ Module Stadium_PopUps
             .From = 1
             .To = 1
             .Duration = New Duration(TimeSpan.FromSeconds(5))
+            .BeginTime = TimeSpan.FromSeconds(2)
         End With
         mStoryboard.Children.Add(da)
         Animation.Storyboard.SetTargetName(da, Border.Name)
@@ -257,6 +258,7 @@ Module Stadium_PopUps
         With da
             .From = 0
             .To = 1
+            .BeginTime = TimeSpan.FromSeconds(7)
             .Duration = New Duration(TimeSpan.FromSeconds(2))
         End With
         mStoryboard.Children.Add(da)
