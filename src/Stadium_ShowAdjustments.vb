@@ -232,8 +232,8 @@ Module Stadium_ShowAdjustments
             For recNo = 1 To .Teams(sT).RecNos.Count - 1
 
                 tWR = .Teams(sT).RecNos(recNo)
-                ' tI is the slot in RecNos, not the player index, and it is what goes to
-                ' fIsFatigued for the receiver.
+                ' tI is the slot in RecNos, not the player index; fIsFatigued takes the player
+                ' index tWR for the receiver.
                 tI = recNo
 
                 With .Players(sT).Players(.Teams(sT).RecNos(recNo))
@@ -420,7 +420,7 @@ Module Stadium_ShowAdjustments
                 Dim IAF As Integer = 0
                 ' A fatigued receiver takes a flat -8. Otherwise the penalty is 2 per RedPlay,
                 ' capped at 8, so 3 RedPlays give -6.
-                If fIsFatigued(sT, tI) = True Then
+                If fIsFatigued(sT, tWR) = True Then
                     IAF = -8
                 Else
                     Dim tRed As Integer = glGame(glGlobal.RTSGame).Players(sT).Players(tWR).RedPlays * 2
