@@ -222,10 +222,17 @@ Module Stadium_ShowTeam
                     ' The punt dialog opens when AIOff is set and this is not a pooch punt, or
                     ' when an internet punt is signalled. The signal is reset so it opens once.
                     If (.Teams(.Poss).AIOff = True And .PoochPunt = False) Or glInternet.Punt = True Then
-                        If bNoShow = True Then ShowPCButtons(False)
                         ' A Boolean argument selects the punt-dialog overload, here with the
                         ' return choices.
                         ShowPuntPlay(True)
+                        ' The dialog clears the grid, so the grid, header and button bar are set up
+                        ' again and the dialog is put back on top, as with the kickoff dialog.
+                        Dim brdPunt As UIElement = glSeasonW.g_playcall.Children(0)
+                        SetGrid(glSeasonW.g_playcall, 39, 2, , "11")
+                        glSeasonW.g_playcall.RowDefinitions(0).Height = New GridLength(mRowH * 1.5)
+                        ShowTeamHeader(iT)
+                        ShowPCButtons(False)
+                        glSeasonW.g_playcall.Children.Add(brdPunt)
                         bFlag = True
                         glInternet.Punt = False
                     End If
@@ -644,14 +651,14 @@ Module Stadium_ShowTeam
 
             If glGlobalOpt.CGF = True Then
                 If glGame(glGlobal.RTSGame).ClutchDiff = 0 Then
-                    Stuff = "CGF"
+                    Stuff = "CGF: "
                 Else
                     ' The sign shows which side ClutchDiff favours: + for ClutchTeam. The value is
                     ' shown to one decimal.
                     If glGame(glGlobal.RTSGame).ClutchTeam = iT Then Stuff = "CGF: + " Else Stuff = "CGF: - "
                 End If
+                AddGridTB(g, Stuff & Format(glGame(glGlobal.RTSGame).ClutchDiff, "0.0"), bw, 0, 4, "CB")
             End If
-            AddGridTB(g, Stuff & Format(glGame(glGlobal.RTSGame).ClutchDiff, "0.0"), bw, 0, 4, "CB")
         End With
     End Sub
 
@@ -1773,7 +1780,7 @@ Module Stadium_ShowTeam
                                     Dim iLGTAdj As Integer = 0
                                     ' A fatigued receiver's LG is halved, rounding up, when above
                                     ' 2; for example 7 becomes 4. His ranges also lose 8.
-                                    If bFatigue = True Then If .Rec.LGR > 2 Then sName = Format(Int((1 + .Rec.LGR) / 2), "")
+                                    If bFatigue = True Then If .Rec.LGR > 2 And .OriginalCPG <> 0 Then sName = Format(Int((1 + .Rec.LGR) / 2), "")
                                     If bFatigue = True Then
                                         iLGTAdj = -8
                                     Else
