@@ -1498,9 +1498,11 @@ Module Standings
         If Not bSortCompleted Then
             For t1 = sStart To sStart - 1 + sNOT
                 glLS(t1).Sorted = True
-                AddText(t1)
-                AddOver(glLS(t1).id)
-                SetOverTeams(sStart + 1, sStart - 1 + sNOT, " based on the toss of a coin ")
+                If t1 < sStart - 1 + sNOT Then
+                    AddText(t1)
+                    AddOver(glLS(t1).id)
+                    SetOverTeams(t1 + 1, sStart - 1 + sNOT, " based on the toss of a coin ")
+                End If
             Next t1
         End If
 
