@@ -71,6 +71,14 @@ Module Standings_C
                                     glLSC(mNoTeams).DivPct = CSng((teamStandings.dw + (teamStandings.DT / 2)) / (teamStandings.dw + teamStandings.DL + teamStandings.DT))
                                 End If
                             End If
+                            'If we have no conference games played, then there is no conference pct
+                            If teamStandings.CW(1) + teamStandings.cl(1) + teamStandings.CT(1) > 0 Then
+                                If Val(Left(glGlobal.Year, 4)) > 0 And Val(Left(glGlobal.Year, 4)) <= 1971 Then
+                                    If teamStandings.CW(1) + teamStandings.cl(1) > 0 Then glLSC(mNoTeams).ConfPct = teamStandings.CW(1) / (teamStandings.CW(1) + teamStandings.cl(1))
+                                Else
+                                    glLSC(mNoTeams).ConfPct = CSng((teamStandings.CW(1) + (teamStandings.CT(1) / 2)) / (teamStandings.CW(1) + teamStandings.cl(1) + teamStandings.CT(1)))
+                                End If
+                            End If
                             glLSC(mNoTeams).NPDiv = teamStandings.PFD - teamStandings.PAD
                             glLSC(mNoTeams).NPTot = teamStandings.PF - teamStandings.PA
                             glLSC(mNoTeams).W = teamStandings.W
@@ -680,15 +688,17 @@ Module Standings_C
 
                                     ' No order is drawn here, and the order left by the net
                                     ' touchdown sort stands. Every team in the group is marked
-                                    ' Sorted so SortLeagueMaster can finish, and each team gets
-                                    ' its own text line.
+                                    ' Sorted so SortLeagueMaster can finish, and each team but
+                                    ' the last gets a text line over the teams below it.
                                     For sTeamSt = sStart To sStart - 1 + sNOT
 
                                         glLSC(sTeamSt).Sorted = True
                                         'Add textcode
-                                        AddText(sTeamSt)
-                                        AddOver(glLSC(sTeamSt).id)
-                                        SetOverTeams(sStart + 1, sStart - 1 + sNOT, " based on the toss of a coin ")
+                                        If sTeamSt < sStart - 1 + sNOT Then
+                                            AddText(sTeamSt)
+                                            AddOver(glLSC(sTeamSt).id)
+                                            SetOverTeams(sTeamSt + 1, sStart - 1 + sNOT, " based on the toss of a coin ")
+                                        End If
 
                                     Next sTeamSt
                                 End If
