@@ -1091,7 +1091,7 @@ Module Standings_Champs
 				AddChampText(mToSort(i))
 
 				AddWCOver(glChamp(mToSort(i)).Id)
-				SetChampOverTeams(2, sNOT, " based on the toss of a coin ")
+				SetChampOverTeams(i + 1, sNOT, " based on the toss of a coin ")
 			Next i
 		End If      'end of setting remaining tied teams to wildcard because of tiebreaker
 	End Sub
