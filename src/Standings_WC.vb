@@ -142,7 +142,7 @@ Module Standings_WC
                 glWC(mToSort(x)).Sorted = True
                 AddWCText(mToSort(x))
                 AddWCOver(glWC(mToSort(x)).id)
-                SetWCOverTeams(2, sNOT, " based on the toss of a coin ")
+                SetWCOverTeams(x + 1, sNOT, " based on the toss of a coin ")
             Next
         End If
 
