@@ -205,9 +205,9 @@ spPart2:
         ' OffPos over 14 games gives (9 - 7) * 14 = 28. Fewer players than the base count make the
         ' pool negative.
         sOpen(1) = (sCnt - 7) * sOGames
-        sOpen(2) = (sCnt - 7) * sOGames
-        sOpen(3) = (sCntDL - 5) * sOGames
-        sOpen(4) = (sCntD - 5) * sOGames
+        sOpen(2) = (sCntD - 5) * sOGames
+        sOpen(3) = (sCntO - 5) * sOGames
+        sOpen(4) = (sCntDL - 5) * sOGames
 
         For X = 1 To glDefDB.Count - 1
             If glDefDB(X).Team = glGlobal.Team Then
@@ -317,7 +317,7 @@ spPart2:
                                 ' The full rating times the capped InjRat is added, subject to the
                                 ' same 6-player group minimum.
                                 If .Def.IntDef > 0 Then
-                                    If (.Def.DefPos < 18 And sCntDL < 6) Or (.Def.DefPos > 21 And sCntO < 6) Or (.Def.DefPos > 17 And .Def.DefPos < 21 And sCntD < 6) Then
+                                    If (.Def.DefPos < 18 And sCntDL < 6) Or (.Def.DefPos > 20 And sCntO < 6) Or (.Def.DefPos > 17 And .Def.DefPos < 21 And sCntD < 6) Then
 
                                     Else
                                         glTeamDB(glGlobal.Team).DefAdj(7) += (.Def.IntDef * sInjAttr)
@@ -325,7 +325,7 @@ spPart2:
                                 End If
 
                                 If .Def.SackDef > 0 Then
-                                    If (.Def.DefPos < 18 And sCntDL < 6) Or (.Def.DefPos > 21 And sCntO < 6) Or (.Def.DefPos > 17 And .Def.DefPos < 21 And sCntD < 6) Then
+                                    If (.Def.DefPos < 18 And sCntDL < 6) Or (.Def.DefPos > 20 And sCntO < 6) Or (.Def.DefPos > 17 And .Def.DefPos < 21 And sCntD < 6) Then
 
                                     Else
                                         glTeamDB(glGlobal.Team).DefAdj(8) += (.Def.SackDef * sInjAttr)
