@@ -29,6 +29,7 @@ Module TF_StatImport
         If glUserOpt.College Then TFolder = TFolder & "_C"
 
         Dim dirInfo As New System.IO.DirectoryInfo(TFolder)
+        Try
         For Each file As System.IO.FileInfo In dirInfo.GetFiles("*.dax")
 
             ' Index 0 of each list is a placeholder. Every loop over players, defenders and teams
@@ -469,7 +470,7 @@ Module TF_StatImport
                         End If
 
 
-                        .Def.Star(1) = .RealStatsT(56)
+                        .Def.Star(1) = TStats(56)
                     End With
 
                     ' Only entries with a defensive position code are rated here.
@@ -828,8 +829,12 @@ Module TF_StatImport
 
         Next
 
-        RealPosStream.Close()
-        RealPosFile.Close()
+        Finally
+            If sReader IsNot Nothing Then sReader.Close()
+            If fStream IsNot Nothing Then fStream.Close()
+            RealPosStream.Close()
+            RealPosFile.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -890,6 +895,8 @@ Module TF_StatImport
         Do While sReader.EndOfStream = False
             strAry = Split(sReader.ReadLine(), ",")
             If strAry(0) = N Then
+                sReader.Close()
+                fStream.Close()
                 Return Val(strAry(1))
 
             End If
