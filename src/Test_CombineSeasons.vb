@@ -183,6 +183,9 @@ Module Test_CombineSeasons
             End With
         Loop
 
+        srScheduleIP.Close()
+        fsScheduleIP.Close()
+
         tStringS = glUserPath & "\" & iYear & "_" & "Starts.txt"
         ' Without a starts file the method returns here, before the Keep flags are set and before
         ' the final LoadSaveSeason call.
