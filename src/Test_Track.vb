@@ -204,8 +204,8 @@ Module Test_Track
             F_FS.Close()
 
             F_text = glUserPath & "Test\" & "PassMatrixSummary.txt"
-            ' FileMode.Create means the summary holds only the line from the most recent call.
-            F_FS = New FileStream(F_text, FileMode.Create)
+            ' FileMode.Append means the summary adds one line for each call.
+            F_FS = New FileStream(F_text, FileMode.Append)
             F_SW = New StreamWriter(F_FS)
             F_SW.WriteLine(glGlobal.Year & "," & Trim(glTeamDB(.Teams(sT).ID).AKA) & "," & Trim(.Players(sT).Players(.QB(sT)).sName) & "," &
                            Format(.Teams(sT).MMLDiff, "") & "," & Format(.Teams(sT).Pass(5), "") & "," &
