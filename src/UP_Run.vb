@@ -364,9 +364,14 @@ Module UP_Run
                         glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Yards = .Play.ReturnYds
                         .YardLine = .YardLine + .Play.ReturnYds
                         If .YardLine >= 100 Then
-                            .Play.TD = True
-                            glGA(glGlobal.RTSGame).GAPBP(.PBPNo).TD = True
-                            .Play.RushTD = True
+                            If .Play.NeedXP = True Then
+                                .Play.Good = True
+                                glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Good = True
+                            Else
+                                .Play.TD = True
+                                glGA(glGlobal.RTSGame).GAPBP(.PBPNo).TD = True
+                                .Play.RushTD = True
+                            End If
                         End If
                         .Play.originalResult = .Play.ReturnYds
                         GetTackle(False)
@@ -389,6 +394,8 @@ Module UP_Run
                             ' run falls short.
                             If .YardLine < 100 Then
                                 ShowComm("UP\StepOB", "RBStepOB", "", False, False)
+                                .Play.Good = False
+                                glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Good = False
                                 .Play.TD = False
                                 glGA(glGlobal.RTSGame).GAPBP(.PBPNo).TD = False
                                 .Play.RushTD = False
@@ -405,9 +412,14 @@ Module UP_Run
 
                         .YardLine = .YardLine + .Play.ReturnYds
                         If .YardLine >= 100 Then
-                            .Play.TD = True
-                            glGA(glGlobal.RTSGame).GAPBP(.PBPNo).TD = True
-                            .Play.RushTD = True
+                            If .Play.NeedXP = True Then
+                                .Play.Good = True
+                                glGA(glGlobal.RTSGame).GAPBP(.PBPNo).Good = True
+                            Else
+                                .Play.TD = True
+                                glGA(glGlobal.RTSGame).GAPBP(.PBPNo).TD = True
+                                .Play.RushTD = True
+                            End If
                         End If
                         GetTackle(False)
                     End If
