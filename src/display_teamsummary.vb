@@ -1271,6 +1271,7 @@ Module Display_TeamSummary
                 ' Unplayed games show the opponent with an empty result and score.
                 If sdb.Archived Then
                     t1a = CStr(sdb.SBQ(0, 0)) & "-" & CStr(sdb.SBQ(0, 1))
+                    If sdb.OT Then t1a &= " (OT)"
                     If sdb.SBQ(0, 0) > sdb.SBQ(0, 1) Then t1b = "W" Else t1b = "L"
                 End If
             End If
