@@ -63,6 +63,8 @@ Module m_Startup_InitialLoad
                 f0.Close()
                 ' Runs only after glUserPath holds the path read from SATUserDirectory.txt,
                 ' because that is where the master files are copied to.
+                CreateDir(glUserPath & "\Master")
+                CreateDir(glUserPath & "\Master_C")
                 CopyMasterFilesMain()
                 glPath1 = Dir(glUserPath & "pictures\logos\*.png")
                 If glPath1 <> "" Then glGraphicsPath = glUserPath
@@ -389,7 +391,7 @@ Module m_Startup_InitialLoad
             ' Each piece after "Roster" is expected to hold the roster href and "&id=". The output
             ' is the s value and the id, separated by a comma.
             SArray = Split(S1.ReadLine, "Roster")
-            For vl1 As Integer = 0 To UBound(SArray)
+            For vl1 As Integer = 1 To UBound(SArray)
                 Dim SArray1() As String = Split(SArray(vl1), "href='roster.aspx?s=", -1, vbBinaryCompare)
                 Dim SArray2() As String = Split(SArray1(1), "&id=", -1, vbBinaryCompare)
                 SArray2(1) = Replace(SArray2(1), "'>", "", 1, -1, vbBinaryCompare)
@@ -512,7 +514,7 @@ Module m_Startup_InitialLoad
                     Dim SArray1() As String = Split(line, "https://www.ourlads.com/ncaa-football-depth-charts/player", , vbBinaryCompare)
 
                     ' Opened in Create mode, so each team's file is replaced on every run.
-                    Dim FS2 As New FileStream(glUserPath & "Ourlads - 2024\small\" & SArray(0) & ".txt", FileMode.Create) 'Create stubs file
+                    Dim FS2 As New FileStream(glUserPath & "Ourlads - 2025\small\" & SArray(0) & ".txt", FileMode.Create) 'Create stubs file
                     Dim S2 As New StreamWriter(FS2)
 
                     For vl As Integer = 0 To UBound(SArray1)
@@ -640,7 +642,7 @@ Module m_Startup_InitialLoad
         For vl1 As Integer = 1 To InNewTeam
             Dim strLine As String = InArray(0, vl1) & ":" & InArray(1, vl1) & ":"
             Dim strYears As String = ""
-            For vl2 As Integer = 1900 To 2011
+            For vl2 As Integer = 1900 To UBound(InArray, 1)
                 If InArray(vl2, vl1) = "Y" Then
                     If strYears <> "" Then strYears = strYears & ", "
                     strYears = strYears & vl2
