@@ -301,7 +301,7 @@ Module Standings
     ''' Winning percentage with a tie counted as half a win; up to 1971 ties are left out, as in
     ''' the conference standings.
     ''' </summary>
-    Private Function fStandPct(ByVal W As Single, ByVal L As Single, ByVal T As Single) As Single
+    Function fStandPct(ByVal W As Single, ByVal L As Single, ByVal T As Single) As Single
         If Val(Left(glGlobal.Year, 4)) > 0 And Val(Left(glGlobal.Year, 4)) <= 1971 Then
             If W + L = 0 Then Return 0
             Return CSng(W / (W + L))

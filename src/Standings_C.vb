@@ -72,13 +72,7 @@ Module Standings_C
                                 End If
                             End If
                             'If we have no conference games played, then there is no conference pct
-                            If teamStandings.CW(1) + teamStandings.cl(1) + teamStandings.CT(1) > 0 Then
-                                If Val(Left(glGlobal.Year, 4)) > 0 And Val(Left(glGlobal.Year, 4)) <= 1971 Then
-                                    If teamStandings.CW(1) + teamStandings.cl(1) > 0 Then glLSC(mNoTeams).ConfPct = teamStandings.CW(1) / (teamStandings.CW(1) + teamStandings.cl(1))
-                                Else
-                                    glLSC(mNoTeams).ConfPct = CSng((teamStandings.CW(1) + (teamStandings.CT(1) / 2)) / (teamStandings.CW(1) + teamStandings.cl(1) + teamStandings.CT(1)))
-                                End If
-                            End If
+                            If teamStandings.CW(1) + teamStandings.cl(1) + teamStandings.CT(1) > 0 Then glLSC(mNoTeams).ConfPct = fStandPct(teamStandings.CW(1), teamStandings.cl(1), teamStandings.CT(1))
                             glLSC(mNoTeams).NPDiv = teamStandings.PFD - teamStandings.PAD
                             glLSC(mNoTeams).NPTot = teamStandings.PF - teamStandings.PA
                             glLSC(mNoTeams).W = teamStandings.W
