@@ -141,7 +141,7 @@ Module Database_Rate_Players
         ' His own running: scramble yards and sneaks, and the run card when he carries.
         If s(12) > 0 Then
             SetRunCard(p)
-            p.QBRB.Runs = CSng(fClamp(Math.Round((s(13) / s(12) * 100 - 120 - p.RB.LGR * 20) / 20), 1, 10))
+            p.QBRB.Runs = fClamp(Math.Round((s(13) / s(12) * 100 - 120 - p.RB.LGR * 20) / 20), 1, 10)
             p.QBRB.Sneak = CInt(fClamp(5 - s(15), 1, 5))
         End If
         SaveQB(i)
@@ -235,8 +235,8 @@ Module Database_Rate_Players
             Dim lgAvg As Single = mGLRecAvg
             If lgAvg <= 0 Then lgAvg = ypr
             .PRR = CInt(fClamp(Math.Round(6 - cpg), 1, 7))
-            .PCRS = CSng(fClamp(Math.Round(cpg - 4), -5, 5))
-            .PCRL = CSng(fClamp(Math.Round((ypr - lgAvg) / 1.5), -5, 5))
+            .PCRS = fClamp(Math.Round(cpg - 4), -5, 5)
+            .PCRL = fClamp(Math.Round((ypr - lgAvg) / 1.5), -5, 5)
             .Yds(1) = CInt(fClamp(Math.Round(ypr / 3), 1, 5))
             .Yds(0) = CInt(fClamp(.Yds(1) - 2, 1, 5))
             Dim d As Integer
