@@ -24,10 +24,10 @@ Module Stadium_Toss
             mWinner = .Toss
             ' The second half has no new toss: the loser of the opening one has the choice, which
             ' also puts the teams at the other ends (TossChoose).
-            If glGA(glGlobal.RTSGame).Quarter = 3 Then mWinner = 1 - .Toss : mCall = -1
+            If glGA(glGlobal.RTSGame).Quarter = Q3 Then mWinner = 1 - .Toss : mCall = -1
             ' Overtime gets its own toss; the opening one was drawn with the game. Over the internet
             ' the host drew it with the game as well (SendInternetGame), so both copies agree.
-            If glGA(glGlobal.RTSGame).Quarter > 4 Then
+            If glGA(glGlobal.RTSGame).Quarter > Q4 Then
                 If glInternet.Connected Then mWinner = glGA(glGlobal.RTSGame).OTToss Else mWinner = CInt(fRand(2, 0)) - 1
                 glGA(glGlobal.RTSGame).OTToss = mWinner
             End If
@@ -51,7 +51,7 @@ Module Stadium_Toss
         With glGame(glGlobal.RTSGame)
             glSeasonW.bdr_toss.Background = New SolidColorBrush(glSkin.Back_D)
             glSeasonW.bdr_toss.Background.Opacity = glUserOpt.Stadium_Opacity
-            If glGA(glGlobal.RTSGame).Quarter > 4 Then s = "OVERTIME COIN TOSS" Else s = "COIN TOSS"
+            If glGA(glGlobal.RTSGame).Quarter > Q4 Then s = "OVERTIME COIN TOSS" Else s = "COIN TOSS"
             AddGridTB(g, s, New SolidColorBrush(glSkin.High), 0, 0, "CB", 24)
             AddGridTB(g, fGetTossTeam(0) & " at " & fGetTossTeam(1), glGlobal.fBrush, 1, 0, "CW", 18)
             If glSeasonOpt.Weather Then
@@ -101,7 +101,7 @@ Module Stadium_Toss
             If Not mEditWeather Then AddGridTB(g, s, New SolidColorBrush(glSkin.High), 3, 0, "CWM", 18)
 
             ' Weather and cancelling belong to a local game that has not started.
-            If Not mEditWeather And Not glInternet.Connected And Not .Started And glGA(glGlobal.RTSGame).Quarter = 1 And mChoice = 0 Then
+            If Not mEditWeather And Not glInternet.Connected And Not .Started And glGA(glGlobal.RTSGame).Quarter = Q1 And mChoice = 0 Then
                 Dim stk2 As New StackPanel
                 stk2.Orientation = Orientation.Horizontal
                 stk2.HorizontalAlignment = HorizontalAlignment.Center
@@ -155,7 +155,7 @@ Module Stadium_Toss
     Public Sub TossChoose(ByVal iChoice As Integer)
         mChoice = iChoice
         With glGame(glGlobal.RTSGame)
-            If glGA(glGlobal.RTSGame).Quarter > 4 Then
+            If glGA(glGlobal.RTSGame).Quarter > Q4 Then
                 glGA(glGlobal.RTSGame).OTTossChoice = iChoice
             ElseIf mCall <> -1 Then ' the opening choice stays recorded
                 glGA(glGlobal.RTSGame).TossChoice = iChoice
