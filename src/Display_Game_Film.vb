@@ -128,7 +128,7 @@ Module Display_Game_Film
         Next
         If p IsNot Nothing Then
             Dim s As String = fGetTH(p.Qtr) & " Qtr"
-            If p.Qtr > 4 Then s = "OT"
+            If p.Qtr > Q4 Then s = "OT"
             AddGridTB(g, s, New SolidColorBrush(glSkin.High), 0, 1, "C", 16)
             AddGridTB(g, Format(Int(p.Time / 60), "#0") & ":" & Format(p.Time Mod 60, "00"), New SolidColorBrush(glSkin.High), 1, 1, "CB", 24)
             s = fGetTH(p.Down) & " & " & Format(p.ToGo, "") & " on the " & fGetYL(p.YardLine)
