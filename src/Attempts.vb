@@ -73,7 +73,7 @@ Module Attempts
         If sOUT > 0 And sIN = 0 Then fAdjustAttVNew = CInt(sATT * (sGPT / sOUT))
         ' For example, sIN 5 means 4 games missed, so 100 × 16 / 12 gives 133. The check prevents
         ' division by zero.
-        If sIN > 0 And sOUT = 0 Then If (sGPT - sIN) > 0 Then fAdjustAttVNew = CInt(Int(sATT) * sGPT) / (sGPT - sIN)
+        If sIN > 0 And sOUT = 0 Then If (sGPT - sIN) > 0 Then fAdjustAttVNew = Int(sATT) * sGPT / (sGPT - sIN)
         ' Games played are sOUT − sIN after the decrement. For example, sIN 5 and sOUT 12 give 8
         ' games, doubling the attempts.
         If sIN > 0 And sOUT > 0 Then If (sOUT - sIN) > 0 Then fAdjustAttVNew = CInt(sATT * (sGPT / (sOUT - sIN)))
