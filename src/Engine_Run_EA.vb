@@ -37,7 +37,7 @@ Module Engine_Run_EA
 
             ' And binds tighter than Or, so a test option forces a penalty check whatever the dice
             ' show.
-            If sDiceA = 1 And CInt(sDice Mod 10) <= .PenCheck Or (glUserOpt.Test_PenRun Or glUserOpt.Test_PenDefHold) Then GetPenalty(1)
+            If sDiceA = 1 And sDice Mod 10 <= .PenCheck Or (glUserOpt.Test_PenRun Or glUserOpt.Test_PenDefHold) Then GetPenalty(1)
 
 
             ' Usage is counted only when no penalty has wiped out the play; EARAI never goes below
