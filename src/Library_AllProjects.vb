@@ -284,7 +284,7 @@ Module Library_AllProjects
             sVal = -CSng(Math.Round(-sVal, 1))
 
         End If
-        Return CSng(sVal)
+        Return sVal
     End Function
 
     Public Sub SerializeBinary(ByRef sObj As Object, sFile As String)
