@@ -52,7 +52,7 @@ Module File_Stadiums
         End If
         tmpStadiums.Add(tmpPlayoff_Stadium)
 
-        SerializeBinary(tmpStadiums, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\Stadium_Backup.s10")
+        SerializeBinary(tmpStadiums, glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\Stadium_Backup.s10")
 
     End Sub
     Public Sub RestoreStadiums()
@@ -63,8 +63,8 @@ Module File_Stadiums
 
         ' Without the backup file there is nothing to restore. The loops below need at least teams
         ' plus games plus one entries, read in the same order they were written.
-        If File.Exists(glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\Stadium_Backup.s10") Then
-            DeSerializeBinary(tStadiums, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\Stadium_Backup.s10")
+        If File.Exists(glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\Stadium_Backup.s10") Then
+            DeSerializeBinary(tStadiums, glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\Stadium_Backup.s10")
         Else
             Exit Sub
         End If
@@ -108,9 +108,9 @@ Module File_Stadiums
         SaveStadiums()
 
         ' Team, schedule and options are written back after the stadium IDs above are reassigned.
-        LSBinary(glTeamDB, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\team.s10", False)
-        LSBinary(glScheduleDB, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\schedule.s10", False)
-        LSBinary(glSeasonOpt, glUserPath & fGetSeasonDir() & "\" & CStr(glGlobal.Year) & "\options.s10", False)
+        LSBinary(glTeamDB, glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\team.s10", False)
+        LSBinary(glScheduleDB, glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\schedule.s10", False)
+        LSBinary(glSeasonOpt, glUserPath & fGetSeasonDir() & "\" & glGlobal.Year & "\options.s10", False)
 
         SortStadiums(glUserOpt.College)
     End Sub
@@ -170,7 +170,7 @@ Module File_Stadiums
 
                 glStadiumsCDB.Add(tStadium)
                 SerializeBinary(glStadiumsCDB, glUserPath & "Data\StadiumsC.s10")
-                SortStadiums(CBool(glUserOpt.College))
+                SortStadiums(glUserOpt.College)
                 ' The new entry's ID is the last index of the list after the add.
                 FindStadiumID = glStadiumsCDB.Count - 1
             End If
