@@ -708,7 +708,7 @@ Module Sound_Sound
 
             If glGlobal.Channel Then
                 ' User volume is a percentage: 80 becomes 0.8 on the channel.
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.Channel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
                 Bass.BASS_ChannelPlay(glGlobal.Channel, False)
@@ -864,7 +864,7 @@ Module Sound_Sound
 
             If glGlobal.GameIntroChannel Then
                 Dim Vol As Single
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.GameIntroChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
                 Bass.BASS_ChannelPlay(glGlobal.GameIntroChannel, False)
@@ -895,7 +895,7 @@ Module Sound_Sound
 
             If glGlobal.GameRTSChannel Then
                 Dim Vol As Single
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.GameRTSChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
 
@@ -930,7 +930,7 @@ Module Sound_Sound
             If glGlobal.SATGameLoopChannel Then
                 Dim Vol As Single
                 ' Example: a volume of 80 gives 0.6.
-                Dim VolumeSetting As Double = CDbl((glUserOpt.Volume / 100) * 0.75)         ' set to .75 to be the same as the original Crowd.wav, which was clipping
+                Dim VolumeSetting As Double = (glUserOpt.Volume / 100) * 0.75         ' set to .75 to be the same as the original Crowd.wav, which was clipping
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.SATGameLoopChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
 
@@ -978,7 +978,7 @@ Module Sound_Sound
 
             If glGlobal.SATIntroChannel Then
                 Dim Vol As Single
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.SATIntroChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
                 Bass.BASS_ChannelPlay(glGlobal.SATIntroChannel, False)
@@ -1011,7 +1011,7 @@ Module Sound_Sound
             glGlobal.FightChannel = Bass.BASS_StreamCreateFile(Sound, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
 
             If glGlobal.FightChannel Then
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.FightChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
                 Bass.BASS_ChannelPlay(glGlobal.FightChannel, False)
@@ -1042,7 +1042,7 @@ Module Sound_Sound
             glGlobal.TDChannel = Bass.BASS_StreamCreateFile(Sound, 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
 
             If glGlobal.TDChannel Then
-                Dim VolumeSetting As Double = CDbl(glUserOpt.Volume / 100)
+                Dim VolumeSetting As Double = glUserOpt.Volume / 100
                 Vol = CSng(VolumeSetting)
                 Bass.BASS_ChannelSetAttribute(glGlobal.TDChannel, BASSAttribute.BASS_ATTRIB_VOL, Vol)
                 Bass.BASS_ChannelPlay(glGlobal.TDChannel, False)
