@@ -1488,8 +1488,8 @@ Friend Module Legacy_Load
                                     If LCase(.sName) = LCase(P) Then
                                         If LCase(.cName) = LCase(P2) Then
                                             For i = 1 To 70
-                                                .RealStatsT(i) = CSng(QB(i))
-                                                .RealStatsS(i) += CSng(QB(i))
+                                                .RealStatsT(i) = QB(i)
+                                                .RealStatsS(i) += QB(i)
                                             Next
                                         End If
                                     End If
@@ -1505,8 +1505,8 @@ Friend Module Legacy_Load
                                     If LCase(.sName) = LCase(P) Then
                                         If LCase(.cName) = LCase(P2) Then
                                             For i = 1 To 70
-                                                .RealStatsT(i) = CSng(QB(i))
-                                                .RealStatsS(i) += CSng(QB(i))
+                                                .RealStatsT(i) = QB(i)
+                                                .RealStatsS(i) += QB(i)
                                             Next
                                         End If
                                     End If
