@@ -227,10 +227,10 @@ Module Archive_Stats
 		'Do percents here
 		If iStat.Data(2) > 0 Then
 			If glUserOpt.College Then
-				D(1) = CSng(iStat.Data(3) / (iStat.Data(2)) * 100)
-				D(4) = CSng(iStat.Data(4) / iStat.Data(2))
-				D(2) = CSng(iStat.Data(6) / iStat.Data(2) * 100)
-				D(3) = CSng(iStat.Data(7) * 100 / iStat.Data(2))
+				D(1) = iStat.Data(3) / (iStat.Data(2)) * 100
+				D(4) = iStat.Data(4) / iStat.Data(2)
+				D(2) = iStat.Data(6) / iStat.Data(2) * 100
+				D(3) = iStat.Data(7) * 100 / iStat.Data(2)
 				' Example: Data(2)=30, Data(3)=20, Data(4)=250, Data(6)=2, Data(7)=1 gives 66.67 +
 				' 22 - 6.67 + 70 = 152.
 				iStat.Data(91) = CSng(D(1) + D(2) * 3.3 - (2 * D(3)) + 8.4 * D(4))
