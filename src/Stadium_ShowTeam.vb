@@ -1548,7 +1548,7 @@ Module Stadium_ShowTeam
                             ' Intended(2) 3 it is 12 - 8 - 3 = 1. Once i1 drops to zero or below,
                             ' each pass range below loses 4 * |i1 - 1|. So i1 of 0 costs 4 and i1
                             ' of -2 costs 12.
-                            Dim i1 As Integer = CInt(((.Rec.CPG + 1) * 2) - (.Intended(1) * 2) - .Intended(2))
+                            Dim i1 As Integer = ((.Rec.CPG + 1) * 2) - (.Intended(1) * 2) - .Intended(2)
                             Dim extra As String = ""
                             Dim bt As Brush = glGlobal.fBrush
                             If .InjTemp <> 0 Then bt = New SolidColorBrush(glSkin.Disable)
