@@ -569,7 +569,7 @@ Module Database_PV
                     .P.PV = ((100 + (fudge1 * 20)) * glOptions.PVAdj(7))
                     .P.PVBase = .P.PV
                     If .P.BaseP_Att < 40 And .P.PV > 60 Then
-                        .P.PV = ((.P.PV * CInt(.P.BaseP_Att)) + ((40 - CInt(.P.BaseP_Att)) * 60)) / 40
+                        .P.PV = ((.P.PV * .P.BaseP_Att) + ((40 - .P.BaseP_Att) * 60)) / 40
                     End If
                 End If
             End With
@@ -607,7 +607,7 @@ Module Database_PV
                     .KR.PV = ((100 + (fudge1 * 20)) * glOptions.PVAdj(8))
                     .KR.PVBase = .KR.PV
                     If .KR.BaseKR_Att < 40 And .KR.PV > 60 Then
-                        .KR.PV = ((.KR.PV * CInt(.KR.BaseKR_Att)) + ((40 - CInt(.KR.BaseKR_Att)) * 60)) / 40
+                        .KR.PV = ((.KR.PV * .KR.BaseKR_Att) + ((40 - .KR.BaseKR_Att) * 60)) / 40
                     End If
                 End If
             End With
@@ -642,7 +642,7 @@ Module Database_PV
                     .PR.PVBase = .PR.PV
                     ' Punt returners use a 30-attempt threshold instead of 40.
                     If .PR.BasePR_Att < 30 And .PR.PV > 60 Then
-                        .PR.PV = ((.PR.PV * CInt(.PR.BasePR_Att)) + ((30 - CInt(.PR.BasePR_Att)) * 60)) / 30
+                        .PR.PV = ((.PR.PV * .PR.BasePR_Att) + ((30 - .PR.BasePR_Att) * 60)) / 30
                     End If
                 End If
             End With
