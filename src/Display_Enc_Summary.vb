@@ -558,7 +558,7 @@ Module Display_Enc_Summary
                         End If
                     Else
                         If .PORecord(0) > iTop Then
-                            iTop = CInt(.PORecord(0))
+                            iTop = .PORecord(0)
                             [sTop] = Format(ecPJ)
                         ElseIf .PORecord(0) = iTop Then
                             [sTop] &= ":" & Format(ecPJ)
