@@ -66,7 +66,7 @@ Module Engine_Run_QBStuff
             End If
 
             ' Checked only after the delay exit, so a delay never also draws this penalty.
-            If glUserOpt.Test_PenRun Or glUserOpt.Test_PenDefHold Or (sDiceA = 1 And CInt(sDice Mod 10) <= .PenCheck) Then GetPenalty(1)
+            If glUserOpt.Test_PenRun Or glUserOpt.Test_PenDefHold Or (sDiceA = 1 And sDice Mod 10 <= .PenCheck) Then GetPenalty(1)
 
             If .Play.NoPlay Then Exit Sub
 
