@@ -416,7 +416,7 @@ Module Setup
                                 End If
                             ' Linebackers fill the first empty slot up to LBLine.
                             Case 18 To 20
-                                For jj = 1 To CInt(LBLine)
+                                For jj = 1 To LBLine
                                     If glGame(glGlobal.RTSGame).Teams(iT).LBStarters(jj) = 0 Then
                                         glGame(glGlobal.RTSGame).Teams(iT).LBStarters(jj) = n
                                         Exit For
