@@ -372,7 +372,7 @@ spPart2:
             ' MLPD and Yds derive from LPD, so LPD must be set first.
             .MLPD = fGetMLPD(.LPD)
             .Yds = fGetYDS(.LPD)
-            .Sack = Math.Round(CInt(.DefSack + .AllS_DefSack - 30), 1)
+            .Sack = Math.Round(.DefSack + .AllS_DefSack - 30, 1)
             ' E.g. a sum of 55 gives (55 - 40) / 10 = 1.5.
             .Intercept = Math.Round(((.DefInt + .AllS_DefInt) - 40) / 10, 1)
         End With
