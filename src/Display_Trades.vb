@@ -408,7 +408,7 @@ Module Display_Trades
                     ' Defensive entries store a negative index so that one array can hold both
                     ' player tables. Positive values index glPlayersDB, and negated negative
                     ' values index glDefDB.
-                    sValue(Ind1) = -CInt(iD)
+                    sValue(Ind1) = -iD
                     Select Case s.Def.OffPos
                         Case 7
                             sName(Ind1) = "15" & s.sName & s.cName
@@ -425,7 +425,7 @@ Module Display_Trades
                     ' create Order values.
                     Ind1 += 1
                     Ind(Ind1) = Ind1
-                    sValue(Ind1) = -CInt(iD)
+                    sValue(Ind1) = -iD
                     Select Case s.Def.DefPos
                         Case 15 '.DE
                             sName(Ind1) = "18" & s.sName & s.cName
