@@ -283,7 +283,7 @@ Module HTML_Best
                         If glPStats(glSortNo(n)).Data(sRSort) = sFSort Then
                             If sName <> "" Then sName = sName + ", "
                             ' Data(0) is the player's UID, used for the name, year and team.
-                            sName = sName + Trim(glUIDDB(glPStats(glSortNo(n)).Data(0)).Name).ToString & fGetPYear(glPStats(glSortNo(n)).Data(0), False)
+                            sName = sName + Trim(glUIDDB(glPStats(glSortNo(n)).Data(0)).Name) & fGetPYear(glPStats(glSortNo(n)).Data(0), False)
                             sName = sName & " (" & fGetTeamP(glPStats(glSortNo(n)).Data(0)) & ")"
 
                         Else
