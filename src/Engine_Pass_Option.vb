@@ -547,7 +547,7 @@ Module Engine_Pass_Option
                 ' "LG" gains 10 yards per LGR point, after any fatigue halving. LGR 3 gives 30.
                 .Play.ReturnYds = FirstLine * 10
             Else
-                .Play.ReturnYds = CInt(CDbl(Val(BreakList)))
+                .Play.ReturnYds = CInt(Val(BreakList))
             End If
 
             SetRAdd(Temp, .Dice(3), .Dice(1))
