@@ -22,7 +22,7 @@ Module Display_ImportSchedule
     Dim dra As System.IO.FileInfo
     For Each dra In diar1
       ' Drops the last four characters as the extension, so "1951.txt" matches year 1951.
-      If Len(dra.Name) >= 4 AndAlso Left(dra.Name, Len(dra.Name) - 4) = CStr(glGlobal.Year) Then Return (True)
+      If Len(dra.Name) >= 4 AndAlso Left(dra.Name, Len(dra.Name) - 4) = glGlobal.Year Then Return (True)
     Next
 
     Return (False)
