@@ -56,7 +56,7 @@ Partial Module Display_TeamRoster
         For ii = 1 To UBound(glSortNo)
             g.RowDefinitions.Add(New RowDefinition())
 
-            p = glPlayersDB(CInt(glSortNo(ii)))
+            p = glPlayersDB(glSortNo(ii))
             kk = fInactive(p.GIn, p.GOut)
             pp = ""
 
@@ -171,7 +171,7 @@ Partial Module Display_TeamRoster
         For ii = 1 To UBound(glSortNo)
             g.RowDefinitions.Add(New RowDefinition())
 
-            p = glPlayersDB(CInt(glSortNo(ii)))
+            p = glPlayersDB(glSortNo(ii))
             kk = fInactive(p.GIn, p.GOut)
             pp = ""
 
@@ -275,7 +275,7 @@ Partial Module Display_TeamRoster
         For ii = 1 To UBound(glSortNo)
             g.RowDefinitions.Add(New RowDefinition())
 
-            p = glPlayersDB(CInt(glSortNo(ii)))
+            p = glPlayersDB(glSortNo(ii))
             kk = fInactive(p.GIn, p.GOut)
             pp = ""
 
