@@ -425,7 +425,7 @@ Module Display_Options
                 ' IsChecked is set before the handler is attached, so building the screen does not
                 ' write back to glSeasonRules. GroupName must differ between groups in the same
                 ' window, or WPF would make them exclusive with each other.
-                .Tag = Format(i) : .GroupName = "FGRestart" : .IsChecked = CBool(glSeasonRules.FGYL = i)
+                .Tag = Format(i) : .GroupName = "FGRestart" : .IsChecked = (glSeasonRules.FGYL = i)
             End With
             AddHandler rb.Checked, AddressOf FGYL_Checked
             stkTemp.Children.Add(rb)
@@ -449,7 +449,7 @@ Module Display_Options
             End Select
             Dim rb As RadioButton = GetOptionsRadioButton(s)
             With rb
-                .Tag = Format(i) : .GroupName = "KOYL" : .IsChecked = CBool(glSeasonRules.KOYL = i)
+                .Tag = Format(i) : .GroupName = "KOYL" : .IsChecked = (glSeasonRules.KOYL = i)
             End With
             AddHandler rb.Checked, AddressOf KOYL_Checked
             stkTemp.Children.Add(rb)
@@ -472,7 +472,7 @@ Module Display_Options
             End Select
             Dim rb As RadioButton = GetOptionsRadioButton(s)
             With rb
-                .Tag = Format(i) : .GroupName = "KOOB" : .IsChecked = CBool(glSeasonRules.KOOBRule = i)
+                .Tag = Format(i) : .GroupName = "KOOB" : .IsChecked = (glSeasonRules.KOOBRule = i)
             End With
             AddHandler rb.Checked, AddressOf KOOB_Checked
             stkTemp.Children.Add(rb)
@@ -498,7 +498,7 @@ Module Display_Options
             End Select
             Dim rb As RadioButton = GetOptionsRadioButton(s)
             With rb
-                .Tag = Format(i) : .GroupName = "Fumble" : .IsChecked = CBool(glSeasonRules.FumbleRet = i)
+                .Tag = Format(i) : .GroupName = "Fumble" : .IsChecked = (glSeasonRules.FumbleRet = i)
             End With
             AddHandler rb.Checked, AddressOf Fumble_Checked
             stkTemp.Children.Add(rb)
