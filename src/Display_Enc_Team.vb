@@ -182,7 +182,7 @@ Module Display_Enc_Team
         For X = 0 To UBound(Titles)
             ' Menu numbers are 1-based to match the Case values in ShowEncTeamMenu. The item at
             ' index TeamMenu - 1 is passed True.
-            glSeasonW.stk_EncteamMenu.Children.Add(MenuBorder(Format(X + 1, ""), Titles(X), CBool(X = glGlobal.TeamMenu - 1), "ENCTEAM", CInt((glSeasonW.ActualWidth / 15)), 0, False))
+            glSeasonW.stk_EncteamMenu.Children.Add(MenuBorder(Format(X + 1, ""), Titles(X), X = glGlobal.TeamMenu - 1, "ENCTEAM", CInt((glSeasonW.ActualWidth / 15)), 0, False))
         Next
 
         Dim cmbbox As New ComboBox
