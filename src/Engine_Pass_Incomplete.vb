@@ -27,7 +27,7 @@ Module Engine_Pass_Incomplete
 			End If
 
 			' Caps the throw at the goal line, so from the 95 a 10-yard catch becomes 5.
-			If (.Play.OriginalYardLine + .PassCatch) > 99 Then .PassCatch = CInt(100 - .Play.OriginalYardLine)
+			If (.Play.OriginalYardLine + .PassCatch) > 99 Then .PassCatch = 100 - .Play.OriginalYardLine
 
 			' Only a pass ending exactly at the goal line qualifies: under IncTo20, a fourth-down
 			' incompletion into the end zone moves the ball back to the 80, except on an extra
@@ -72,7 +72,7 @@ Module Engine_Pass_Incomplete
 
 			GetPassCatch()
 
-			If (.YardLine + .PassCatch) > 99 Then .PassCatch = CInt(100 - .Play.OriginalYardLine)
+			If (.YardLine + .PassCatch) > 99 Then .PassCatch = 100 - .Play.OriginalYardLine
 
 			ShowComm("Incomplete\Inc-UP", "CatchUP", "", False, False)
 		End With
