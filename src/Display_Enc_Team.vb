@@ -627,7 +627,7 @@ Module Display_Enc_Team
 
 
                             AddGridRow(gTitle, 0)
-                            gTitle.Children.Add(AddEncGame(glEncGamesP(.ChampID), CInt(gTitle.RowDefinitions.Count - 1), .ChampionshipGame, .ChampID, True))
+                            gTitle.Children.Add(AddEncGame(glEncGamesP(.ChampID), gTitle.RowDefinitions.Count - 1, .ChampionshipGame, .ChampID, True))
 
                         End If
                     End With
