@@ -273,9 +273,9 @@ Module Engine_Pass_Interception
                     ' Tables are read in two-character fields indexed by TD, plus a one-digit
                     ' multiplier of Dice(3). For example, TD = 3 reads "50" and "6", giving 50 + 6
                     ' × Dice(3).
-                    Game.Play.ReturnYds = CDbl(Val(Mid$("504030201010", 1 + (TD - 3) * 2, 2)))
-                    Game.Play.ReturnYds = CDbl(Game.Play.ReturnYds + CDbl(Val(Mid$("666664", TD - 2, 1)) * Game.Dice(3)))
-                    If CDbl(Val(Mid$("666664", TD - 2, 1))) Mod 2 = 0 Then
+                    Game.Play.ReturnYds = Val(Mid$("504030201010", 1 + (TD - 3) * 2, 2))
+                    Game.Play.ReturnYds = Game.Play.ReturnYds + Val(Mid$("666664", TD - 2, 1)) * Game.Dice(3)
+                    If Val(Mid$("666664", TD - 2, 1)) Mod 2 = 0 Then
                         If glInternet.Connected Then IRN("Int Yds +")
                         Game.Play.ReturnYds = Game.Play.ReturnYds
                     End If
@@ -285,33 +285,33 @@ Module Engine_Pass_Interception
                     Game.Play.ReturnYds = 100 - Game.YardLine
                     AutoTD = True
                 Else
-                    Game.Play.ReturnYds = CDbl(Val(Mid$("60504030201000", 1 + (TD - 2) * 2, 2)))
-                    Game.Play.ReturnYds = CDbl(Game.Play.ReturnYds + CDbl(Val(Mid$("4211111", TD - 1, 1)) * Game.Dice(3)))
-                    If CDbl(Val(Mid$("4211111", TD - 1, 1))) Mod 2 = 0 Then
+                    Game.Play.ReturnYds = Val(Mid$("60504030201000", 1 + (TD - 2) * 2, 2))
+                    Game.Play.ReturnYds = Game.Play.ReturnYds + Val(Mid$("4211111", TD - 1, 1)) * Game.Dice(3)
+                    If Val(Mid$("4211111", TD - 1, 1)) Mod 2 = 0 Then
                         If glInternet.Connected Then IRN("Int Yds +")
                         Game.Play.ReturnYds = Game.Play.ReturnYds
                     End If
                 End If
             Case Is < 41
-                Game.Play.ReturnYds = CDbl(Val(Mid$("4040303020150500", 1 + (TD - 1) * 2, 2)))
-                Game.Play.ReturnYds = CDbl(Game.Play.ReturnYds + CDbl(Val(Mid$("62211111", TD, 1)) * Game.Dice(3)))
-                If CDbl(Val(Mid$("62211111", TD, 1))) Mod 2 = 0 Then
+                Game.Play.ReturnYds = Val(Mid$("4040303020150500", 1 + (TD - 1) * 2, 2))
+                Game.Play.ReturnYds = Game.Play.ReturnYds + Val(Mid$("62211111", TD, 1)) * Game.Dice(3)
+                If Val(Mid$("62211111", TD, 1)) Mod 2 = 0 Then
                     If glInternet.Connected Then IRN("Int Yds +")
                     Game.Play.ReturnYds = Game.Play.ReturnYds
                 End If
             Case Is < 61
-                Game.Play.ReturnYds = CDbl(Val(Mid$("4030231813080300", 1 + (TD - 1) * 2, 2)))
+                Game.Play.ReturnYds = Val(Mid$("4030231813080300", 1 + (TD - 1) * 2, 2))
                 Game.Play.ReturnYds = Game.Play.ReturnYds + Game.Dice(3)
             Case Is < 81
-                Game.Play.ReturnYds = CDbl(Val(Mid$("3020131007030000", 1 + (TD - 1) * 2, 2)))
+                Game.Play.ReturnYds = Val(Mid$("3020131007030000", 1 + (TD - 1) * 2, 2))
                 Game.Play.ReturnYds = Game.Play.ReturnYds + Game.Dice(3)
             Case Is < 96
-                Game.Play.ReturnYds = CDbl(Val(Mid$("0000000000000000", 1 + (TD - 1) * 2, 2)))
-                Game.Play.ReturnYds = CDbl(Game.Play.ReturnYds + CDbl(Val(Mid$("32111100", TD, 1)) * Game.Dice(3)))
+                Game.Play.ReturnYds = Val(Mid$("0000000000000000", 1 + (TD - 1) * 2, 2))
+                Game.Play.ReturnYds = Game.Play.ReturnYds + Val(Mid$("32111100", TD, 1)) * Game.Dice(3)
             Case Else
                 ' The two-character fields hold negative values here, so TD 1 reads -5 and TD 8
                 ' reads -9.
-                Game.Play.ReturnYds = CDbl(Val(Mid$("-5-5-5-7-7-7-7-9", 1 + (TD - 1) * 2, 2)))
+                Game.Play.ReturnYds = Val(Mid$("-5-5-5-7-7-7-7-9", 1 + (TD - 1) * 2, 2))
                 Game.Play.ReturnYds = Game.Play.ReturnYds + Game.Dice(3)
         End Select
 
