@@ -357,6 +357,7 @@ Module Library_AllProjects
                                 IO.FileAccess.Read, IO.FileShare.None)
                     blnFileOpen = True
                     Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    formatter.Binder = New SaveFileBinder
                     sObj = formatter.Deserialize(input)
                     input.Close()
 
@@ -392,6 +393,33 @@ Module Library_AllProjects
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' DeSerializeBinary builds only the program's own types and the values, arrays and
+    ''' collections they hold. Any other type named in a file stops the load, so a save file
+    ''' cannot make the formatter create and run other classes.
+    ''' </summary>
+    Private Class SaveFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName)
+            If t Is Nothing OrElse Not fSaveFileType(t) Then Throw New System.Runtime.Serialization.SerializationException("Type not allowed in a save file - " & typeName)
+            Return t
+        End Function
+
+        Private Shared Function fSaveFileType(t As Type) As Boolean
+            If t.HasElementType Then Return fSaveFileType(t.GetElementType)
+            If t.IsGenericType Then
+                For Each a As Type In t.GetGenericArguments
+                    If Not fSaveFileType(a) Then Return False
+                Next
+            End If
+            If t.Assembly Is GetType(SaveFileBinder).Assembly Then Return True
+            If t.IsPrimitive Or t Is GetType(String) Or t Is GetType(Decimal) Or t Is GetType(Date) Then Return True
+            Return t.Namespace = "System.Collections.Generic" Or t.Namespace = "System.Collections.ObjectModel" Or t.FullName = "System.Windows.Point"
+        End Function
+    End Class
     Public Function fIsFile(sFile As String) As Boolean
 
         If IO.File.Exists(sFile) Then

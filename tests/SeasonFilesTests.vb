@@ -101,6 +101,24 @@ Public Class SeasonFilesTests
     End Sub
 
     ''' <summary>
+    ''' A save file that holds a type the program never saves is refused: nothing is built from
+    ''' it and what is in memory stays.
+    ''' </summary>
+    <Fact> Public Sub ASaveFileHoldingAnotherTypeIsRefused()
+        Dim sDir As String = NewDir()
+        Dim sFile As String = IO.Path.Combine(sDir, "options.s10")
+        Dim other As Object = New Text.StringBuilder("not a season")
+        LSBinary(other, sFile, False)
+        Dim opt As Object = New c_SeasonOptionsDB With {.Exhibition = True}
+        Try
+            LSBinary(opt, sFile, True)
+        Catch
+        End Try
+        Assert.IsType(Of c_SeasonOptionsDB)(opt)
+        IO.Directory.Delete(sDir, True)
+    End Sub
+
+    ''' <summary>
     ''' Importing the earlier version's songs and pictures (season tools) copies each folder with
     ''' its sub-folders and leaves a file the user already has.
     ''' </summary>
