@@ -142,7 +142,7 @@ Module Engine_Timing
             If .Play.ShowStats.YPass400 Then AddRZHigh("400 Yards Passing", .Players(.OldPoss).Players(.Play.VeryOriginalQB).UID, .OldPoss)
             If .Play.ShowStats.YPass500 Then AddRZHigh("500 Yards Passing", .Players(.OldPoss).Players(.Play.VeryOriginalQB).UID, .OldPoss)
             If .Play.ShowStats.YRush1000 Then AddRZHigh("1,000 Yards Rushing", .Players(.OldPoss).Players(.Play.Player).UID, .OldPoss)
-            If .Play.ShowStats.YRush1000 Then AddRZHigh("2,000 Yards Rushing", .Players(.OldPoss).Players(.Play.Player).UID, .OldPoss)
+            If .Play.ShowStats.YRush2000 Then AddRZHigh("2,000 Yards Rushing", .Players(.OldPoss).Players(.Play.Player).UID, .OldPoss)
             If .Play.ShowStats.YRec1000 Then AddRZHigh("1,000 Yards Receiving", .Players(.OldPoss).Players(.Play.Player).UID, .OldPoss)
             ' On play 6 the rushing yards belong to the quarterback, so the highlight goes to
             ' VeryOriginalQB rather than Player.
