@@ -136,7 +136,7 @@ Module Display_TB_WC
         ' duplicate numbers.
         Dim check As String = "111111111111111111111"
         For i = 1 To mNoTBs
-            If Val(mText(i)) > mNoTBs Then
+            If Val(mText(i)) > mNoTBs Or Val(mText(i)) < 0 Then
                 mOK = False
             ElseIf Val(mText(i)) > 0 Then
                 If Mid(check, Val(mText(i)), 1) = "0" Then
