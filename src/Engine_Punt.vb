@@ -401,9 +401,9 @@ End Sub
             ShowDD()
 
             If .Play.PuntInj = True Then
-                ' An injured punter is replaced by the kicker. Punter is stored negated, Player
-                ' holds the kicker, and fixed values qB 0 and rL 4 are used.
-                .Play.Punter = -.Kick(.Poss)
+                ' An injured punter is replaced by the kicker. Punter and Player hold the
+                ' kicker, and fixed values qB 0 and rL 4 are used.
+                .Play.Punter = .Kick(.Poss)
                 .Play.Player = .Kick(.Poss)
                 ShowComm("Punt\Punt", "PuntInj")
                 PuntDefenseComm()
