@@ -127,7 +127,7 @@ Module Archive_Scoring
                 If .Down = 5 And .Play.NeedXP = False Then
                     glGA(glGlobal.RTSGame).GATeam(EnumGA_Team.gaFourthDown, .Poss) += 1
                     glGA(glGlobal.RTSGame).GADrive(glGA(glGlobal.RTSGame).GADrive.Count - 1).YardsGained = .YardLine - glGA(glGlobal.RTSGame).GADrive(glGA(glGlobal.RTSGame).GADrive.Count - 1).DriveBegan
-                    glGA(glGlobal.RTSGame).GADrive(glGA(glGlobal.RTSGame).GADrive.Count - 1).Result = DriveEnum.dPuntReturn
+                    glGA(glGlobal.RTSGame).GADrive(glGA(glGlobal.RTSGame).GADrive.Count - 1).Result = DriveEnum.dDowns
                     ChangePossession(True, True)
                     ShowComm("Other\Down", "Downs", "", False, False)
                 End If

@@ -508,7 +508,7 @@ Module enums
         dFG = 2
         dMissedFG = 3
         dSafety = 9
-        dPuntReturn = 10
+        dDowns = 10
         dReturnTD = 17
     End Enum
 
