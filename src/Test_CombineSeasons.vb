@@ -187,9 +187,9 @@ Module Test_CombineSeasons
         fsScheduleIP.Close()
 
         tStringS = glUserPath & "\" & iYear & "_" & "Starts.txt"
-        ' Without a starts file the method returns here, before the Keep flags are set and before
-        ' the final LoadSaveSeason call.
-        If System.IO.File.Exists(tStringS) = False Then Exit Sub
+        ' Without a starts file the new schedule is saved and the method returns here, before
+        ' the Keep flags are set.
+        If System.IO.File.Exists(tStringS) = False Then LoadSaveSeason(False, False) : Exit Sub
 
         fsScheduleIP = New System.IO.FileStream(tStringS, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
         srScheduleIP = New System.IO.StreamReader(fsScheduleIP)
