@@ -680,9 +680,9 @@ Module Engine_Playcall
             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).EZ = False
             glGA(glGlobal.RTSGame).GAPBP(.PBPNo).HailMary = False
 
-            If Not bKeep Then
+            iPoss = .OldPoss
 
-                iPoss = .OldPoss
+            If Not bKeep Then
 
                 .PoochPunt = False
                 .Defense.ShadowQB = False
@@ -702,8 +702,6 @@ Module Engine_Playcall
             .Play.NeedXP = bNeedXP
             If bTD Then
                 .Play.ThisPlay = 6
-                ' iPoss holds .OldPoss only when bKeep is False. With bKeep True it stays 0, so
-                ' this compares Poss against 0.
                 If bNeedXP And glUserOpt.College Then If Not .Poss = iPoss And Not glGA(glGlobal.RTSGame).OT Then ChangePossession()
                 .Play.NeedXP = False
             End If
