@@ -260,7 +260,7 @@ Module Draft_Engine
                     glDraft.Teams(iT).Players(3, 3) += 1
                 End If
                 If .Rec.CPGS = 0 Then
-                    glDraft.Teams(iT).Players(4, 0) += .Rec.CPG
+                    glDraft.Teams(iT).Players(3, 0) += .Rec.CPG
                 End If
             End If
 
@@ -273,7 +273,7 @@ Module Draft_Engine
                     glDraft.Teams(iT).Players(4, 3) += 1
                 End If
                 If .Rec.CPGS = 0 Then
-                    glDraft.Teams(iT).Players(3, 0) += .Rec.CPG
+                    glDraft.Teams(iT).Players(4, 0) += .Rec.CPG
                 End If
             End If
 
