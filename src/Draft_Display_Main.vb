@@ -1207,7 +1207,7 @@ Module Draft_Display_Main
                         Case 10 : Return Format(.QB.Sack, "##0")
                         Case 11 : Return Format(.QBRB.Runs, "##0")
                         Case 12 : Return Format(.RB.LGR, "##0")
-                        Case 13 : Return Format(.RB.LGR, "##0")
+                        Case 13 : Return Format(.RB.RPG, "##0")
                         Case 14 : Return Format(.QB.RZP, "##0.0")
                         Case 15 : If .InjRat = 0 Then Return "" Else Return Format(.InjRat, "##0")
                         Case 16 : Return Format(.PV, "##0")
