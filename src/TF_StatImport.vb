@@ -550,9 +550,9 @@ Module TF_StatImport
 
 
             sf.Team = glTeamDB(1)
-            ' Taken from the college stadium list. The college branch and the 2025 branch below
-            ' replace it, the latter from the pro list.
-            sf.Stadium = glStadiumsCDB(glTeamDB(1).Stadium)
+            ' Taken from the college or pro stadium list by mode. The college branch and the 2025
+            ' branch below replace it from their data files.
+            If glUserOpt.College Then sf.Stadium = glStadiumsCDB(glTeamDB(1).Stadium) Else sf.Stadium = glStadiumsPDB(glTeamDB(1).Stadium)
 
 
             SetPlayerRealStatsTotals(0)
