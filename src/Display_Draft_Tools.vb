@@ -576,7 +576,6 @@ Public Module Display_Draft_Tools
         stk.Margin = New Thickness(GetThickness(6))
         stk.Orientation = Orientation.Horizontal
         stk.HorizontalAlignment = Windows.HorizontalAlignment.Center
-        AddHandler CB.SelectionChanged, AddressOf DraftPool_Change
         g.Children.Add(stk)
         stk.Children.Add(AddButton("Continue", "", 90, 0, 0, True, False, False, False, 1, 0, glSeasonW.ActualWidth / 15))
         Grid.SetRow(stk, 3)
